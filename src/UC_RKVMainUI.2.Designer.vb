@@ -38,4 +38,51 @@ Partial Class UC_RKVMainUI
     Friend WithEvents TXT_PlotFunctions_FileExtension As TextBox
     Friend WithEvents LCOMB_PlotFunctions_DestType As Panel
     Friend WithEvents COMB_PlotFunctions_DestType As ComboBox
+    Friend WithEvents CHK_PlotFunctions_MarkerCreate As System.Windows.Forms.CheckBox
+    Friend WithEvents PAN_PlotFunctions_Marker As System.Windows.Forms.Panel
+    Friend WithEvents TXT_PlotFunctions_MarkerBlockName As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents TXT_PlotFunctions_MarkerLayerName As System.Windows.Forms.TextBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents TXT_PlotFunctions_MarkerScale As System.Windows.Forms.TextBox
+    Friend WithEvents L_PlotFunctions_MarkerScale As System.Windows.Forms.Label
+    Friend WithEvents CMD_PlotFunctions_Start As System.Windows.Forms.Button
+    Friend WithEvents CMD_RKVImport_ErrorObjectsShow As System.Windows.Forms.Button
+    Friend WithEvents LCOMB_PlotFunctions_ZoomTo As System.Windows.Forms.Panel
+    Friend WithEvents COMB_PlotFunctions_ZoomTo As System.Windows.Forms.ComboBox
+    Friend WithEvents CHK_RKVImport_ShowErrorsExtended As System.Windows.Forms.CheckBox
+    Friend WithEvents CHK_PlotFunctions_RaumFilter As System.Windows.Forms.CheckBox
+    Friend WithEvents PAN_PlotFunctions_RaumFilter As System.Windows.Forms.Panel
+    Friend WithEvents TXT_PlotFunctions_RaumFilterFirst As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents TXT_PlotFunctions_RaumFilterLast As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Cmd_CfgMultiImport As System.Windows.Forms.Button
+    Friend WithEvents CMD_RKVCheck_START As System.Windows.Forms.Button
+    Friend WithEvents CMB_RKVConfig_MdbFullFileName As ComboBox
+    Friend WithEvents CHK_RKVImport_ShowSuccessHatch As CheckBox
+    Friend WithEvents Button1 As Button
+    Friend WithEvents CMD_HELP As Button
+    Friend WithEvents cmsPruef As ContextMenuStrip
+    Friend WithEvents cmsiStart As ToolStripMenuItem
+    Friend WithEvents cmsiCloudStart As ToolStripMenuItem
+    Friend WithEvents sbStart As Button
+    Friend WithEvents PAN_RKVMain_AddFunctions As Panel
+    Friend WithEvents CHKMinMax_RKVMain_AddFunctions As CheckBox
+    Friend WithEvents L_RKVMain_AddFunctions As Label
+    Friend WithEvents PAN_RKVMain_Plot As Panel
+    Friend WithEvents CHKMinMax_RKVMain_Plot As CheckBox
+    Friend WithEvents L_RKVMain_Plot As Label
+    Friend WithEvents PAN_RKVMain_Config As Panel
+    Friend WithEvents CHKMinMax_RKVMain_Config As CheckBox
+    Friend WithEvents L_RKVMain_Config As Label
+    Friend WithEvents COMB_RKVConfig_Selected As ComboBox
+    Friend WithEvents CHK_RKVImport_ImportMultiple As CheckBox
+    Friend WithEvents CHK_RKVImport_ShowErrors As CheckBox
+    Friend WithEvents TREE_Gewerke As TreeView
+    Friend WithEvents PG_GewerkImportDetails As PropertyGrid
+    Friend WithEvents CHK_RKVImport_SaveToDB As CheckBox
+    Friend WithEvents CMD_RKVMain_AddFunctionsStart As Button
+    Friend WithEvents COMB_RKVMain_AddFunctions As ComboBox
+    Friend WithEvents CHK_RKVImport_SaveToRkvView As CheckBox
 End Class

@@ -16,24 +16,6 @@ Imports TORTERIO.My
 Partial Public Class UC_RKVMainUI
     Inherits UserControl
 
-    Friend WithEvents PAN_RKVMain_AddFunctions As Panel
-    Friend WithEvents CHKMinMax_RKVMain_AddFunctions As CheckBox
-    Friend WithEvents L_RKVMain_AddFunctions As Label
-    Friend WithEvents PAN_RKVMain_Plot As Panel
-    Friend WithEvents CHKMinMax_RKVMain_Plot As CheckBox
-    Friend WithEvents L_RKVMain_Plot As Label
-    Friend WithEvents PAN_RKVMain_Config As Panel
-    Friend WithEvents CHKMinMax_RKVMain_Config As CheckBox
-    Friend WithEvents L_RKVMain_Config As Label
-    Friend WithEvents COMB_RKVConfig_Selected As ComboBox
-    Friend WithEvents CHK_RKVImport_ImportMultiple As CheckBox
-    Friend WithEvents CHK_RKVImport_ShowErrors As CheckBox
-    Friend WithEvents TREE_Gewerke As TreeView
-    Friend WithEvents PG_GewerkImportDetails As PropertyGrid
-    Friend WithEvents CHK_RKVImport_SaveToDB As CheckBox
-    Friend WithEvents CMD_RKVMain_AddFunctionsStart As Button
-    Friend WithEvents COMB_RKVMain_AddFunctions As ComboBox
-    Friend WithEvents CHK_RKVImport_SaveToRkvView As CheckBox
 
     ''' <summary>
     ''' Set in the constructor to the name of cmsiStart.

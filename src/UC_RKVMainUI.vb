@@ -15,35 +15,6 @@ Imports System.IO
 Partial Public Class UC_RKVMainUI
     Inherits System.Windows.Forms.UserControl
 
-    Friend WithEvents CHK_PlotFunctions_MarkerCreate As System.Windows.Forms.CheckBox
-    Friend WithEvents PAN_PlotFunctions_Marker As System.Windows.Forms.Panel
-    Friend WithEvents TXT_PlotFunctions_MarkerBlockName As System.Windows.Forms.TextBox
-    Friend WithEvents Label7 As System.Windows.Forms.Label
-    Friend WithEvents TXT_PlotFunctions_MarkerLayerName As System.Windows.Forms.TextBox
-    Friend WithEvents Label8 As System.Windows.Forms.Label
-    Friend WithEvents TXT_PlotFunctions_MarkerScale As System.Windows.Forms.TextBox
-    Friend WithEvents L_PlotFunctions_MarkerScale As System.Windows.Forms.Label
-    Friend WithEvents CMD_PlotFunctions_Start As System.Windows.Forms.Button
-    Friend WithEvents CMD_RKVImport_ErrorObjectsShow As System.Windows.Forms.Button
-    Friend WithEvents LCOMB_PlotFunctions_ZoomTo As System.Windows.Forms.Panel
-    Friend WithEvents COMB_PlotFunctions_ZoomTo As System.Windows.Forms.ComboBox
-    Friend WithEvents CHK_RKVImport_ShowErrorsExtended As System.Windows.Forms.CheckBox
-    Friend WithEvents CHK_PlotFunctions_RaumFilter As System.Windows.Forms.CheckBox
-    Friend WithEvents PAN_PlotFunctions_RaumFilter As System.Windows.Forms.Panel
-    Friend WithEvents TXT_PlotFunctions_RaumFilterFirst As System.Windows.Forms.TextBox
-    Friend WithEvents Label9 As System.Windows.Forms.Label
-    Friend WithEvents TXT_PlotFunctions_RaumFilterLast As System.Windows.Forms.TextBox
-    Friend WithEvents Label10 As System.Windows.Forms.Label
-    Friend WithEvents Cmd_CfgMultiImport As System.Windows.Forms.Button
-    Friend WithEvents CMD_RKVCheck_START As System.Windows.Forms.Button
-    Friend WithEvents CMB_RKVConfig_MdbFullFileName As ComboBox
-    Friend WithEvents CHK_RKVImport_ShowSuccessHatch As CheckBox
-    Friend WithEvents Button1 As Button
-    Friend WithEvents CMD_HELP As Button
-    Friend WithEvents cmsPruef As ContextMenuStrip
-    Friend WithEvents cmsiStart As ToolStripMenuItem
-    Friend WithEvents cmsiCloudStart As ToolStripMenuItem
-    Friend WithEvents sbStart As Button
 
 #Region "RKVConfig"
 
