@@ -1,0 +1,3 @@
+' Stand-in of the BricsCAD host API (not the vendor's code): placeholder.
+Namespace Bricscad.ApplicationServices
+End Namespace
