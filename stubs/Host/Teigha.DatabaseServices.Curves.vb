@@ -140,7 +140,7 @@ Namespace Teigha.DatabaseServices
 
         ''' <summary>Whether a point known to lie on the segment's line or circle lies within the segment.</summary>
         Public Function Contains(p As Point2d) As Boolean
-            Dim eps = 0.000000001 * Math.Max(1, Math.Max(Math.Abs(P1.X) + Math.Abs(P1.Y), Math.Abs(P2.X) + Math.Abs(P2.Y)))
+            Dim eps = 0.000000001 * Math.Max(1, Math.Max(Math.Abs(p.X) + Math.Abs(p.Y), Math.Abs(P1.X) + Math.Abs(P1.Y)))
             If Not IsArc Then
                 Dim d = P2 - P1
                 Dim l = d.Length

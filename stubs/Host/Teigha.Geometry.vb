@@ -591,3 +591,85 @@ Namespace Teigha.Geometry
     End Class
 
 End Namespace
+
+Namespace Teigha.Geometry
+
+    Public MustInherit Class Curve2d
+        Public MustOverride ReadOnly Property StartPoint As Point2d
+        Public MustOverride ReadOnly Property EndPoint As Point2d
+    End Class
+
+    Public Class LineSegment2d
+        Inherits Curve2d
+        Private ReadOnly pS, pE As Point2d
+        Public Sub New(startPoint As Point2d, endPoint As Point2d)
+            pS = startPoint : pE = endPoint
+        End Sub
+        Public Overrides ReadOnly Property StartPoint As Point2d
+            Get
+                Return pS
+            End Get
+        End Property
+        Public Overrides ReadOnly Property EndPoint As Point2d
+            Get
+                Return pE
+            End Get
+        End Property
+        Public ReadOnly Property Length As Double
+            Get
+                Return pS.DistanceTo(pE)
+            End Get
+        End Property
+        Public ReadOnly Property MidPoint As Point2d
+            Get
+                Return New Point2d((pS.X + pE.X) / 2, (pS.Y + pE.Y) / 2)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>Circular arc from StartAngle to EndAngle (radians), counter-clockwise unless IsClockWise.</summary>
+    Public Class CircularArc2d
+        Inherits Curve2d
+        Public Sub New(center As Point2d, radius As Double)
+            Me.New(center, radius, 0, 2 * Math.PI, Vector2d.XAxis, False)
+        End Sub
+        Public Sub New(center As Point2d, radius As Double, startAngle As Double, endAngle As Double, referenceVector As Vector2d, isClockWise As Boolean)
+            Me.Center = center : Me.Radius = radius : Me.StartAngle = startAngle : Me.EndAngle = endAngle : Me.IsClockWise = isClockWise
+            Me.ReferenceVector = referenceVector
+        End Sub
+        Public ReadOnly Property Center As Point2d
+        Public ReadOnly Property Radius As Double
+        Public ReadOnly Property StartAngle As Double
+        Public ReadOnly Property EndAngle As Double
+        Public ReadOnly Property IsClockWise As Boolean
+        Public ReadOnly Property ReferenceVector As Vector2d
+        Private Function At(a As Double) As Point2d
+            Dim r0 = ReferenceVector.Angle
+            Dim ang = If(IsClockWise, r0 - a, r0 + a)
+            Return New Point2d(Center.X + Radius * Math.Cos(ang), Center.Y + Radius * Math.Sin(ang))
+        End Function
+        Public Overrides ReadOnly Property StartPoint As Point2d
+            Get
+                Return At(StartAngle)
+            End Get
+        End Property
+        Public Overrides ReadOnly Property EndPoint As Point2d
+            Get
+                Return At(EndAngle)
+            End Get
+        End Property
+        ''' <summary>Signed sweep from start to end (negative when clockwise).</summary>
+        Friend ReadOnly Property Sweep As Double
+            Get
+                Dim s = EndAngle - StartAngle
+                If s <= 0 Then s += 2 * Math.PI
+                Return If(IsClockWise, -s, s)
+            End Get
+        End Property
+    End Class
+
+    Public Class Curve2dCollection
+        Inherits System.Collections.ObjectModel.Collection(Of Curve2d)
+    End Class
+
+End Namespace
