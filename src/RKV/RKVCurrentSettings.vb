@@ -84,7 +84,7 @@ Namespace RKV
         ''' The backing key uses the prefix RKVConfImport_, not RKVConfig_. This property is not
         ''' Overrides, so it is only reachable through this type.
         ''' </summary>
-        Public Property RKVConfig_CheckLastPathToleranceIgnoreGewerke As String
+        Public Overrides Property RKVConfig_CheckLastPathToleranceIgnoreGewerke As String
             Get
                 Return My.Settings.RKVConfImport_CheckLastPathToleranceIgnoreGewerke
             End Get
@@ -273,10 +273,10 @@ Namespace RKV
 
         Public Overrides Property RKVImport_SaveToDB As Boolean
             Get
-                Return My.Settings.RKVImport_SaveXrefs
+                Return My.Settings.RKVImport_SaveToDB
             End Get
             Set(value As Boolean)
-                My.Settings.RKVImport_SaveXrefs = value
+                My.Settings.RKVImport_SaveToDB = value
             End Set
         End Property
 
