@@ -12,6 +12,9 @@ Public Class GeomLibTests
     Private Shared Function Drawing(ByVal rooms As (x As Double, w As Double, h As Double, id As String)()) As Document
         Dim db As New Database(True, True)
         Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Dim lt As LayerTable = tr.GetObject(db.LayerTableId, OpenMode.ForWrite)
+            Dim raum As New LayerTableRecord With {.Name = "RAUM"}
+            lt.Add(raum) : tr.AddNewlyCreatedDBObject(raum, True)
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
             Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
             For Each r In rooms
@@ -34,6 +37,7 @@ Public Class GeomLibTests
     Private Shared Function Read(ByVal doc As Document) As List(Of RKVResultObj)
         Dim gw As New RKVGewerkItem With {.GewerkID = 1, .ObjectType = "AREA", .LayerNames = "RAUM"}
         Dim res As List(Of RKVResultObj) = Nothing
+        Assert.That(RKVGeomLib.registerEedAppNames(doc), [Is].True)
         Assert.That(RKVGeomLib.getResultGeomObjects(doc, New List(Of RKVGewerkItem) From {gw}, 1, True, Nothing, Nothing, res, Nothing), [Is].True)
         Return res
     End Function

@@ -308,10 +308,14 @@ Public Class RKVGeomLib
         Return False
     End Function
 
+    Private Shared Function Dist2d(ByVal a As Point2d, ByVal b As Point2d) As Double
+        Return Math.Sqrt((b.X - a.X) ^ 2 + (b.Y - a.Y) ^ 2)
+    End Function
+
     ''' <summary>Adds the points of an arc from p1 to p2 with the given bulge, p2 included.</summary>
     Private Shared Sub AddArcPoints(ByVal pts As Point3dCollection, ByVal p1 As Point2d, ByVal p2 As Point2d, ByVal bulge As Double, ByVal segDist As Double)
         If Math.Abs(bulge) > 0.000000001 AndAlso segDist > 0 Then
-            Dim chord As Double = p1.GetDistanceTo(p2)
+            Dim chord As Double = Dist2d(p1, p2)
             Dim angle As Double = 4 * Math.Atan(bulge)
             Dim radius As Double = chord / (2 * Math.Sin(Math.Abs(angle) / 2))
             Dim sagittaDir As Double = Math.Atan2(p2.Y - p1.Y, p2.X - p1.X) + If(bulge > 0, 1, -1) * (Math.PI / 2 - Math.Abs(angle) / 2)
@@ -350,7 +354,7 @@ Public Class RKVGeomLib
                 Dim bv As BulgeVertexCollection = hl.Polyline
                 Dim n As Integer = bv.Count
                 ' A loop that repeats its first vertex at the end is taken without the repeat.
-                If bv(0).Vertex.GetDistanceTo(bv(n - 1).Vertex) < 0.000000001 Then n -= 1
+                If Dist2d(bv(0).Vertex, bv(n - 1).Vertex) < 0.000000001 Then n -= 1
                 pts.Add(New Point3d(bv(0).Vertex.X, bv(0).Vertex.Y, 0))
                 For j As Integer = 0 To n - 1
                     AddArcPoints(pts, bv(j).Vertex, bv((j + 1) Mod n).Vertex, bv(j).Bulge, segDist)
