@@ -202,6 +202,17 @@ Namespace Teigha.DatabaseServices
             If Associative Then pAssoc.AddRange(dbObjIds)
         End Sub
 
+        ''' <summary>A polyline loop from vertices and their bulges (a closing vertex equal to the first is dropped).</summary>
+        Public Sub AppendLoop(loopType As HatchLoopTypes, vertices As Point2dCollection, bulges As DoubleCollection)
+            If vertices Is Nothing OrElse vertices.Count = 0 Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput)
+            Dim lp As New HatchLoop(loopType Or HatchLoopTypes.Polyline)
+            For i = 0 To vertices.Count - 1
+                lp.Polyline.Add(New BulgeVertex(vertices(i), If(bulges IsNot Nothing AndAlso i < bulges.Count, bulges(i), 0.0)))
+            Next
+            If lp.Polyline.Count > 1 AndAlso lp.Polyline(0).Vertex.IsEqualTo(lp.Polyline(lp.Polyline.Count - 1).Vertex) Then lp.Polyline.RemoveAt(lp.Polyline.Count - 1)
+            pLoops.Add(lp)
+        End Sub
+
         Public Function GetAssociatedObjectIds() As ObjectIdCollection
             Return New ObjectIdCollection(pAssoc.ToArray())
         End Function
