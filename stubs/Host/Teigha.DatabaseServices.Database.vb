@@ -208,7 +208,7 @@ Namespace Teigha.DatabaseServices
     End Class
 
     ''' <summary>An in-memory drawing: symbol tables, block definitions with model and paper space, dictionaries, layouts.</summary>
-    Public Class Database
+    Partial Public Class Database
         Inherits Teigha.Runtime.DisposableWrapper
 
         Friend ReadOnly pObjects As New Dictionary(Of Long, DBObject)
