@@ -102,7 +102,7 @@ Namespace RKV
                 My.Settings.RKVConfig_Schema = value
                 ' The schema is also pushed into the shared RKVConfigDb property, so the database
                 ' side uses the same value as the stored setting.
-                RKVBase.RKVConfigDb.RKVConfig_Schema = value
+                RKV.RKVConfigDb.RKVConfig_Schema = value
             End Set
         End Property
 
