@@ -71,7 +71,7 @@ Namespace RKV
         ''' <summary>
         ''' Reads the rooms of the trades from the current drawing and flags every room whose drawn
         ''' area differs from the area in its label attribute (FuncParam, else FLAECHE) by more than
-        ''' RKVAddFunc_RoomAreaDiffPercent percent: its error string says so and a check message lists it.
+        ''' RKVAddFunc_RoomAreaDiffPercent percent: the room gets the error and a check message lists it.
         ''' </summary>
         Private Shared Function execRoomAreaDiffPercent(ByVal AddFuncItem As RKVAddFuncItem, ByVal GewerkItems As List(Of RKVGewerkItem),
                                                         ByVal AttTransColl As Collection, ByVal RKVSettings As RKVSettings) As Boolean
@@ -86,15 +86,26 @@ Namespace RKV
             If resultObjects Is Nothing Then Return True
 
             For Each resObj As RKVResultObj In resultObjects
-                If Not resObj.IDisOK() Then Continue For
+                Dim room As RKVResultArea = TryCast(resObj, RKVResultArea)
+                If room Is Nothing OrElse Not room.IDisOK() Then Continue For
                 Dim stated As Double
-                If Not Double.TryParse(resObj.getAttValue(attTag).Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, stated) Then Continue For
-                If isRoomAreaDiffOverLimit(resObj.pArea, stated, RKVSettings.RKVAddFunc_RoomAreaDiffPercent) Then
-                    resObj.pErrString = "Flächendifferenz über " & RKVSettings.RKVAddFunc_RoomAreaDiffPercent & "%: gezeichnet " & Math.Round(resObj.pArea, 2) & ", " & attTag & " " & stated
-                    TORTERIOMessaging.MessageAdd("Raum '" & resObj.pIDResultValue & "': " & resObj.pErrString, "TORTERIO.RKV.RKVAddFunc.RoomAreaDiffPercent", Nothing, TORTERIOMessaging.MsgTypes.CheckResults)
+                If Not Double.TryParse(getLabelAttValue(room, attTag).Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, stated) Then Continue For
+                If isRoomAreaDiffOverLimit(room.pArea, stated, RKVSettings.RKVAddFunc_RoomAreaDiffPercent) Then
+                    room.AddError("Flächendifferenz über " & RKVSettings.RKVAddFunc_RoomAreaDiffPercent & "%: gezeichnet " & Math.Round(room.pArea, 2) & ", " & attTag & " " & stated)
+                    TORTERIOMessaging.MessageAdd("Raum '" & room.pIDResultValue & "': " & room.pErrString, "TORTERIO.RKV.RKVAddFunc.RoomAreaDiffPercent", Nothing, TORTERIOMessaging.MsgTypes.CheckResults)
                 End If
             Next
             Return True
+        End Function
+
+        ''' <summary>Value of the label attribute with that tag (original or translated name, case ignored); "" when there is none.</summary>
+        Private Shared Function getLabelAttValue(ByVal Room As RKVResultObj, ByVal Tag As String) As String
+            For Each lbl As RKVResultLabel In Room.pLabelObjs
+                For Each att As RKVResultAttItem In lbl.pAttributes
+                    If String.Equals(att.pNameOrig, Tag, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(att.pNameTranslated, Tag, StringComparison.OrdinalIgnoreCase) Then Return att.pValue
+                Next
+            Next
+            Return ""
         End Function
 
     End Class
