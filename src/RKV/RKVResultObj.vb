@@ -81,7 +81,7 @@ Namespace RKV.RKVBase
             Dim center As New Point3d((ext.MinPoint.X + ext.MaxPoint.X) / 2, (ext.MinPoint.Y + ext.MaxPoint.Y) / 2, 0)
             Dim layerId As ObjectId = TORTERIOAcTools.createLayer(tr, doc.Database, layerName, 1, -1, 0, "", True, True, 0)
             Dim ms As BlockTableRecord = TORTERIOAcTools.getModelSpace(tr, doc.Database, OpenMode.ForWrite)
-            TORTERIOAcTools.BlockRefInsert(tr, doc, ms, blockFile, center, layerId, New Scale3d(1), 0, True, TORTERIOTools.TORTERIOMessaging.MsgTypes.Error)
+            TORTERIOAcTools.BlockRefInsert(tr, ms, blockFile, center, layerId, New Scale3d(1), 0, True, TORTERIOTools.TORTERIOMessaging.MsgTypes.Error)
         End Sub
     End Class
 

@@ -269,6 +269,12 @@ Namespace Bricscad.ApplicationServices
             Application.DocumentManager.Close(Me)
         End Sub
 
+        ''' <summary>Saves the drawing to fileName, then closes it.</summary>
+        Public Sub CloseAndSave(fileName As String)
+            pDb.SaveAs(fileName, DwgVersion.Current)
+            Application.DocumentManager.Close(Me)
+        End Sub
+
         Friend Shared Function GetVariable(doc As Document, name As String) As Object
             Select Case name.ToUpperInvariant()
                 Case "DWGNAME"
