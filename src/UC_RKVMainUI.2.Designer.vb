@@ -1,6 +1,37 @@
 Partial Class UC_RKVMainUI
     Inherits System.Windows.Forms.UserControl
 
+    ''' <summary>
+    ''' Set in the constructor to the name of cmsiStart.
+    ''' </summary>
+    Private m_LastStartClick As String
+    ''' <summary>
+    ''' Until this is True, the option checkbox handlers do not write changes to the settings.
+    ''' </summary>
+    Dim pLoadIsFinished As Boolean = False
+    Private RebuildStructureForOutPut As Boolean = False
+    Private pLastDwg As String = ""
+    ''' <summary>
+    ''' fillTreeGewerke sets this to the trade whose subgroup is RAUM_NTTO_FLAECHE in any letter
+    ''' case. If a configuration has no such trade, the previous value is kept.
+    ''' </summary>
+    Private pRaumNettoGewerkItem As RKV.RKVBase.RKVGewerkItem = Nothing
+    ''' <summary>
+    ''' Saved tick marks per configuration: the key is "CKP" plus the configuration ID, and the
+    ''' value lists the ticked trade CfgIDs, each followed by ";", e.g. CKP2 → "4;9;".
+    ''' </summary>
+    Private pTreeCfgMarkList As Collections.Specialized.StringDictionary
+    Private pRKVMainConf_PanOrigHeight As Integer = 0
+    Private pRKVMainPlot_PanOrigHeight As Integer = 0
+    Private pRKVMainAddFunc_PanOrigHeight As Integer = 0
+    ''' <summary>
+    ''' LightGray marks a node that is ticked or has a ticked node somewhere below it; White marks a
+    ''' branch with nothing ticked.
+    ''' </summary>
+    Private pColCheckedSome As Color = Color.LightGray
+    Private pColCheckedNone As Color = Color.White
+    Private pCheckSetActive_Internal As Boolean = False
+
     Friend WithEvents PAN_RKVMain_Import As System.Windows.Forms.Panel
     Friend WithEvents L_RKVMain_Import As System.Windows.Forms.Label
     Friend WithEvents PAN_Dist01 As System.Windows.Forms.Panel

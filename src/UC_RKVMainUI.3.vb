@@ -17,28 +17,8 @@ Partial Public Class UC_RKVMainUI
     Inherits UserControl
 
 
-    ''' <summary>
-    ''' Set in the constructor to the name of cmsiStart.
-    ''' </summary>
-    Private m_LastStartClick As String
-    ''' <summary>
-    ''' Until this is True, the option checkbox handlers do not write changes to the settings.
-    ''' </summary>
-    Dim pLoadIsFinished As Boolean = False
     'Import
-    Private RebuildStructureForOutPut As Boolean = False
-    Private pLastDwg As String = ""
-    ''' <summary>
-    ''' fillTreeGewerke sets this to the trade whose subgroup is RAUM_NTTO_FLAECHE in any letter
-    ''' case. If a configuration has no such trade, the previous value is kept.
-    ''' </summary>
-    Private pRaumNettoGewerkItem As RKV.RKVBase.RKVGewerkItem = Nothing
 
-    ''' <summary>
-    ''' Saved tick marks per configuration: the key is "CKP" plus the configuration ID, and the
-    ''' value lists the ticked trade CfgIDs, each followed by ";", e.g. CKP2 → "4;9;".
-    ''' </summary>
-    Private pTreeCfgMarkList As Collections.Specialized.StringDictionary
     ''' <summary>
     ''' Rebuilds the dictionary from the settings string "$key;value$key;value". Splitting on "$"
     ''' gives an empty first piece, which the empty-key test skips. The key is the text before the
@@ -220,7 +200,6 @@ Partial Public Class UC_RKVMainUI
     End Function
 
     'Minimierung/deminimierung Configuration
-    Private pRKVMainConf_PanOrigHeight As Integer = 0
     ''' <summary>
     ''' When ticked, shrinks the panel to the height of its header label; when unticked, restores
     ''' the stored height. Either way the state is saved to the settings. pRKVMainConf_PanOrigHeight
@@ -239,7 +218,6 @@ Partial Public Class UC_RKVMainUI
         End If
     End Sub
     'Minimierung/deminimierung Plot
-    Private pRKVMainPlot_PanOrigHeight As Integer = 0
     ''' <summary>
     ''' Same collapse rule for the plot panel, using pRKVMainPlot_PanOrigHeight.
     ''' </summary>
@@ -255,7 +233,6 @@ Partial Public Class UC_RKVMainUI
         End If
     End Sub
     'Minimierung/deminimierung AddFunctions
-    Private pRKVMainAddFunc_PanOrigHeight As Integer = 0
     ''' <summary>
     ''' Same collapse rule for the extra-functions panel, using pRKVMainAddFunc_PanOrigHeight.
     ''' </summary>
@@ -281,15 +258,8 @@ Partial Public Class UC_RKVMainUI
     End Sub
 
 
-    ''' <summary>
-    ''' LightGray marks a node that is ticked or has a ticked node somewhere below it; White marks a
-    ''' branch with nothing ticked.
-    ''' </summary>
-    Private pColCheckedSome As Color = Color.LightGray
-    Private pColCheckedNone As Color = Color.White
 
     'Standard-Check-Farbe für Parent-Nodes
-    Private pCheckSetActive_Internal As Boolean = False
     ''' <summary>
     ''' Copies a node's tick state to its children. Each child assignment raises AfterCheck again,
     ''' so ticking the root ticks every group and trade. Unticking a node whose parent is ticked

@@ -25,7 +25,7 @@ Namespace RKV
             Return pValues
         End Function
 
-        Private Shared Function GetValue(name As String, defaultValue As Object) As Object
+        Protected Shared Function GetValue(name As String, defaultValue As Object) As Object
             Dim tVal As String = Nothing
             If Values.TryGetValue(name, tVal) Then
                 Try
@@ -37,7 +37,7 @@ Namespace RKV
             Return defaultValue
         End Function
 
-        Private Shared Sub SetValue(name As String, value As Object)
+        Protected Shared Sub SetValue(name As String, value As Object)
             Values(name) = Convert.ToString(value, Globalization.CultureInfo.InvariantCulture)
         End Sub
 
@@ -222,6 +222,23 @@ Namespace RKV
             End Set
         End Property
     End Class
+    ''' <summary>
+    ''' The settings of the import of digital corrections (markups), kept with the export settings
+    ''' in the same file and written by the same saveSettings.
+    ''' </summary>
+    Public Class RkvMarkupSettings
+        Inherits RkvExportSettings
+
+        ''' <summary>The folder of the drawings that hold the markup template blocks.</summary>
+        Public Shared Property RKVConfMarkUp_TemplateFolder As String
+            Get
+                Return CStr(GetValue("RKVConfMarkUp_TemplateFolder", ""))
+            End Get
+            Set(value As String)
+                SetValue("RKVConfMarkUp_TemplateFolder", value)
+            End Set
+        End Property
+    End Class
 End Namespace
 
 ''' <summary>
@@ -231,4 +248,5 @@ End Namespace
 <HideModuleName()>
 Public Module RkvSettingsObjects
     Public ReadOnly RkvExportSettings As New RKV.RkvExportSettings
+    Public ReadOnly RkvMarkupSettings As New RKV.RkvMarkupSettings
 End Module

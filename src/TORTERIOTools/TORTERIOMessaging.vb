@@ -40,15 +40,15 @@ Namespace TORTERIOTools
 
         ''' <summary>
         ''' Adds a message. A message with an exception counts as an error whatever its type.
-        ''' When showNow is True the message is shown at once.
+        ''' When showNow is True the message is shown at once. ex is an Exception or the VB Err object.
         ''' </summary>
-        Public Function MessageAdd(ByVal text As String, Optional ByVal source As String = "", Optional ByVal ex As Exception = Nothing,
+        Public Function MessageAdd(ByVal text As String, Optional ByVal source As String = "", Optional ByVal ex As Object = Nothing,
                                    Optional ByVal type As MsgTypes = MsgTypes.Error, Optional ByVal showNow As Boolean = False,
                                    Optional ByVal owner As IWin32Window = Nothing) As Long
             SyncLock pMessages
                 Dim before As Long = pLastID
                 pLastID += 1
-                pMessages.Add(New Message With {.ID = pLastID, .Text = text, .Source = source, .Ex = ex, .Type = type})
+                pMessages.Add(New Message With {.ID = pLastID, .Text = text, .Source = source, .Ex = If(TypeOf ex Is ErrObject, DirectCast(ex, ErrObject).GetException, TryCast(ex, Exception)), .Type = type})
                 If showNow Then MessagesShow(before, MsgTypes.All, owner)
                 Return pLastID
             End SyncLock
