@@ -6,7 +6,7 @@ Imports Teigha.Geometry
 Imports TORTERIO.RKV
 Imports TORTERIO.RKV.RKVBase
 
-<TestFixture>
+<PluginFixture>
 Public Class ExportTests
 
     Private pOutDir As String

@@ -5,7 +5,7 @@ Imports Teigha.Geometry
 Imports TORTERIO.RKV
 Imports TORTERIO.RKV.RKVBase
 
-<TestFixture>
+<PluginFixture>
 Public Class GeomLibTests
 
     ''' <summary>An in-memory drawing with closed rectangles (w x h at x) on layer RAUM and ID texts in them.</summary>

@@ -2,11 +2,11 @@ Imports System.IO
 Imports NUnit.Framework
 Imports TORTERIO.Localization
 
-<TestFixture>
+<PluginFixture>
 Public Class LocalizationTests
     <Test>
     Public Sub EnglishTextAndFallbackToGerman()
-        Dim shipped As String = Path.Combine(TestContext.CurrentContext.TestDirectory, "ConfigDb", "Localization.json")
+        Dim shipped As String = Path.Combine(TestContext.CurrentContext.TestDirectory, "Apps", "RKV", "Ver", "ConfigDb", "Localization.json")
         ResourceManager.Initialize(New DataProviderJson(shipped), "en-GB", "de-AT")
         Assert.AreEqual("Plot functions", ResourceManager.Instance.GetResource("RKV.UCMain.L_RKVMain_Plot", Nothing))
 

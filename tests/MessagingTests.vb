@@ -1,7 +1,7 @@
 Imports NUnit.Framework
 Imports TORTERIO.TORTERIOTools
 
-<TestFixture>
+<PluginFixture>
 Public Class MessagingTests
     <Test>
     Public Sub ErrorAddedAfterLastIdIsReported()

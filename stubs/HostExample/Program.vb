@@ -108,6 +108,13 @@ Imports TR = Teigha.Runtime
         ''' <summary>Loads the plug-in, collects its commands and initializes its extension applications.</summary>
         Private Sub LoadPlugin(path As String)
             Write("Loading " & path & vbLf)
+            ' Like the CAD program, the plug-in's own references are found in its folder.
+            Dim dir As String = IO.Path.GetDirectoryName(path.Replace("\", "/"))
+            AddHandler AppDomain.CurrentDomain.AssemblyResolve,
+                Function(sender, e)
+                    Dim f As String = IO.Path.Combine(dir, New AssemblyName(e.Name).Name & ".dll")
+                    Return If(File.Exists(f), Assembly.LoadFrom(f), Nothing)
+                End Function
             Dim asm As Assembly = Assembly.LoadFrom(path)
             Dim types As Type()
             Try
