@@ -7,7 +7,7 @@ Imports TORTERIO.TORTERIOTools
 Public Class StartTests
 
     ''' <summary>Closes every dialog the code opens while the action runs.</summary>
-    Private Shared Sub WithDialogsClosed(ByVal action As Action)
+    Friend Shared Sub WithDialogsClosed(ByVal action As Action)
         Dim tm As New Timer With {.Interval = 300}
         AddHandler tm.Tick, Sub()
                                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
@@ -27,7 +27,8 @@ Public Class StartTests
         Dim lastID As Long = TORTERIOMessaging.MessagesLastID()
         WithDialogsClosed(Sub() Call New RKV_UiMain.RKVInitialize().Initialize())
         Assert.That(TORTERIOMessaging.MessagesErrOccured(lastID), [Is].True, "Anwendung nicht korrekt aktiviert")
-        Assert.That(RKV_UiMain.pRKVMainUI, [Is].Null)
+        ' Past the licence check the start would take the apps folder from the plug-in's path.
+        Assert.That(RKVConfigDb.RKVConfig_TORTERIOAcadAppsBase, [Is].Empty)
     End Sub
 
     <Test>

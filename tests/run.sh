@@ -1,9 +1,11 @@
 #!/usr/bin/env bash
-# Builds the plug-in, the stand-ins and the tests, then runs the tests under Mono and Xvfb.
+# Starts the config database (.ci/db: MariaDB with the shipped schema and sample), builds the
+# plug-in, the stand-ins and the tests, then runs the tests under Mono and Xvfb.
 # Prints one closing line "N passed, N failed"; exits non-zero when the build or a test fails.
 set -eo pipefail
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
+bash .ci/db
 dotnet build tests/TORTERIO.Tests.vbproj -nologo -v q
 runner=$(ls -d ~/.nuget/packages/nunit.consolerunner/3.22.0/tools/nunit3-console.exe)
 out=$(mktemp)

@@ -54,7 +54,7 @@ Namespace My
         
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("<TORTERIOAcadAppsPath>\RKV\ConfigDB\RKV.mdb")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("<TORTERIOAcadAppsPath>Ver\ConfigDb\RKV_local.sqldef")>  _
         Public Property RKVConfig_MdbFullFileName() As String
             Get
                 Return CType(Me("RKVConfig_MdbFullFileName"),String)

@@ -20,7 +20,7 @@ Namespace RKV
         Public Const AppsPathPlaceholder As String = "<TORTERIOAcadAppsPath>"
 
         Public Shared pRKVConfig_MdbFullFileName As String = ""
-        ''' <summary>The schema named in the config file (or RKVConfig_Schema when it names none).</summary>
+        ''' <summary>The schema named in the config file, which then also becomes RKVConfig_Schema (or RKVConfig_Schema when it names none).</summary>
         Public Shared pRKVConfig_SchemaName As String = ""
         ''' <summary>The export folder named in the config file, "" when it names none.</summary>
         Public Shared pRKVConfig_ExportDir As String = ""
@@ -148,7 +148,7 @@ Namespace RKV
             Try
                 Dim def = ReadDefFile(filename)
                 pRKVConfig_SchemaName = DefValue(def, "schema")
-                If pRKVConfig_SchemaName = "" Then pRKVConfig_SchemaName = RKVConfig_Schema
+                If pRKVConfig_SchemaName = "" Then pRKVConfig_SchemaName = RKVConfig_Schema Else RKVConfig_Schema = pRKVConfig_SchemaName
                 pRKVConfig_ExportDir = DefValue(def, "exportdir")
                 apiurlBase = DefValue(def, "apiurl").TrimEnd("/"c)
                 apiurltoken = DefValue(def, "apitoken")

@@ -2,6 +2,8 @@ Namespace RKV.RKVBase
     ''' <summary>
     ''' Settings the RKV import, check, plot and export code reads. This base keeps the values in
     ''' memory only; RKV.RKVCurrentSettings overrides the members and stores them in My.Settings.
+    ''' The members have no initial values: an initializer would run through the override's setter
+    ''' and overwrite the stored setting.
     ''' </summary>
     Public Class RKVSettings
 
@@ -26,15 +28,15 @@ Namespace RKV.RKVBase
         Public Overridable Property RKVConfig_AutoRegen As Boolean
         Public Overridable Property RKVConfig_AutoSave As Boolean
         Public Overridable Property RKVConfig_CheckLastPathTolerance As Integer
-        Public Overridable Property RKVConfig_CheckLastPathToleranceIgnoreGewerke As String = ""
-        Public Overridable Property RKVConfig_Schema As String = ""
-        Public Overridable Property RKVConfig_LastSelected As String = ""
-        Public Overridable Property RKVConfig_MdbFullFileName As String = ""
+        Public Overridable Property RKVConfig_CheckLastPathToleranceIgnoreGewerke As String
+        Public Overridable Property RKVConfig_Schema As String
+        Public Overridable Property RKVConfig_LastSelected As String
+        Public Overridable Property RKVConfig_MdbFullFileName As String
         Public Overridable Property RKVConfig_Xref2RkvView As Boolean
         Public Overridable Property RKVConfig_Xref2DB As Boolean
         Public Overridable Property RKVConfig_CheckDwgNames As Boolean
-        Public Overridable Property RKVErrObjLayer_Area As String = ""
-        Public Overridable Property RKVErrObjLayer_Label As String = ""
+        Public Overridable Property RKVErrObjLayer_Area As String
+        Public Overridable Property RKVErrObjLayer_Label As String
         Public Overridable Property RKVErrObjLayerColor_Area As Short
         Public Overridable Property RKVErrObjLayerColor_Label As Short
         Public Overridable Property RKVImport_Hatch2OutlineSegDist As Double
@@ -45,16 +47,16 @@ Namespace RKV.RKVBase
         Public Overridable Property RKVImport_ShowErrors As Boolean
         Public Overridable Property RKVImport_ShowErrorsExtended As Boolean
         Public Overridable Property RKVImport_SaveToRKVView As Boolean
-        Public Overridable Property RKVImportMultiplePath As String = ""
+        Public Overridable Property RKVImportMultiplePath As String
         Public Overridable Property RKVMain_PanMinimized_AddFunc As Boolean
         Public Overridable Property RKVMain_PanMinimized_Config As Boolean
         Public Overridable Property RKVMain_PanMinimized_Plot As Boolean
         Public Overridable Property RKVImport_Tolerance As Double
         Public Overridable Property RKVPlotFunctions_ZoomFactor As Double
-        Public Overridable Property RKVPlotFunctions_LayoutName As String = ""
-        Public Overridable Property RKVPlotFunctions_FileExtension As String = ""
-        Public Overridable Property RKVPlotFunctions_MarkerBlockName As String = ""
-        Public Overridable Property RKVPlotFunctions_MarkerLayerName As String = ""
+        Public Overridable Property RKVPlotFunctions_LayoutName As String
+        Public Overridable Property RKVPlotFunctions_FileExtension As String
+        Public Overridable Property RKVPlotFunctions_MarkerBlockName As String
+        Public Overridable Property RKVPlotFunctions_MarkerLayerName As String
         Public Overridable Property RKVPlotFunctions_MarkerCreate As Boolean
         Public Overridable Property RKVPlotFunctions_MarkerScale As Double
         Public Overridable Property RKVPlotFunctions_ZoomScaleTypeSelIndex As Integer

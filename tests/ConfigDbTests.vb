@@ -1,0 +1,75 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports NUnit.Framework
+Imports TORTERIO.RKV
+Imports TORTERIO.TORTERIOTools
+
+''' <summary>The config database on MariaDB (.ci/db loads the shipped schema and sample).</summary>
+<PluginFixture>
+Public Class ConfigDbTests
+
+    Private Shared ReadOnly Property ShippedConfigFile As String
+        Get
+            Return Path.Combine(TestContext.CurrentContext.TestDirectory, "Apps", "RKV", "Ver", "ConfigDb", "RKV_local.sqldef")
+        End Get
+    End Property
+
+    Private Shared Function Find(ByVal name As String) As Control
+        Return RKV_UiMain.pRKVMainUI.Controls.Find(name, True)(0)
+    End Function
+
+    ''' <summary>The plug-in's My.Settings, which are Friend.</summary>
+    Private Shared Property Setting(ByVal name As String) As Object
+        Get
+            Return SettingsObject()(name)
+        End Get
+        Set(value As Object)
+            SettingsObject()(name) = value
+        End Set
+    End Property
+
+    Private Shared Function SettingsObject() As Configuration.ApplicationSettingsBase
+        Return GetType(RKVConfigDb).Assembly.GetType("TORTERIO.My.MySettings").GetProperty("Default").GetValue(Nothing)
+    End Function
+
+    Private Shared Sub UseShippedConfigFile()
+        RKVConfigDb.RKVConfig_MdbFullFileName = ShippedConfigFile
+        Assert.That(RKVConfigDb.getFullFilenameChecked(True), [Is].EqualTo(ShippedConfigFile))
+    End Sub
+
+    <Test>
+    Public Sub ConfigFileFillsTheConfigsAndTheChosenConfigItsTradesWithTheSavedTicks()
+        StartTests.WithDialogsClosed(Sub()
+                                         RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
+                                         Setting("RKVImport_TreeMarks") = "$CKP1;3;"
+                                         Find("CMB_RKVConfig_MdbFullFileName").Text = ShippedConfigFile
+                                     End Sub)
+        Dim configs As ComboBox = Find("COMB_RKVConfig_Selected")
+        Assert.That(configs.Items.Cast(Of Object).Select(Function(c) c.ToString), [Is].EqualTo({"Haustechnik", "Raumbuch"}))
+
+        configs.SelectedIndex = 1
+        Dim root As TreeNode = CType(Find("TREE_Gewerke"), TreeView).Nodes(0)
+        Assert.That(root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text), [Is].EqualTo({"Architektur", "Haustechnik"}))
+        Dim trades = root.Nodes.Cast(Of TreeNode).SelectMany(Function(g) g.Nodes.Cast(Of TreeNode))
+        Assert.That(trades.Select(Function(n) n.Text), [Is].EqualTo({"Räume", "Nutzungseinheiten", "Brandmelder"}))
+        ' The ticks saved for config 1 ("$CKP1;3;") leave only the item with CfgID 3 ticked.
+        Assert.That(trades.Select(Function(n) n.Checked), [Is].EqualTo({False, False, True}))
+    End Sub
+
+    <Test>
+    Public Sub QueryOfMissingTableGivesNothingWithAnErrorOnlyWhenAsked()
+        UseShippedConfigFile()
+        Dim lastID As Long = TORTERIOMessaging.MessagesLastID()
+        Assert.That(RKVConfigDb.RunQuery("SELECT * FROM %SCHEMA%T_MISSING", False), [Is].Null)
+        Assert.That(TORTERIOMessaging.MessagesErrOccured(lastID), [Is].False)
+        Assert.That(RKVConfigDb.RunQuery("SELECT * FROM %SCHEMA%T_MISSING", True), [Is].Null)
+        Assert.That(TORTERIOMessaging.MessagesErrOccured(lastID), [Is].True)
+    End Sub
+
+    <Test>
+    Public Sub SchemaOfTheConfigFileReplacesThePlaceholder()
+        UseShippedConfigFile()
+        Assert.That(RKVConfigDb.RunSkalar("SELECT '%SCHEMA%T_CONFIG'"), [Is].EqualTo("RKV.T_CONFIG"))
+        Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM %SCHEMA%T_CONFIG"), [Is].EqualTo(2))
+    End Sub
+End Class
