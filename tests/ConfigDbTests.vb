@@ -72,4 +72,21 @@ Public Class ConfigDbTests
         Assert.That(RKVConfigDb.RunSkalar("SELECT '%SCHEMA%T_CONFIG'"), [Is].EqualTo("RKV.T_CONFIG"))
         Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM %SCHEMA%T_CONFIG"), [Is].EqualTo(2))
     End Sub
+
+    <Test>
+    Public Sub SecondImportEndsTheRowOfTheDeletedRoom()
+        UseShippedConfigFile()
+        Assert.That(RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA"), [Is].GreaterThanOrEqualTo(0))
+        Dim gewerke As New List(Of RKVBase.RKVGewerkItem) From {New RKVBase.RKVGewerkItem With {.GewerkID = 1}}
+        Dim settings As RKVBase.RKVSettings = RKVCurrentSettings.getSharedInstance()
+        For Each rooms In {({(0.0, 4.0, 5.0, "R1"), (10.0, 3.0, 3.0, "R2")}), ({(0.0, 4.0, 5.0, "R1")})}
+            Dim doc = GeomLibTests.Drawing(rooms)
+            Dim res = GeomLibTests.Read(doc)
+            Assert.That(RKVImport.setDbEndDatesTemp(doc, gewerke, settings), [Is].True)
+            Assert.That(RKVImport.saveGeomToDB(doc, Nothing, res, settings), [Is].True)
+            Assert.That(RKVImport.setDbEndDatesUpdate(doc, gewerke, settings), [Is].True)
+        Next
+        Dim rows = RKVConfigDb.RunQuery("SELECT RKV_ID, END_DATE FROM %SCHEMA%T_ITEMS_AREA ORDER BY RKV_ID").Rows.Cast(Of Data.DataRow)
+        Assert.That(rows.Select(Function(r) r("RKV_ID") & "=" & r("END_DATE")), [Is].EqualTo({"R1=", "R2=" & Now.ToString("yyyyMMdd")}))
+    End Sub
 End Class

@@ -9,7 +9,7 @@ Imports TORTERIO.RKV.RKVBase
 Public Class GeomLibTests
 
     ''' <summary>An in-memory drawing with closed rectangles (w x h at x) on layer RAUM and ID texts in them.</summary>
-    Private Shared Function Drawing(ByVal rooms As (x As Double, w As Double, h As Double, id As String)()) As Document
+    Friend Shared Function Drawing(ByVal rooms As (x As Double, w As Double, h As Double, id As String)()) As Document
         Dim db As New Database(True, True)
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim lt As LayerTable = tr.GetObject(db.LayerTableId, OpenMode.ForWrite)
@@ -34,7 +34,7 @@ Public Class GeomLibTests
         Return New Document("C:\Plans\EG.dwg", db, False)
     End Function
 
-    Private Shared Function Read(ByVal doc As Document) As List(Of RKVResultObj)
+    Friend Shared Function Read(ByVal doc As Document) As List(Of RKVResultObj)
         Dim gw As New RKVGewerkItem With {.GewerkID = 1, .ObjectType = "AREA", .LayerNames = "RAUM"}
         Dim res As List(Of RKVResultObj) = Nothing
         Assert.That(RKVGeomLib.registerEedAppNames(doc), [Is].True)
