@@ -89,4 +89,17 @@ Public Class ConfigDbTests
         Dim rows = RKVConfigDb.RunQuery("SELECT RKV_ID, END_DATE FROM %SCHEMA%T_ITEMS_AREA ORDER BY RKV_ID").Rows.Cast(Of Data.DataRow)
         Assert.That(rows.Select(Function(r) r("RKV_ID") & "=" & r("END_DATE")), [Is].EqualTo({"R1=", "R2=" & Now.ToString("yyyyMMdd")}))
     End Sub
+
+    <Test>
+    Public Sub LoadChangesListsThePendingValueOfTheCurrentDrawing()
+        UseShippedConfigFile()
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument =
+            New Bricscad.ApplicationServices.Document("/plans/EG.dwg", New Teigha.DatabaseServices.Database(True, True), False)
+        Dim button As Control = RKV_UiMain.pRKVDoxConn.Controls.Find("cmd_LoadChanges", True)(0)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty})
+        Dim grid As DataGridView = RKV_UiMain.pRKVDoxConn.Controls.Find("dgChanges", True)(0)
+        Dim rows = CType(grid.DataSource, Data.DataTable).Rows.Cast(Of Data.DataRow)
+        Assert.That(rows.Select(Function(r) r("ELEMENT_NAME") & "." & r("PLAN_ATTRIBUTE_NAME") & "=" & r("NEW_VALUE_STRING")), [Is].EqualTo({"RAUMSTEMPEL.RAUMNAME=Besprechung"}))
+    End Sub
 End Class
