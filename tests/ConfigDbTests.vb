@@ -8,13 +8,13 @@ Imports TORTERIO.TORTERIOTools
 <PluginFixture>
 Public Class ConfigDbTests
 
-    Private Shared ReadOnly Property ShippedConfigFile As String
+    Friend Shared ReadOnly Property ShippedConfigFile As String
         Get
             Return Path.Combine(TestContext.CurrentContext.TestDirectory, "Apps", "RKV", "Ver", "ConfigDb", "RKV_local.sqldef")
         End Get
     End Property
 
-    Private Shared Function Find(ByVal name As String) As Control
+    Friend Shared Function Find(ByVal name As String) As Control
         Return RKV_UiMain.pRKVMainUI.Controls.Find(name, True)(0)
     End Function
 
@@ -32,7 +32,7 @@ Public Class ConfigDbTests
         Return GetType(RKVConfigDb).Assembly.GetType("TORTERIO.My.MySettings").GetProperty("Default").GetValue(Nothing)
     End Function
 
-    Private Shared Sub UseShippedConfigFile()
+    Friend Shared Sub UseShippedConfigFile()
         RKVConfigDb.RKVConfig_MdbFullFileName = ShippedConfigFile
         Assert.That(RKVConfigDb.getFullFilenameChecked(True), [Is].EqualTo(ShippedConfigFile))
     End Sub
