@@ -42,11 +42,14 @@ Public Class ConfigDbTests
         StartTests.WithDialogsClosed(Sub()
                                          RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
                                          Setting("RKVImport_TreeMarks") = "$CKP1;3;"
+                                         ' The saved ticks are read once per palette; an earlier test may have read them.
+                                         GetType(UC_RKVMainUI).GetField("pTreeCfgMarkList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(RKV_UiMain.pRKVMainUI, Nothing)
                                          Find("CMB_RKVConfig_MdbFullFileName").Text = ShippedConfigFile
                                      End Sub)
         Dim configs As ComboBox = Find("COMB_RKVConfig_Selected")
         Assert.That(configs.Items.Cast(Of Object).Select(Function(c) c.ToString), [Is].EqualTo({"Haustechnik", "Raumbuch"}))
 
+        configs.SelectedIndex = 0
         configs.SelectedIndex = 1
         Dim root As TreeNode = CType(Find("TREE_Gewerke"), TreeView).Nodes(0)
         Assert.That(root.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text), [Is].EqualTo({"Architektur", "Haustechnik"}))
