@@ -5,16 +5,16 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports TORTERIO.RKV
 
-''' <summary>The typed commands, run as the host runs them once the palette is there.</summary>
+''' <summary>The typed commands and the palette's buttons, run once the palette is there.</summary>
 <PluginFixture>
 Public Class CommandTests
 
-    ''' <summary>Makes a drawing with one HB_AL_UEBERNAHME block carrying the given attributes the active document.</summary>
-    Private Shared Sub ActivateDrawingWithConfigBlock(ByVal atts As (tag As String, value As String)())
+    ''' <summary>Makes a drawing with one block reference carrying the given attributes the active document.</summary>
+    Private Shared Function ActivateDrawingWithBlock(ByVal atts As (tag As String, value As String)(), Optional ByVal blockName As String = "HB_AL_UEBERNAHME") As Document
         Dim db As New Database(True, True)
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForWrite)
-            Dim def As New BlockTableRecord With {.Name = "HB_AL_UEBERNAHME"}
+            Dim def As New BlockTableRecord With {.Name = blockName}
             Dim defId As ObjectId = bt.Add(def) : tr.AddNewlyCreatedDBObject(def, True)
             Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
             Dim br As New BlockReference(Point3d.Origin, defId)
@@ -26,7 +26,17 @@ Public Class CommandTests
             tr.Commit()
         End Using
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = New Document("/plans/EG.dwg", db, False)
-    End Sub
+        Return Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+    End Function
+
+    Private Shared Function AttributeValues(ByVal doc As Document) As String()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead)
+            Return ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference).
+                SelectMany(Function(br) br.AttributeCollection.Cast(Of ObjectId).Select(Function(a) CType(tr.GetObject(a, OpenMode.ForRead), AttributeReference))).
+                Select(Function(a) a.Tag & "=" & a.TextString).ToArray
+        End Using
+    End Function
 
     <Test>
     Public Sub CfgFromBlkTakesTheDrawingsConfigBlockAndRestoresTheBackupWithoutOne()
@@ -38,15 +48,24 @@ Public Class CommandTests
         saveToDb.Checked = True
         Dim trades = Function() CType(ConfigDbTests.Find("TREE_Gewerke"), TreeView).Nodes(0).Nodes.Cast(Of TreeNode).SelectMany(Function(g) g.Nodes.Cast(Of TreeNode)).Select(Function(n) n.Checked).ToArray
 
-        ActivateDrawingWithConfigBlock({("DODBEXPORT", "nein"), ("CFGID", "1"), ("CFGUEBERNAHMEIDS", "1;2")})
+        ActivateDrawingWithBlock({("DODBEXPORT", "nein"), ("CFGID", "1"), ("CFGUEBERNAHMEIDS", "1;2")})
         RKV_UiMain.RKVCommands.RKVCfgFromBlk()
         Assert.That(saveToDb.Checked, [Is].False)
         Assert.That(CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).Text, [Is].EqualTo("Raumbuch"))
         Assert.That(trades(), [Is].EqualTo({True, True, False}))
 
         ' A drawing without the block gets the state from before the first one back.
-        ActivateDrawingWithConfigBlock({})
+        ActivateDrawingWithBlock({})
         RKV_UiMain.RKVCommands.RKVCfgFromBlk()
         Assert.That(saveToDb.Checked, [Is].True)
+    End Sub
+
+    <Test>
+    Public Sub ClearAllIdsEmptiesTheIdAttributesOfTheBlocks()
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Dim doc = ActivateDrawingWithBlock({("ID", "R101"), ("RAUM_ID", "1A2"), ("RAUMNAME", "Büro")}, "RAUMSTEMPEL")
+        Dim button As Control = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("CMD_Clear_all_IDs", True)(0)
+        StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
+        Assert.That(AttributeValues(doc), [Is].EqualTo({"ID=", "RAUM_ID=", "RAUMNAME=Büro"}))
     End Sub
 End Class
