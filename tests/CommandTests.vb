@@ -68,4 +68,24 @@ Public Class CommandTests
         StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
         Assert.That(AttributeValues(doc), [Is].EqualTo({"ID=", "RAUM_ID=", "RAUMNAME=Büro"}))
     End Sub
+
+    <Test>
+    Public Sub CheckListsTheIdErrorsAndMarksThemInTheDrawing()
+        StartTests.WithDialogsClosed(Sub()
+                                         RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
+                                         ConfigDbTests.Find("CMB_RKVConfig_MdbFullFileName").Text = ConfigDbTests.ShippedConfigFile
+                                     End Sub)
+        CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
+        ' Two rooms with the same ID and one without an ID.
+        Dim doc = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101"), (10.0, 3.0, 3.0, "101"), (20.0, 3.0, 3.0, "")})
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
+        Dim button As Control = ConfigDbTests.Find("CMD_RKVCheck_START")
+        StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
+        Assert.That(F_ErrOutput.hasErrObjList(), [Is].True)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead)
+            Dim marks = ms.Cast(Of ObjectId).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).OfType(Of Circle)
+            Assert.That(marks.Select(Function(c) c.Layer), [Is].EqualTo({"RKV_ERROR_ID", "RKV_ERROR_ID", "RKV_ERROR_ID"}))
+        End Using
+    End Sub
 End Class

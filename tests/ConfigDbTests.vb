@@ -19,7 +19,7 @@ Public Class ConfigDbTests
     End Function
 
     ''' <summary>The plug-in's My.Settings, which are Friend.</summary>
-    Private Shared Property Setting(ByVal name As String) As Object
+    Friend Shared Property Setting(ByVal name As String) As Object
         Get
             Return SettingsObject()(name)
         End Get
@@ -28,7 +28,7 @@ Public Class ConfigDbTests
         End Set
     End Property
 
-    Private Shared Function SettingsObject() As Configuration.ApplicationSettingsBase
+    Friend Shared Function SettingsObject() As Configuration.ApplicationSettingsBase
         Return GetType(RKVConfigDb).Assembly.GetType("TORTERIO.My.MySettings").GetProperty("Default").GetValue(Nothing)
     End Function
 

@@ -5,6 +5,9 @@
 set -eo pipefail
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
+# The plug-in's user settings (My.Settings) start from their defaults in each run.
+export XDG_DATA_HOME="$PWD/tests/bin/userdata"
+rm -rf "$XDG_DATA_HOME"
 bash .ci/db
 dotnet build tests/TORTERIO.Tests.vbproj -nologo -v q
 runner=$(ls -d ~/.nuget/packages/nunit.consolerunner/3.22.0/tools/nunit3-console.exe)
