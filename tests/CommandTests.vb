@@ -88,4 +88,20 @@ Public Class CommandTests
             Assert.That(marks.Select(Function(c) c.Layer), [Is].EqualTo({"RKV_ERROR_ID", "RKV_ERROR_ID", "RKV_ERROR_ID"}))
         End Using
     End Sub
+
+    <Test>
+    Public Sub StartWritesTheRoomsToTheDatabase()
+        StartTests.WithDialogsClosed(Sub()
+                                         RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
+                                         ConfigDbTests.Find("CMB_RKVConfig_MdbFullFileName").Text = ConfigDbTests.ShippedConfigFile
+                                     End Sub)
+        CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
+        CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101"), (10.0, 3.0, 3.0, "102")})
+        Dim start As Control = ConfigDbTests.Find("sbStart")
+        StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(start, {EventArgs.Empty}))
+        Dim rooms = RKVConfigDb.RunQuery("SELECT RKV_ID, AREA FROM %SCHEMA%T_ITEMS_AREA ORDER BY RKV_ID").Rows.Cast(Of Data.DataRow)
+        Assert.That(rooms.Select(Function(r) r("RKV_ID") & "=" & r("AREA")), [Is].EqualTo({"101=20", "102=9"}))
+    End Sub
 End Class
