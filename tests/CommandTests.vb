@@ -104,4 +104,43 @@ Public Class CommandTests
         Dim rooms = RKVConfigDb.RunQuery("SELECT RKV_ID, AREA FROM %SCHEMA%T_ITEMS_AREA ORDER BY RKV_ID").Rows.Cast(Of Data.DataRow)
         Assert.That(rooms.Select(Function(r) r("RKV_ID") & "=" & r("AREA")), [Is].EqualTo({"101=20", "102=9"}))
     End Sub
+
+    <Test>
+    Public Sub AddFunctionCommandFlagsTheRoomWhoseStatedAreaDiffers()
+        ConfigDbTests.UseShippedConfigFile()
+        ' Rooms of 4 x 5 = 20 m² on layer RAUM with a RAUMSTEMPEL stating 20 and 30 m².
+        Dim db As New Database(True, True)
+        Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForWrite)
+            Dim lt As LayerTable = tr.GetObject(db.LayerTableId, OpenMode.ForWrite)
+            Dim raum As New LayerTableRecord With {.Name = "RAUM"}
+            lt.Add(raum) : tr.AddNewlyCreatedDBObject(raum, True)
+            Dim def As New BlockTableRecord With {.Name = "RAUMSTEMPEL"}
+            Dim defId As ObjectId = bt.Add(def) : tr.AddNewlyCreatedDBObject(def, True)
+            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            For Each r In {(x:=0.0, id:="101", stated:="20"), (x:=10.0, id:="102", stated:="30")}
+                Dim pl As New Polyline With {.Layer = "RAUM", .Closed = True}
+                For Each p In {New Point2d(r.x, 0), New Point2d(r.x + 4, 0), New Point2d(r.x + 4, 5), New Point2d(r.x, 5)}
+                    pl.AddVertexAt(pl.NumberOfVertices, p, 0, 0, 0)
+                Next
+                ms.AppendEntity(pl) : tr.AddNewlyCreatedDBObject(pl, True)
+                Dim br As New BlockReference(New Point3d(r.x + 1, 1, 0), defId) With {.Layer = "RAUM"}
+                ms.AppendEntity(br) : tr.AddNewlyCreatedDBObject(br, True)
+                For Each a In {("RAUMNR", r.id), ("FLAECHE", r.stated)}
+                    Dim ar As New AttributeReference(br.Position, a.Item2, a.Item1, ObjectId.Null)
+                    br.AttributeCollection.AppendAttribute(ar) : tr.AddNewlyCreatedDBObject(ar, True)
+                Next
+            Next
+            tr.Commit()
+        End Using
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = New Document("/plans/EG.dwg", db, False)
+        RKVCurrentSettings.getSharedInstance.RKVAddFunc_RoomAreaDiffPercent = 10
+
+        Dim lastID As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
+        Bricscad.EditorInput.Editor.Input = New IO.StringReader("1" & vbLf)
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVCommands.RKVAddF())
+        Assert.That(RKVBase.RKVAddFuncItem.SelectedItem.FuncName, [Is].EqualTo("RoomAreaDiffPercent"))
+        ' One check message: room 102, drawn 20 against stated 30.
+        Assert.That(TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(), [Is].EqualTo(lastID + 1))
+    End Sub
 End Class

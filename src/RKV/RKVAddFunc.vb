@@ -81,6 +81,9 @@ Namespace RKV
             Dim attTag As String = If(AddFuncItem.FuncParam.Trim <> String.Empty, AddFuncItem.FuncParam.Trim, DefaultAreaAttTag)
             Dim resultObjects As List(Of RKVResultObj) = Nothing
             Using docLock As DocumentLock = doc.LockDocument()
+                ' Reading marks the objects with the program's extended data, whose application
+                ' name a drawing that was never checked does not have yet.
+                If Not RKVGeomLib.registerEedAppNames(doc) Then Return False
                 If Not RKVGeomLib.getResultGeomObjects(doc, GewerkItems, AddFuncItem.ConfigID, False, Nothing, AttTransColl, resultObjects, RKVSettings) Then Return False
             End Using
             If resultObjects Is Nothing Then Return True
