@@ -69,24 +69,44 @@ Public Class CommandTests
         Assert.That(AttributeValues(doc), [Is].EqualTo({"ID=", "RAUM_ID=", "RAUMNAME=Büro"}))
     End Sub
 
-    <Test>
-    Public Sub CheckListsTheIdErrorsAndMarksThemInTheDrawing()
+    Private Shared Sub Click(ByVal name As String)
+        Dim button As Control = ConfigDbTests.Find(name)
+        StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
+    End Sub
+
+    ''' <summary>Runs the check from the palette on a drawing with two rooms of the same ID and one without an ID.</summary>
+    Private Shared Function CheckedDrawing() As Document
         StartTests.WithDialogsClosed(Sub()
                                          RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
                                          ConfigDbTests.Find("CMB_RKVConfig_MdbFullFileName").Text = ConfigDbTests.ShippedConfigFile
                                      End Sub)
         CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
-        ' Two rooms with the same ID and one without an ID.
         Dim doc = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101"), (10.0, 3.0, 3.0, "101"), (20.0, 3.0, 3.0, "")})
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
-        Dim button As Control = ConfigDbTests.Find("CMD_RKVCheck_START")
-        StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
-        Assert.That(F_ErrOutput.hasErrObjList(), [Is].True)
+        Click("CMD_RKVCheck_START")
+        Return doc
+    End Function
+
+    ''' <summary>The layers of the error marks (circles) in model space.</summary>
+    Private Shared Function ErrorMarks(ByVal doc As Document) As String()
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead)
-            Dim marks = ms.Cast(Of ObjectId).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).OfType(Of Circle)
-            Assert.That(marks.Select(Function(c) c.Layer), [Is].EqualTo({"RKV_ERROR_ID", "RKV_ERROR_ID", "RKV_ERROR_ID"}))
+            Return ms.Cast(Of ObjectId).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).OfType(Of Circle).Select(Function(c) c.Layer).ToArray
         End Using
+    End Function
+
+    <Test>
+    Public Sub CheckListsTheIdErrorsAndMarksThemInTheDrawing()
+        Dim doc = CheckedDrawing()
+        Assert.That(F_ErrOutput.hasErrObjList(), [Is].True)
+        Assert.That(ErrorMarks(doc), [Is].EqualTo({"RKV_ERROR_ID", "RKV_ERROR_ID", "RKV_ERROR_ID"}))
+    End Sub
+
+    <Test>
+    Public Sub EraseIdErrorObjectsRemovesTheMarksOfTheCheck()
+        Dim doc = CheckedDrawing()
+        Click("CMD_RKVImport_EraseIdErrorObjects")
+        Assert.That(ErrorMarks(doc), [Is].Empty)
     End Sub
 
     <Test>
@@ -99,8 +119,7 @@ Public Class CommandTests
         CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
         RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101"), (10.0, 3.0, 3.0, "102")})
-        Dim start As Control = ConfigDbTests.Find("sbStart")
-        StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(start, {EventArgs.Empty}))
+        Click("sbStart")
         Dim rooms = RKVConfigDb.RunQuery("SELECT RKV_ID, AREA FROM %SCHEMA%T_ITEMS_AREA ORDER BY RKV_ID").Rows.Cast(Of Data.DataRow)
         Assert.That(rooms.Select(Function(r) r("RKV_ID") & "=" & r("AREA")), [Is].EqualTo({"101=20", "102=9"}))
     End Sub
