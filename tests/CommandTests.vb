@@ -69,6 +69,15 @@ Public Class CommandTests
         Assert.That(AttributeValues(doc), [Is].EqualTo({"ID=", "RAUM_ID=", "RAUMNAME=Büro"}))
     End Sub
 
+    ''' <summary>The palette with the shipped config file and its config "Raumbuch" chosen.</summary>
+    Private Shared Sub PaletteWithConfigRaumbuch()
+        StartTests.WithDialogsClosed(Sub()
+                                         RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
+                                         ConfigDbTests.Find("CMB_RKVConfig_MdbFullFileName").Text = ConfigDbTests.ShippedConfigFile
+                                     End Sub)
+        CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
+    End Sub
+
     Private Shared Sub Click(ByVal name As String)
         Dim button As Control = ConfigDbTests.Find(name)
         StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
@@ -76,11 +85,7 @@ Public Class CommandTests
 
     ''' <summary>Runs the check from the palette on a drawing with two rooms of the same ID and one without an ID.</summary>
     Private Shared Function CheckedDrawing() As Document
-        StartTests.WithDialogsClosed(Sub()
-                                         RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
-                                         ConfigDbTests.Find("CMB_RKVConfig_MdbFullFileName").Text = ConfigDbTests.ShippedConfigFile
-                                     End Sub)
-        CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
+        PaletteWithConfigRaumbuch()
         Dim doc = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101"), (10.0, 3.0, 3.0, "101"), (20.0, 3.0, 3.0, "")})
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
         Click("CMD_RKVCheck_START")
@@ -111,17 +116,32 @@ Public Class CommandTests
 
     <Test>
     Public Sub StartWritesTheRoomsToTheDatabase()
-        StartTests.WithDialogsClosed(Sub()
-                                         RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
-                                         ConfigDbTests.Find("CMB_RKVConfig_MdbFullFileName").Text = ConfigDbTests.ShippedConfigFile
-                                     End Sub)
-        CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
+        PaletteWithConfigRaumbuch()
         CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
         RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101"), (10.0, 3.0, 3.0, "102")})
         Click("sbStart")
+        Assert.That(SavedRooms(), [Is].EqualTo({"101=20", "102=9"}))
+    End Sub
+
+    Private Shared Function SavedRooms() As String()
         Dim rooms = RKVConfigDb.RunQuery("SELECT RKV_ID, AREA FROM %SCHEMA%T_ITEMS_AREA ORDER BY RKV_ID").Rows.Cast(Of Data.DataRow)
-        Assert.That(rooms.Select(Function(r) r("RKV_ID") & "=" & r("AREA")), [Is].EqualTo({"101=20", "102=9"}))
+        Return rooms.Select(Function(r) CStr(r("RKV_ID") & "=" & r("AREA"))).ToArray
+    End Function
+
+    <Test>
+    Public Sub UeberCommandStartsWithTheTypedOutputPath()
+        PaletteWithConfigRaumbuch()
+        CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101")})
+        Dim outDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv out")
+        IO.Directory.CreateDirectory(outDir)
+        ' The command line takes "#SPACE#" for a space.
+        Bricscad.EditorInput.Editor.Input = New IO.StringReader(outDir.Replace(" ", "#SPACE#") & vbLf)
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVCommands.RKVUeber())
+        Assert.That(RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory, [Is].EqualTo(outDir))
+        Assert.That(SavedRooms(), [Is].EqualTo({"101=20"}))
     End Sub
 
     <Test>
