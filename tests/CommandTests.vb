@@ -182,4 +182,20 @@ Public Class CommandTests
         ' One check message: room 102, drawn 20 against stated 30.
         Assert.That(TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(), [Is].EqualTo(lastID + 1))
     End Sub
+
+    <Test>
+    Public Sub ExportTabListsTheLoggedDrawingsUnderTheStructurePath()
+        ConfigDbTests.UseShippedConfigFile()
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_UEBERNAHME_LOG")
+        For Each dwg In {"/PROJ/A/EG.DWG", "/OTHER/OG.DWG"}
+            RKVConfigDb.RunNonQueryParams("INSERT INTO %SCHEMA%T_UEBERNAHME_LOG (DWG_NAME, UEB_DATE, UEB_TIME) VALUES (@Dwg, '20261224', '120000')", True, "@Dwg", dwg)
+        Next
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Dim palette As Form = RKV_UiMain.pRKVMainUI.FindForm
+        Dim listed = Function() New Data.DataView(CType(palette.Controls.Find("dgMain", True)(0), DataGridView).DataSource).Cast(Of Data.DataRowView).Select(Function(r) CStr(r("DWG_NAME"))).ToArray
+        StartTests.WithDialogsClosed(Sub() palette.Controls.Find("txtStructPath", True)(0).Text = "/proj/")
+        Assert.That(listed(), [Is].EqualTo({"/PROJ/A/EG.DWG"}))
+        StartTests.WithDialogsClosed(Sub() palette.Controls.Find("txtStructPath", True)(0).Text = "")
+        Assert.That(listed(), [Is].EquivalentTo({"/PROJ/A/EG.DWG", "/OTHER/OG.DWG"}))
+    End Sub
 End Class

@@ -1,7 +1,7 @@
 ' The configuration database of the program: reads the config file named in the settings (a plain-
 ' text SQL definition, .sqldef, or for web mode a .webdef), keeps one connection to the database it
 ' names and runs the program's SQL there. The database is MariaDB reached through MySqlConnector; every
-' connection runs with sql_mode MSSQL, so [brackets] quote names and || joins strings, and the
+' connection runs with sql_mode MSSQL and NO_BACKSLASH_ESCAPES, so [brackets] quote names and || joins strings, and the
 ' database RKV stands for the schema RKV of the given SQL.
 '
 ' Config file: line 1 server (host or host:port), line 2 database, line 3 user;password, line 4 the
@@ -122,6 +122,8 @@ Namespace RKV
                 csb.Database = def("database")
                 csb.UserID = def("user")
                 csb.Password = def("password")
+                ' The sessions run with NO_BACKSLASH_ESCAPES (see OpenConnection); parameters are escaped so.
+                csb.NoBackslashEscapes = True
                 Return csb.ConnectionString
             Catch ex As Exception
                 TORTERIOMessaging.MessageAdd("Konfigurationsdatei nicht lesbar (" & filename & ")", "TORTERIO.RKV.RKVConfigDb.getOleConnectionString", ex)
@@ -199,7 +201,7 @@ Namespace RKV
             pConnection = Nothing
         End Sub
 
-        ''' <summary>Opens the connection when it is not open, with the session's sql_mode set to MSSQL.</summary>
+        ''' <summary>Opens the connection when it is not open, with the session's sql_mode set to MSSQL, and a backslash a plain character as in SQL Server.</summary>
         Private Shared Function OpenConnection(ByVal ErrMsg As Boolean) As Boolean
             If isConnectionOpen Then Return True
             If pConnectionString = "" Then pConnectionString = getOleConnectionString(pRKVConfig_MdbFullFileName)
@@ -211,7 +213,7 @@ Namespace RKV
                 CloseConnection()
                 pConnection = New MySqlConnection(pConnectionString)
                 pConnection.Open()
-                Using cmd As New MySqlCommand("SET SESSION sql_mode='MSSQL'", pConnection)
+                Using cmd As New MySqlCommand("SET SESSION sql_mode='MSSQL,NO_BACKSLASH_ESCAPES'", pConnection)
                     cmd.ExecuteNonQuery()
                 End Using
                 Return True
