@@ -192,6 +192,9 @@ Imports TR = Teigha.Runtime
         End Sub
 
         Private Iterator Function AllTexts(c As Control) As IEnumerable(Of String)
+            ' Mono's message box draws its text itself and keeps it in a field.
+            Dim boxText As Object = c.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(c)
+            If boxText IsNot Nothing Then Yield boxText.ToString().Trim()
             For Each child As Control In c.Controls
                 If Not (TypeOf child Is Button) AndAlso Not String.IsNullOrWhiteSpace(child.Text) Then Yield child.Text.Trim()
                 For Each t In AllTexts(child)
