@@ -198,4 +198,34 @@ Public Class CommandTests
         StartTests.WithDialogsClosed(Sub() palette.Controls.Find("txtStructPath", True)(0).Text = "")
         Assert.That(listed(), [Is].EquivalentTo({"/PROJ/A/EG.DWG", "/OTHER/OG.DWG"}))
     End Sub
+
+    <Test>
+    Public Sub ExportTabExportsTheRowsOfTheTickedDrawingToTheExportFile()
+        ConfigDbTests.UseShippedConfigFile()
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_UEBERNAHME_LOG")
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
+        RKVConfigDb.RunNonQueryParams("INSERT INTO %SCHEMA%T_UEBERNAHME_LOG (DWG_NAME, UEB_DATE, UEB_TIME) VALUES (@Dwg, '20261224', '120000')", True, "@Dwg", "/PROJ/A/EG.DWG")
+        RKVConfigDb.RunNonQueryParams("INSERT INTO %SCHEMA%T_ITEMS_AREA (RKV_ID, GEWERK_ID, DWG_NAME, AREA) VALUES ('101', 1, @Dwg, 20)", True, "@Dwg", "/PROJ/A/EG.DWG")
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Dim palette As Form = RKV_UiMain.pRKVMainUI.FindForm
+        Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv export.zip")
+        IO.File.Delete(exportFile)
+        StartTests.WithDialogsClosed(Sub()
+                                         palette.Controls.Find("txtStructPath", True)(0).Text = "/proj/"
+                                         palette.Controls.Find("txtExportfile", True)(0).Text = exportFile
+                                         ' Only the tables: no drawings, no RKVView files.
+                                         CType(palette.Controls.Find("chk_IncDwg", True)(0), CheckBox).Checked = False
+                                         CType(palette.Controls.Find("chk_incRKVFiles", True)(0), CheckBox).Checked = False
+                                     End Sub)
+        CType(CType(palette.Controls.Find("dgMain", True)(0), DataGridView).DataSource, Data.DataTable).Rows(0)("Export") = True
+        Dim start As Control = palette.Controls.Find("cmdStart", True)(0)
+        StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(start, {EventArgs.Empty}))
+        Using zip = Ionic.Zip.ZipFile.Read(exportFile)
+            Dim areas As New Data.DataSet
+            Using s = zip("T_ITEMS_AREA.xml").OpenReader()
+                areas.ReadXml(s)
+            End Using
+            Assert.That(areas.Tables(0).Rows(0)("RKV_ID"), [Is].EqualTo("101"))
+        End Using
+    End Sub
 End Class
