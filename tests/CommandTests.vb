@@ -119,6 +119,7 @@ Public Class CommandTests
         PaletteWithConfigRaumbuch()
         CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
         RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
+        RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory = IO.Path.GetTempPath()
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101"), (10.0, 3.0, 3.0, "102")})
         Click("sbStart")
         Assert.That(SavedRooms(), [Is].EqualTo({"101=20", "102=9"}))
