@@ -229,4 +229,30 @@ Public Class CommandTests
             Assert.That(areas.Tables(0).Rows(0)("RKV_ID"), [Is].EqualTo("101"))
         End Using
     End Sub
+
+    <Test>
+    Public Sub MultiImportListOffersTheDrawingsToTheSearchDepthAndGivesTheTickedOnes()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv multi")
+        If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+        IO.Directory.CreateDirectory(IO.Path.Combine(folder, "OG"))
+        For Each f In {"EG.dwg", "notes.txt", "OG/OG.dwg"}
+            IO.File.WriteAllText(IO.Path.Combine(folder, f), "")
+        Next
+        Using dlg As New F_CfgMultiImportList
+            dlg.Show()
+            Dim find = Function(name As String) dlg.Controls.Find(name, True)(0)
+            Dim depth As ComboBox = find("cmb_SearchDepth")
+            Dim tree As TreeView = find("TREE_FILES")
+            find("txt_MultiImportPath").Text = folder
+            depth.SelectedIndex = 0
+            Assert.That(tree.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text), [Is].EqualTo({"EG.dwg"}))
+            depth.SelectedIndex = 5
+            Dim og As TreeNode = tree.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(n) n.Nodes.Count > 0)
+            Assert.That(og.Nodes(0).Text, [Is].EqualTo("OG.dwg"))
+            ' Unticking the folder unticks its drawings.
+            og.Checked = False
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(find("CMD_OK"), {EventArgs.Empty})
+            Assert.That(dlg.selectedFiles.Cast(Of String), [Is].EqualTo({IO.Path.Combine(folder, "EG.dwg")}))
+        End Using
+    End Sub
 End Class
