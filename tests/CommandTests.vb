@@ -255,4 +255,33 @@ Public Class CommandTests
             Assert.That(dlg.selectedFiles.Cast(Of String), [Is].EqualTo({IO.Path.Combine(folder, "EG.dwg")}))
         End Using
     End Sub
+
+    <Test>
+    Public Sub StartWithAnExportLayoutWritesALogRow()
+        PaletteWithConfigRaumbuch()
+        CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_UEBERNAHME_LOG")
+        RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory = IO.Path.GetTempPath()
+        Dim doc = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101")})
+        ' Layout A1 carries the config's export block RKV_EXPORT on its layer.
+        HostApplicationServices.WorkingDatabase = doc.Database
+        Dim layId As ObjectId = LayoutManager.Current.CreateLayout("A1")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
+            Dim def As New BlockTableRecord With {.Name = "RKV_EXPORT"}
+            bt.Add(def) : tr.AddNewlyCreatedDBObject(def, True)
+            Dim lt As LayerTable = tr.GetObject(doc.Database.LayerTableId, OpenMode.ForWrite)
+            Dim layer As New LayerTableRecord With {.Name = "RKV_EXPORT"}
+            lt.Add(layer) : tr.AddNewlyCreatedDBObject(layer, True)
+            Dim ps As BlockTableRecord = tr.GetObject(CType(tr.GetObject(layId, OpenMode.ForRead), Layout).BlockTableRecordId, OpenMode.ForWrite)
+            Dim vp As New Viewport With {.CenterPoint = New Point3d(100, 100, 0), .Width = 200, .Height = 100, .ViewCenter = New Point2d(10, 5), .ViewHeight = 10}
+            ps.AppendEntity(vp) : tr.AddNewlyCreatedDBObject(vp, True)
+            Dim br As New BlockReference(Point3d.Origin, def.ObjectId) With {.Layer = "RKV_EXPORT"}
+            ps.AppendEntity(br) : tr.AddNewlyCreatedDBObject(br, True)
+            tr.Commit()
+        End Using
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
+        Click("sbStart")
+        Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM %SCHEMA%T_UEBERNAHME_LOG WHERE LAYOUT_NAME = 'A1'"), [Is].EqualTo(1))
+    End Sub
 End Class
