@@ -284,4 +284,14 @@ Public Class CommandTests
         Click("sbStart")
         Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM %SCHEMA%T_UEBERNAHME_LOG WHERE LAYOUT_NAME = 'A1'"), [Is].EqualTo(1))
     End Sub
+
+    <Test>
+    Public Sub DevEnvButtonsWithoutTheirToolSayWhy()
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Dim palette As Form = RKV_UiMain.pRKVMainUI.FindForm
+        Dim clickOn = Function(name As String) StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(palette.Controls.Find(name, True)(0), {EventArgs.Empty}))
+        Assert.That(clickOn("cmdGenerateGraph"), [Is].EqualTo({"Noch nicht implementiert"}))
+        ' No configurator beside the plug-in folder.
+        Assert.That(clickOn("cmd_StartKonfigurator").Single, Does.StartWith("Konfigurator nicht gefunden"))
+    End Sub
 End Class

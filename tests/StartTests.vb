@@ -6,12 +6,18 @@ Imports TORTERIO.TORTERIOTools
 <PluginFixture>
 Public Class StartTests
 
-    ''' <summary>Closes every dialog the code opens while the action runs.</summary>
-    Friend Shared Sub WithDialogsClosed(ByVal action As Action)
+    ''' <summary>
+    ''' Closes every dialog the code opens while the action runs and gives their texts (Mono's message
+    ''' box keeps its text in a field).
+    ''' </summary>
+    Friend Shared Function WithDialogsClosed(ByVal action As Action) As List(Of String)
+        Dim texts As New List(Of String)
         Dim tm As New Timer With {.Interval = 300}
         AddHandler tm.Tick, Sub()
                                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                    If f.Modal Then f.Close()
+                                    If Not f.Modal Then Continue For
+                                    texts.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
+                                    f.Close()
                                 Next
                             End Sub
         tm.Start()
@@ -20,13 +26,15 @@ Public Class StartTests
         Finally
             tm.Stop()
         End Try
-    End Sub
+        Return texts
+    End Function
 
     <Test>
     Public Sub LicenceRefusedStopsTheStart()
         Dim lastID As Long = TORTERIOMessaging.MessagesLastID()
-        WithDialogsClosed(Sub() Call New RKV_UiMain.RKVInitialize().Initialize())
-        Assert.That(TORTERIOMessaging.MessagesErrOccured(lastID), [Is].True, "Anwendung nicht korrekt aktiviert")
+        Dim dialogs = WithDialogsClosed(Sub() Call New RKV_UiMain.RKVInitialize().Initialize())
+        Assert.That(TORTERIOMessaging.MessagesErrOccured(lastID), [Is].True)
+        Assert.That(dialogs.Single.Trim, [Is].EqualTo("Anwendung nicht korrekt aktiviert"))
         ' Past the licence check the start would take the apps folder from the plug-in's path.
         Assert.That(RKVConfigDb.RKVConfig_TORTERIOAcadAppsBase, [Is].Empty)
     End Sub
