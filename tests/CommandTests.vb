@@ -42,7 +42,7 @@ Public Class CommandTests
     Public Sub CfgFromBlkTakesTheDrawingsConfigBlockAndRestoresTheBackupWithoutOne()
         StartTests.WithDialogsClosed(Sub()
                                          RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
-                                         ConfigDbTests.Find("CMB_RKVConfig_MdbFullFileName").Text = ConfigDbTests.ShippedConfigFile
+                                         ConfigDbTests.ChooseShippedConfigFile()
                                      End Sub)
         Dim saveToDb As CheckBox = ConfigDbTests.Find("CHK_RKVImport_SaveToDB")
         saveToDb.Checked = True
@@ -73,7 +73,7 @@ Public Class CommandTests
     Private Shared Sub PaletteWithConfigRaumbuch()
         StartTests.WithDialogsClosed(Sub()
                                          RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
-                                         ConfigDbTests.Find("CMB_RKVConfig_MdbFullFileName").Text = ConfigDbTests.ShippedConfigFile
+                                         ConfigDbTests.ChooseShippedConfigFile()
                                      End Sub)
         CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
     End Sub
@@ -293,5 +293,23 @@ Public Class CommandTests
         Assert.That(clickOn("cmdGenerateGraph"), [Is].EqualTo({"Noch nicht implementiert"}))
         ' No configurator beside the plug-in folder.
         Assert.That(clickOn("cmd_StartKonfigurator").Single, Does.StartWith("Konfigurator nicht gefunden"))
+    End Sub
+
+    <Test>
+    Public Sub PlotFieldsAreSavedToTheSettingsAndTheFileExtensionGetsItsDot()
+        ' RKVLoad shows the palette; the fields save only once it has loaded.
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({})
+        StartTests.WithDialogsClosed(Sub()
+                                         RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
+                                         RKV_UiMain.RKVCommands.RKVLoad()
+                                     End Sub)
+        ConfigDbTests.Find("TXT_PlotFunctions_MarkerLayerName").Text = "RKV_MARKER"
+        ConfigDbTests.Find("TXT_PlotFunctions_MarkerScale").Text = "2,5"
+        Dim ext As Control = ConfigDbTests.Find("TXT_PlotFunctions_FileExtension")
+        ext.Text = "pdf"
+        GetType(Control).GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ext, {EventArgs.Empty})
+        Assert.That(ConfigDbTests.Setting("RKVPlotFunctions_MarkerLayerName"), [Is].EqualTo("RKV_MARKER"))
+        Assert.That(ConfigDbTests.Setting("RKVPlotFunctions_MarkerScale"), [Is].EqualTo(2.5))
+        Assert.That(ConfigDbTests.Setting("RKVPlotFunctions_FileExtension"), [Is].EqualTo(".pdf"))
     End Sub
 End Class

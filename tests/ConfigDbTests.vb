@@ -32,6 +32,12 @@ Public Class ConfigDbTests
         Return GetType(RKVConfigDb).Assembly.GetType("TORTERIO.My.MySettings").GetProperty("Default").GetValue(Nothing)
     End Function
 
+    ''' <summary>Types the shipped config file into the palette's config file box, afresh even when it shows it already.</summary>
+    Friend Shared Sub ChooseShippedConfigFile()
+        Find("CMB_RKVConfig_MdbFullFileName").Text = ""
+        Find("CMB_RKVConfig_MdbFullFileName").Text = ShippedConfigFile
+    End Sub
+
     Friend Shared Sub UseShippedConfigFile()
         RKVConfigDb.RKVConfig_MdbFullFileName = ShippedConfigFile
         Assert.That(RKVConfigDb.getFullFilenameChecked(True), [Is].EqualTo(ShippedConfigFile))
@@ -44,7 +50,7 @@ Public Class ConfigDbTests
                                          Setting("RKVImport_TreeMarks") = "$CKP1;3;"
                                          ' The saved ticks are read once per palette; an earlier test may have read them.
                                          GetType(UC_RKVMainUI).GetField("pTreeCfgMarkList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(RKV_UiMain.pRKVMainUI, Nothing)
-                                         Find("CMB_RKVConfig_MdbFullFileName").Text = ShippedConfigFile
+                                         ChooseShippedConfigFile()
                                      End Sub)
         Dim configs As ComboBox = Find("COMB_RKVConfig_Selected")
         Assert.That(configs.Items.Cast(Of Object).Select(Function(c) c.ToString), [Is].EqualTo({"Haustechnik", "Raumbuch"}))
