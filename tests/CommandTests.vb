@@ -10,7 +10,7 @@ Imports TORTERIO.RKV
 Public Class CommandTests
 
     ''' <summary>Makes a drawing with one block reference carrying the given attributes the active document.</summary>
-    Private Shared Function ActivateDrawingWithBlock(ByVal atts As (tag As String, value As String)(), Optional ByVal blockName As String = "HB_AL_UEBERNAHME") As Document
+    Private Shared Function ActivateDrawingWithBlock(ByVal atts As (tag As String, value As String)(), Optional ByVal blockName As String = "HB_AL_UEBERNAHME", Optional ByVal drawingName As String = "/plans/EG.dwg") As Document
         Dim db As New Database(True, True)
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForWrite)
@@ -25,7 +25,7 @@ Public Class CommandTests
             Next
             tr.Commit()
         End Using
-        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = New Document("/plans/EG.dwg", db, False)
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = New Document(drawingName, db, False)
         Return Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
     End Function
 
@@ -311,5 +311,23 @@ Public Class CommandTests
         Assert.That(ConfigDbTests.Setting("RKVPlotFunctions_MarkerLayerName"), [Is].EqualTo("RKV_MARKER"))
         Assert.That(ConfigDbTests.Setting("RKVPlotFunctions_MarkerScale"), [Is].EqualTo(2.5))
         Assert.That(ConfigDbTests.Setting("RKVPlotFunctions_FileExtension"), [Is].EqualTo(".pdf"))
+    End Sub
+
+    <Test>
+    Public Sub DoxConnWritesTheDrawingsAttributesAsANewPlanInstanceAndEndsTheOldOne()
+        ConfigDbTests.UseShippedConfigFile()
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        ActivateDrawingWithBlock({("RAUMNAME", "Küche"), ("FLAECHE", "12,5")}, "RAUMSTEMPEL", "/plans/OG.dwg")
+        Dim button As Control = RKV_UiMain.pRKVDoxConn.Controls.Find("btn_DB_export_test", True)(0)
+        For i As Integer = 1 To 2
+            StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
+        Next
+        Const instances As String = "FROM RKV.T_PLAN_INSTANCES i JOIN RKV.T_PLAN_DEFINITIONS d ON i.PLAN_ID = d.PLAN_ID WHERE d.PLAN_FILE_NAME = 'OG.dwg'"
+        Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) " & instances), [Is].EqualTo(2))
+        Dim open = RKVConfigDb.RunQuery("SELECT t.PLAN_ATTRIBUTE_NAME, a.VALUE_STRING, a.VALUE_FLOAT FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES a " &
+                                        "JOIN RKV.T_PLAN_ATTRIBUTE_TYPES t ON a.PLAN_ATTRIBUTE_TYPE_ID = t.PLAN_ATTRIBUTE_TYPE_ID " &
+                                        "JOIN RKV.T_PLAN_ELEMENT_INSTANCES e ON a.PLAN_ELEMENT_INSTANCE_ID = e.PLAN_ELEMENT_INSTANCE_ID " &
+                                        "WHERE e.PLAN_INSTANCE_ID IN (SELECT i.PLAN_INSTANCE_ID " & instances & " AND i.END_DATE IS NULL) ORDER BY 1").Rows.Cast(Of Data.DataRow)
+        Assert.That(open.Select(Function(r) CStr(r(0) & "=" & r(1) & "/" & If(IsDBNull(r(2)), "", CDbl(r(2)).ToString(Globalization.CultureInfo.InvariantCulture)))), [Is].EqualTo({"FLAECHE=12,5/12.5", "RAUMNAME=Küche/"}))
     End Sub
 End Class
