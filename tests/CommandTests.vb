@@ -78,8 +78,9 @@ Public Class CommandTests
         CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
     End Sub
 
+    ''' <summary>Clicks a button of any tab of the palette, closing the dialogs it opens.</summary>
     Private Shared Sub Click(ByVal name As String)
-        Dim button As Control = ConfigDbTests.Find(name)
+        Dim button As Control = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find(name, True)(0)
         StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
     End Sub
 
@@ -256,14 +257,9 @@ Public Class CommandTests
         End Using
     End Sub
 
-    <Test>
-    Public Sub StartWithAnExportLayoutWritesALogRow()
-        PaletteWithConfigRaumbuch()
-        CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
-        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_UEBERNAHME_LOG")
-        RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory = IO.Path.GetTempPath()
+    ''' <summary>A drawing with room 101 and a layout A1 that carries the config's export block RKV_EXPORT on its layer.</summary>
+    Private Shared Function DrawingWithExportLayout() As Document
         Dim doc = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101")})
-        ' Layout A1 carries the config's export block RKV_EXPORT on its layer.
         HostApplicationServices.WorkingDatabase = doc.Database
         Dim layId As ObjectId = LayoutManager.Current.CreateLayout("A1")
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
@@ -280,6 +276,16 @@ Public Class CommandTests
             ps.AppendEntity(br) : tr.AddNewlyCreatedDBObject(br, True)
             tr.Commit()
         End Using
+        Return doc
+    End Function
+
+    <Test>
+    Public Sub StartWithAnExportLayoutWritesALogRow()
+        PaletteWithConfigRaumbuch()
+        CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_UEBERNAHME_LOG")
+        RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory = IO.Path.GetTempPath()
+        Dim doc = DrawingWithExportLayout()
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
         Click("sbStart")
         Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM %SCHEMA%T_UEBERNAHME_LOG WHERE LAYOUT_NAME = 'A1'"), [Is].EqualTo(1))
@@ -329,5 +335,17 @@ Public Class CommandTests
                                         "JOIN RKV.T_PLAN_ELEMENT_INSTANCES e ON a.PLAN_ELEMENT_INSTANCE_ID = e.PLAN_ELEMENT_INSTANCE_ID " &
                                         "WHERE e.PLAN_INSTANCE_ID IN (SELECT i.PLAN_INSTANCE_ID " & instances & " AND i.END_DATE IS NULL) ORDER BY 1").Rows.Cast(Of Data.DataRow)
         Assert.That(open.Select(Function(r) CStr(r(0) & "=" & r(1) & "/" & If(IsDBNull(r(2)), "", CDbl(r(2)).ToString(Globalization.CultureInfo.InvariantCulture)))), [Is].EqualTo({"FLAECHE=12,5/12.5", "RAUMNAME=Küche/"}))
+    End Sub
+
+
+    <Test>
+    Public Sub FindLayoutsListsTheExportLayoutAndGotoLayoutMakesItCurrent()
+        PaletteWithConfigRaumbuch()
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = DrawingWithExportLayout()
+        Click("cmdFindLayouts")
+        Dim layouts As ComboBox = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("cmbLayouts", True)(0)
+        Assert.That(layouts.Items.Cast(Of TORTERIOLayout).Select(Function(l) l.Layoutname), [Is].EqualTo({"A1"}))
+        Click("cmdGotoLayout")
+        Assert.That(LayoutManager.Current.CurrentLayout, [Is].EqualTo("A1"))
     End Sub
 End Class
