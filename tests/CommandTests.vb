@@ -348,4 +348,32 @@ Public Class CommandTests
         Click("cmdGotoLayout")
         Assert.That(LayoutManager.Current.CurrentLayout, [Is].EqualTo("A1"))
     End Sub
+
+    <Test>
+    Public Sub SettingsGridStoresAValueAndRefusesAnEmptyLayerName()
+        ' RKVLoad shows the palette, whose settings tab then lists its groups.
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({})
+        StartTests.WithDialogsClosed(Sub()
+                                         RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
+                                         RKV_UiMain.RKVCommands.RKVLoad()
+                                     End Sub)
+        Dim grid As PropertyGrid = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("PG_RKVProperties_Detail", True)(0)
+        ' The user opens the settings tab, which loads it.
+        Dim tabs As TabControl = RKV_UiMain.pRKVMainUI.Parent.Parent
+        tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).Single(Function(t) t.Contains(grid))
+        System.Windows.Forms.Application.DoEvents()
+        CType(RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("COMB_ConfigGroup", True)(0), ComboBox).SelectedIndex = 0
+        ' As the grid does: the value goes to the settings object, then PropertyValueChanged.
+        Dim change = Function(value As String) StartTests.WithDialogsClosed(
+            Sub()
+                Dim prop = System.ComponentModel.TypeDescriptor.GetProperties(grid.SelectedObject)("RKVErrObjLayer_Area")
+                Dim old As Object = prop.GetValue(grid.SelectedObject)
+                prop.SetValue(grid.SelectedObject, value)
+                GetType(PropertyGrid).GetMethod("OnPropertyValueChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New PropertyValueChangedEventArgs(Nothing, old)})
+            End Sub)
+        Assert.That(change("RKV_ERR_NEU"), [Is].Empty)
+        Assert.That(change(" "), [Is].EqualTo({"Layername muss zumindest ein Zeichen lang sein"}))
+        ConfigDbTests.SettingsObject().Reload()
+        Assert.That(ConfigDbTests.Setting("RKVErrObjLayer_Area"), [Is].EqualTo("RKV_ERR_NEU"))
+    End Sub
 End Class
