@@ -10,14 +10,14 @@ Imports TORTERIO.RKV
 Public Class CommandTests
 
     ''' <summary>Makes a drawing with one block reference carrying the given attributes the active document.</summary>
-    Private Shared Function ActivateDrawingWithBlock(ByVal atts As (tag As String, value As String)(), Optional ByVal blockName As String = "HB_AL_UEBERNAHME", Optional ByVal drawingName As String = "/plans/EG.dwg") As Document
+    Private Shared Function ActivateDrawingWithBlock(ByVal atts As (tag As String, value As String)(), Optional ByVal blockName As String = "HB_AL_UEBERNAHME", Optional ByVal drawingName As String = "/plans/EG.dwg", Optional ByVal position As Point3d = Nothing) As Document
         Dim db As New Database(True, True)
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForWrite)
             Dim def As New BlockTableRecord With {.Name = blockName}
             Dim defId As ObjectId = bt.Add(def) : tr.AddNewlyCreatedDBObject(def, True)
             Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-            Dim br As New BlockReference(Point3d.Origin, defId)
+            Dim br As New BlockReference(position, defId)
             ms.AppendEntity(br) : tr.AddNewlyCreatedDBObject(br, True)
             For Each a In atts
                 Dim ar As New AttributeReference(Point3d.Origin, a.value, a.tag, ObjectId.Null)
@@ -29,12 +29,13 @@ Public Class CommandTests
         Return Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
     End Function
 
-    Private Shared Function AttributeValues(ByVal doc As Document) As String()
+    Private Shared Function AttributeValues(ByVal doc As Document, Optional ByVal show As Func(Of AttributeReference, String) = Nothing) As String()
+        If show Is Nothing Then show = Function(a) a.Tag & "=" & a.TextString
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead)
             Return ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference).
                 SelectMany(Function(br) br.AttributeCollection.Cast(Of ObjectId).Select(Function(a) CType(tr.GetObject(a, OpenMode.ForRead), AttributeReference))).
-                Select(Function(a) a.Tag & "=" & a.TextString).ToArray
+                Select(show).ToArray
         End Using
     End Function
 
@@ -375,5 +376,53 @@ Public Class CommandTests
         Assert.That(change(" "), [Is].EqualTo({"Layername muss zumindest ein Zeichen lang sein"}))
         ConfigDbTests.SettingsObject().Reload()
         Assert.That(ConfigDbTests.Setting("RKVErrObjLayer_Area"), [Is].EqualTo("RKV_ERR_NEU"))
+    End Sub
+
+    <Test>
+    Public Sub ZuRaumIdBasepointMovesThatAttributeAloneToTheBlocksInsertionPoint()
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Dim doc = ActivateDrawingWithBlock({("zu_raum_id", "101"), ("RAUMNAME", "Büro")}, "RAUMSTEMPEL", position:=New Point3d(5, 7, 0))
+        Click("cmd_Zu_Raum_ID_Basepoint")
+        Assert.That(AttributeValues(doc, Function(a) a.Tag & "=" & a.Position.X & "," & a.Position.Y), [Is].EqualTo({"zu_raum_id=5,7", "RAUMNAME=0,0"}))
+    End Sub
+
+    ''' <summary>Where the references of block name stand (model or layout name) with their attributes.</summary>
+    Private Shared Function BlockReferences(ByVal doc As Document, ByVal name As String) As String()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim btr As BlockTableRecord = tr.GetObject(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(name), OpenMode.ForRead)
+            Return btr.GetBlockReferenceIds(True, False).Cast(Of ObjectId).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), BlockReference)).
+                Select(Function(br) CType(tr.GetObject(CType(tr.GetObject(br.OwnerId, OpenMode.ForRead), BlockTableRecord).LayoutId, OpenMode.ForRead), Layout).LayoutName & ":" &
+                           String.Join("|", br.AttributeCollection.Cast(Of ObjectId).Select(Function(a) CType(tr.GetObject(a, OpenMode.ForRead), AttributeReference)).Select(Function(a) a.Tag & "=" & a.TextString))).ToArray
+        End Using
+    End Function
+
+    <Test>
+    Public Sub InsertUebernahmeBlkReplacesTheExportMarkerByTheSymbolCarryingConfigAndTickedTrades()
+        PaletteWithConfigRaumbuch()
+        Dim trades = CType(ConfigDbTests.Find("TREE_Gewerke"), TreeView).Nodes(0).Nodes.Cast(Of TreeNode).SelectMany(Function(g) g.Nodes.Cast(Of TreeNode)).ToArray
+        For Each t In trades
+            t.Checked = t Is trades(1)
+        Next
+        Dim doc = DrawingWithExportLayout()
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
+        Click("cmd_InsertUebernahmeBlk")
+        Assert.That(BlockReferences(doc, "RKV_EXPORT"), [Is].EqualTo({"Model:CFGID=1|CFGUEBERNAHMEIDS=" & CType(trades(1).Tag, RKVBase.RKVGewerkItem).CfgID & ";"}))
+    End Sub
+
+    <Test>
+    Public Sub InsertUebernahmeBlkKeepsTwoMarkersAndSaysSo()
+        PaletteWithConfigRaumbuch()
+        Dim doc = DrawingWithExportLayout()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
+            Dim br As New BlockReference(Point3d.Origin, bt("RKV_EXPORT"))
+            CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord).AppendEntity(br) : tr.AddNewlyCreatedDBObject(br, True)
+            tr.Commit()
+        End Using
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
+        Dim button As Control = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("cmd_InsertUebernahmeBlk", True)(0)
+        Dim said = StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
+        Assert.That(said, [Is].EqualTo({"Mehr als einen Block gefunden: RKV_EXPORT"}))
+        Assert.That(BlockReferences(doc, "RKV_EXPORT").Length, [Is].EqualTo(3))
     End Sub
 End Class
