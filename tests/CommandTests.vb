@@ -425,4 +425,38 @@ Public Class CommandTests
         Assert.That(said, [Is].EqualTo({"Mehr als einen Block gefunden: RKV_EXPORT"}))
         Assert.That(BlockReferences(doc, "RKV_EXPORT").Length, [Is].EqualTo(3))
     End Sub
+
+    <Test>
+    Public Sub RepPolysBricsReplacesAWideRingOfSemicirclesByStraightSegmentsAndLeavesOtherPolylines()
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Dim doc = GeomLibTests.Drawing({})
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
+        ' A ring of two semicircles around (1,0) with radius 1, and a square, both 0.5 wide.
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            For Each shape In {(bulge:=1.0, pts:={New Point2d(0, 0), New Point2d(2, 0)}), (bulge:=0.0, pts:={New Point2d(5, 0), New Point2d(6, 0), New Point2d(6, 1), New Point2d(5, 1)})}
+                Dim pl As New Polyline With {.Layer = "RAUM"}
+                For Each p In shape.pts
+                    pl.AddVertexAt(pl.NumberOfVertices, p, shape.bulge, 0, 0)
+                Next
+                pl.Closed = True
+                pl.ConstantWidth = 0.5
+                ms.AppendEntity(pl) : tr.AddNewlyCreatedDBObject(pl, True)
+            Next
+            tr.Commit()
+        End Using
+        Click("cmdRepPolysBrics")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead)
+            Dim polys = ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Polyline).ToArray
+            Dim square = polys.Single(Function(p) p.NumberOfVertices = 4)
+            Assert.That(square.GetPoint2dAt(0), [Is].EqualTo(New Point2d(5, 0)))
+            Dim ring = polys.Single(Function(p) p IsNot square)
+            Dim vertices = Enumerable.Range(0, ring.NumberOfVertices)
+            Assert.That(ring.NumberOfVertices, [Is].GreaterThan(8))
+            Assert.That(vertices.Select(Function(i) ring.GetBulgeAt(i)).Distinct, [Is].EqualTo({0.0}))
+            Assert.That(vertices.Select(Function(i) Math.Sqrt((ring.GetPoint2dAt(i).X - 1) ^ 2 + ring.GetPoint2dAt(i).Y ^ 2)), Has.All.EqualTo(1.0).Within(0.001))
+            Assert.That((ring.Closed, ring.ConstantWidth, ring.Layer), [Is].EqualTo((True, 0.5, "RAUM")))
+        End Using
+    End Sub
 End Class
