@@ -459,4 +459,27 @@ Public Class CommandTests
             Assert.That((ring.Closed, ring.ConstantWidth, ring.Layer), [Is].EqualTo((True, 0.5, "RAUM")))
         End Using
     End Sub
+
+    <Test>
+    Public Sub LoadShowsThePaletteDockedLeftWithTheDrawingsFolderAndUndockFreesIt()
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Dim palette As Bricscad.Windows.PaletteSet = GetType(RKV_UiMain).GetProperty("pRKVPalette", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Dim structPath As Control = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("txtStructPath", True)(0)
+        StartTests.WithDialogsClosed(Sub() structPath.Text = "")
+        ActivateDrawingWithBlock({}, drawingName:="/plans/haus a/EG.dwg")
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVCommands.RKVLoad())
+        Assert.That((palette.Visible, palette.Dock, structPath.Text), [Is].EqualTo((True, Bricscad.Windows.DockSides.Left, "/plans/haus a")))
+        RKV_UiMain.RKVCommands.RKVUndock()
+        Assert.That(palette.Dock, [Is].EqualTo(Bricscad.Windows.DockSides.None))
+    End Sub
+
+    <Test>
+    Public Sub UnLoadSavesTheSettings()
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Dim settings = ConfigDbTests.SettingsObject()
+        settings("RKVPlotFunctions_MarkerLayerName") = "RKV_UNLOAD"
+        RKV_UiMain.RKVCommands.RKVUnLoad()
+        settings.Reload()
+        Assert.That(ConfigDbTests.Setting("RKVPlotFunctions_MarkerLayerName"), [Is].EqualTo("RKV_UNLOAD"))
+    End Sub
 End Class
