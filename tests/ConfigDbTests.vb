@@ -111,4 +111,23 @@ Public Class ConfigDbTests
         Dim rows = CType(grid.DataSource, Data.DataTable).Rows.Cast(Of Data.DataRow)
         Assert.That(rows.Select(Function(r) r("ELEMENT_NAME") & "." & r("PLAN_ATTRIBUTE_NAME") & "=" & r("NEW_VALUE_STRING")), [Is].EqualTo({"RAUMSTEMPEL.RAUMNAME=Besprechung"}))
     End Sub
+
+    <Test>
+    Public Sub TemplateReimportCancelledKeepsTheConfigFileAndListsTheConfigFilesOfItsFolder()
+        StartTests.WithDialogsClosed(Sub()
+                                         RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
+                                         ChooseShippedConfigFile()
+                                     End Sub)
+        Dim second As String = Path.Combine(Path.GetDirectoryName(ShippedConfigFile), "RKV_zweit.sqldef")
+        File.Copy(ShippedConfigFile, second, True)
+        Try
+            Dim button As Control = Find("CMD_DWGProperties_TemplateReimport")
+            StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
+            Dim files As ComboBox = Find("CMB_RKVConfig_MdbFullFileName")
+            Assert.That(files.Text, [Is].EqualTo(ShippedConfigFile))
+            Assert.That(files.Items.Cast(Of ISHDBCfgFile).Select(Function(f) f.FullFilename), [Is].EquivalentTo({ShippedConfigFile, second}))
+        Finally
+            File.Delete(second)
+        End Try
+    End Sub
 End Class
