@@ -80,10 +80,10 @@ Public Class CommandTests
     End Sub
 
     ''' <summary>Clicks a button of any tab of the palette, closing the dialogs it opens.</summary>
-    Private Shared Sub Click(ByVal name As String)
+    Private Shared Function Click(ByVal name As String) As List(Of String)
         Dim button As Control = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find(name, True)(0)
-        StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
-    End Sub
+        Return StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
+    End Function
 
     ''' <summary>Runs the check from the palette on a drawing with two rooms of the same ID and one without an ID.</summary>
     Private Shared Function CheckedDrawing() As Document
@@ -420,9 +420,7 @@ Public Class CommandTests
             tr.Commit()
         End Using
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
-        Dim button As Control = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("cmd_InsertUebernahmeBlk", True)(0)
-        Dim said = StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
-        Assert.That(said, [Is].EqualTo({"Mehr als einen Block gefunden: RKV_EXPORT"}))
+        Assert.That(Click("cmd_InsertUebernahmeBlk"), [Is].EqualTo({"Mehr als einen Block gefunden: RKV_EXPORT"}))
         Assert.That(BlockReferences(doc, "RKV_EXPORT").Length, [Is].EqualTo(3))
     End Sub
 
@@ -481,5 +479,33 @@ Public Class CommandTests
         RKV_UiMain.RKVCommands.RKVUnLoad()
         settings.Reload()
         Assert.That(ConfigDbTests.Setting("RKVPlotFunctions_MarkerLayerName"), [Is].EqualTo("RKV_UNLOAD"))
+    End Sub
+
+    ''' <summary>The palette with config "Haustechnik", which has the net room area, and the drawing with room 101 and layout A1.</summary>
+    Private Shared Sub PlotFieldsForRoom101()
+        PaletteWithConfigRaumbuch()
+        CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 0
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = DrawingWithExportLayout()
+        ' Pointing at the layout box lists the drawing's paper layouts.
+        Dim layouts As ComboBox = ConfigDbTests.Find("COMB_PlotFunctions_Layout")
+        GetType(Control).GetMethod("OnMouseEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(layouts, {EventArgs.Empty})
+        layouts.SelectedItem = "A1"
+        ConfigDbTests.Find("TXT_PlotFunctions_ZoomXP").Text = "1,5"
+    End Sub
+
+    <Test>
+    Public Sub PlotStartReachesThePlotWhichBricsCadDoesNotSupport()
+        PlotFieldsForRoom101()
+        CType(ConfigDbTests.Find("CHK_PlotFunctions_RaumFilter"), CheckBox).Checked = False
+        Assert.That(Click("CMD_PlotFunctions_Start").Select(Function(t) t.Trim), [Is].EqualTo({"In BricsCAD aktuell nicht unterstützt", "Fehler bei Plotausgabe aufgetreten, Funktion abgebrochen"}))
+    End Sub
+
+    <Test>
+    Public Sub PlotStartWithARoomFilterLackingItsLastRoomPlotsNothing()
+        PlotFieldsForRoom101()
+        CType(ConfigDbTests.Find("CHK_PlotFunctions_RaumFilter"), CheckBox).Checked = True
+        ConfigDbTests.Find("TXT_PlotFunctions_RaumFilterFirst").Text = "101"
+        ConfigDbTests.Find("TXT_PlotFunctions_RaumFilterLast").Text = " "
+        Assert.That(Click("CMD_PlotFunctions_Start").Single.Trim, [Is].EqualTo("Fehler in RaumFilter-Definition ('bis Raum' nicht angegeben)"))
     End Sub
 End Class

@@ -1,4 +1,5 @@
--- Sample configuration of RKV: two configurations with their trades, translations, value checks,
+-- Sample configuration of RKV: two configurations with their trades (the room plot's net room area
+-- RAUM_NTTO_FLAECHE in the second), translations, value checks,
 -- an additional function and one plan with a pending changed value.
 USE RKV;
 
@@ -11,7 +12,8 @@ INSERT INTO T_CONFIG_GEWERK (CFG_ID, CONFIG_ID, GEWERK_ID, GEWERK_OBERGRUPPE, GE
   (2, 1, 2, 'Architektur', 'Nutzungseinheiten', 2, 'AREA', 'NE', '', '', ''),
   (3, 1, 3, 'Haustechnik', 'Brandmelder', 1, 'POINT', 'BMA', 'BRANDMELDER', 'MELDERNR', 'TYP'),
   (4, 2, 4, 'Haustechnik', 'Leitungen', 1, 'LINE', 'LEITUNG', '', '', ''),
-  (5, 2, 5, 'Haustechnik', 'Schächte', 2, 'AREA', 'SCHACHT', '', '', '');
+  (5, 2, 5, 'Haustechnik', 'Schächte', 2, 'AREA', 'SCHACHT', '', '', ''),
+  (6, 2, 6, 'Architektur', 'RAUM_NTTO_FLAECHE', 1, 'AREA', 'RAUM', 'RAUMSTEMPEL', 'RAUMNR', 'RAUMNAME;FLAECHE');
 
 INSERT INTO T_ATT_TRANSLATE (ATT_TEXT, ATT_TRANSLATION) VALUES
   ('RAUMNR', 'Raumnummer'), ('RAUMNAME', 'Raumname'), ('FLAECHE', 'Fläche'), ('MELDERNR', 'Meldernummer');
