@@ -79,10 +79,10 @@ Public Class CommandTests
         CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
     End Sub
 
-    ''' <summary>Clicks a button of any tab of the palette, closing the dialogs it opens.</summary>
-    Private Shared Function Click(ByVal name As String) As List(Of String)
+    ''' <summary>Clicks a button of any tab of the palette, closing the dialogs it opens (confirming the one titled confirm).</summary>
+    Private Shared Function Click(ByVal name As String, Optional ByVal confirm As String = Nothing) As List(Of String)
         Dim button As Control = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find(name, True)(0)
-        Return StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
+        Return StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}), confirm)
     End Function
 
     ''' <summary>Runs the check from the palette on a drawing with two rooms of the same ID and one without an ID.</summary>
@@ -202,8 +202,8 @@ Public Class CommandTests
         Assert.That(listed(), [Is].EquivalentTo({"/PROJ/A/EG.DWG", "/OTHER/OG.DWG"}))
     End Sub
 
-    <Test>
-    Public Sub ExportTabExportsTheRowsOfTheTickedDrawingToTheExportFile()
+    ''' <summary>The export tab with drawing /PROJ/A/EG.DWG (room 101) logged and ticked, the tables alone to go to exportFile.</summary>
+    Private Shared Function ExportTabWithTheTickedDrawing(ByVal exportFile As String) As Form
         ConfigDbTests.UseShippedConfigFile()
         RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_UEBERNAHME_LOG")
         RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
@@ -211,7 +211,6 @@ Public Class CommandTests
         RKVConfigDb.RunNonQueryParams("INSERT INTO %SCHEMA%T_ITEMS_AREA (RKV_ID, GEWERK_ID, DWG_NAME, AREA) VALUES ('101', 1, @Dwg, 20)", True, "@Dwg", "/PROJ/A/EG.DWG")
         StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
         Dim palette As Form = RKV_UiMain.pRKVMainUI.FindForm
-        Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv export.zip")
         IO.File.Delete(exportFile)
         StartTests.WithDialogsClosed(Sub()
                                          palette.Controls.Find("txtStructPath", True)(0).Text = "/proj/"
@@ -221,8 +220,14 @@ Public Class CommandTests
                                          CType(palette.Controls.Find("chk_incRKVFiles", True)(0), CheckBox).Checked = False
                                      End Sub)
         CType(CType(palette.Controls.Find("dgMain", True)(0), DataGridView).DataSource, Data.DataTable).Rows(0)("Export") = True
-        Dim start As Control = palette.Controls.Find("cmdStart", True)(0)
-        StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(start, {EventArgs.Empty}))
+        Return palette
+    End Function
+
+    <Test>
+    Public Sub ExportTabExportsTheRowsOfTheTickedDrawingToTheExportFile()
+        Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv export.zip")
+        ExportTabWithTheTickedDrawing(exportFile)
+        Click("cmdStart")
         Using zip = Ionic.Zip.ZipFile.Read(exportFile)
             Dim areas As New Data.DataSet
             Using s = zip("T_ITEMS_AREA.xml").OpenReader()
@@ -507,5 +512,32 @@ Public Class CommandTests
         ConfigDbTests.Find("TXT_PlotFunctions_RaumFilterFirst").Text = "101"
         ConfigDbTests.Find("TXT_PlotFunctions_RaumFilterLast").Text = " "
         Assert.That(Click("CMD_PlotFunctions_Start").Single.Trim, [Is].EqualTo("Fehler in RaumFilter-Definition ('bis Raum' nicht angegeben)"))
+    End Sub
+
+    ''' <summary>A cloud folder with user "planer" and client HID1 as the cloud settings; the export tab as ExportTabWithTheTickedDrawing.</summary>
+    Private Shared Function CloudWithClientHid1() As String
+        Dim cloud As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv cloud")
+        If IO.Directory.Exists(cloud) Then IO.Directory.Delete(cloud, True)
+        IO.Directory.CreateDirectory(IO.Path.Combine(cloud, "planer", "HID1"))
+        ExportTabWithTheTickedDrawing(IO.Path.Combine(IO.Path.GetTempPath(), "rkv cloud.RKVExp"))
+        ConfigDbTests.Setting("RKVExport_CloudUrl") = cloud
+        ConfigDbTests.Setting("RKVExport_CloudUser") = "planer"
+        ConfigDbTests.Setting("RKVExport_CloudPassword") = ""
+        RKV_UiMain.InitCloudUser()
+        Return cloud
+    End Function
+
+    <Test>
+    Public Sub CloudExportUploadsTheExportFileToTheChosenClient()
+        Dim cloud = CloudWithClientHid1()
+        Assert.That(Click("cmdCloud", "Exportieren"), [Is].EqualTo({"Die Daten wurden erfolgreich exportiert."}))
+        Assert.That(IO.File.ReadAllBytes(IO.Path.Combine(cloud, "planer", "HID1", "RKV Übernahme", "rkv cloud.RKVExp")), [Is].EqualTo(IO.File.ReadAllBytes(IO.Path.Combine(IO.Path.GetTempPath(), "rkv cloud.RKVExp"))))
+    End Sub
+
+    <Test>
+    Public Sub CloudExportCancelledInTheDialogUploadsNothing()
+        Dim cloud = CloudWithClientHid1()
+        Assert.That(Click("cmdCloud"), [Is].EqualTo({Nothing}))
+        Assert.That(IO.Directory.GetFiles(cloud, "*", IO.SearchOption.AllDirectories), [Is].Empty)
     End Sub
 End Class
