@@ -540,4 +540,42 @@ Public Class CommandTests
         Assert.That(Click("cmdCloud"), [Is].EqualTo({Nothing}))
         Assert.That(IO.Directory.GetFiles(cloud, "*", IO.SearchOption.AllDirectories), [Is].Empty)
     End Sub
+
+    ''' <summary>Runs the start of the palette (config "Raumbuch", saving to the database) on every drawing of folder.</summary>
+    Private Shared Function StartMultiImport(ByVal folder As String) As List(Of String)
+        PaletteWithConfigRaumbuch()
+        CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
+        RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory = IO.Path.GetTempPath()
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({})
+        Dim multiple As CheckBox = ConfigDbTests.Find("CHK_RKVImport_ImportMultiple")
+        ConfigDbTests.Find("TXT_RKVImport_ImportMultiplePath").Text = folder
+        multiple.Checked = True
+        Try
+            ' More than one drawing: the user confirms the multiple import.
+            Return Click("sbStart", "Mehrfachübernahme")
+        Finally
+            multiple.Checked = False
+        End Try
+    End Function
+
+    <Test>
+    Public Sub MultiImportWritesTheRoomsOfEveryDrawingOfTheFolder()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv multi run")
+        If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+        IO.Directory.CreateDirectory(folder)
+        ' Drawings in the host stand-in's plain form: one room each.
+        IO.File.WriteAllLines(IO.Path.Combine(folder, "EG.dwg"), {"LAYER;RAUM;7", "PLINE;RAUM;BYLAYER;1;0,0 4,0 4,5 0,5", "TEXT;RAUM;BYLAYER;1,1;0.5;0;101"})
+        IO.File.WriteAllLines(IO.Path.Combine(folder, "OG.dwg"), {"LAYER;RAUM;7", "PLINE;RAUM;BYLAYER;1;0,0 3,0 3,3 0,3", "TEXT;RAUM;BYLAYER;1,1;0.5;0;201"})
+        StartMultiImport(folder)
+        Assert.That(SavedRooms(), [Is].EqualTo({"101=20", "201=9"}))
+    End Sub
+
+    <Test>
+    Public Sub MultiImportOfAFolderWithoutDrawingsImportsNothing()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv multi empty")
+        IO.Directory.CreateDirectory(folder)
+        Assert.That(StartMultiImport(folder).Single, Does.StartWith("Keine Zeichnungen für 'MultipleImport' im angegebenen Verzeichnis gefunden"))
+        Assert.That(SavedRooms(), [Is].Empty)
+    End Sub
 End Class

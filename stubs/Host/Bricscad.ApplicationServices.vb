@@ -109,12 +109,6 @@ Namespace Bricscad.ApplicationServices
         Friend Sub New()
         End Sub
 
-        ''' <summary>
-        ''' Host side: turns a drawing file into a database. Open uses it; without one an existing
-        ''' file opens as an empty drawing.
-        ''' </summary>
-        Public Shared Property DrawingReader As Func(Of String, Database)
-
         Public Property MdiActiveDocument As Document
             Get
                 Return pActive
@@ -156,7 +150,8 @@ Namespace Bricscad.ApplicationServices
                 End If
             Next
             If Not File.Exists(full) Then Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.FileNotFound, full)
-            Dim db As Database = If(DrawingReader IsNot Nothing, DrawingReader(full), New Database(True, True))
+            Dim db As New Database(True, True)
+            db.ReadDwgFile(full, FileShare.Read, True, "")
             Return AddDocument(New Document(full, db, forReadOnly))
         End Function
 
