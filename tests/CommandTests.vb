@@ -578,4 +578,26 @@ Public Class CommandTests
         Assert.That(StartMultiImport(folder).Single, Does.StartWith("Keine Zeichnungen für 'MultipleImport' im angegebenen Verzeichnis gefunden"))
         Assert.That(SavedRooms(), [Is].Empty)
     End Sub
+
+    <Test>
+    Public Sub DoxConnTakesOverTheChangedValueIntoTheAttributeAndMarksItProcessed()
+        ConfigDbTests.UseShippedConfigFile()
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Dim doc = ActivateDrawingWithBlock({("RAUMNAME", "Küche")}, "RAUMSTEMPEL", "/plans/DG.dwg")
+        Dim dox As Control = RKV_UiMain.pRKVDoxConn
+        Dim clickOn = Sub(name As String) StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dox.Controls.Find(name, True)(0), {EventArgs.Empty}))
+        clickOn("btn_DB_export_test")
+        ' The changed value comes in for the attribute of the plan instance just written.
+        Dim attributeId = RKVConfigDb.RunSkalar("SELECT a.PLAN_ELEMENT_ATTRIBUTE_ID FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES a " &
+                                                "JOIN RKV.T_PLAN_ELEMENT_INSTANCES e ON a.PLAN_ELEMENT_INSTANCE_ID = e.PLAN_ELEMENT_INSTANCE_ID " &
+                                                "JOIN RKV.T_PLAN_INSTANCES i ON e.PLAN_INSTANCE_ID = i.PLAN_INSTANCE_ID " &
+                                                "JOIN RKV.T_PLAN_DEFINITIONS d ON i.PLAN_ID = d.PLAN_ID WHERE d.PLAN_FILE_NAME = 'DG.dwg' AND i.END_DATE IS NULL")
+        RKVConfigDb.RunNonQueryParams("INSERT INTO RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP (ROW_ID, PLAN_ELEMENT_ATTRIBUTE_ID, VALUE_STRING) VALUES ('99999999-9999-9999-9999-999999999999', @Att, 'Speis')", True, "@Att", attributeId.ToString)
+        clickOn("cmd_LoadChanges")
+        Dim grid As DataGridView = dox.Controls.Find("dgChanges", True)(0)
+        grid.Rows(0).Selected = True
+        StartTests.WithDialogsClosed(Sub() grid.ContextMenuStrip.Items(0).PerformClick())
+        Assert.That(AttributeValues(doc), [Is].EqualTo({"RAUMNAME=Speis"}))
+        Assert.That(RKVConfigDb.RunSkalar("SELECT VALUE_PROCESSED FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP WHERE ROW_ID = '99999999-9999-9999-9999-999999999999'"), [Is].EqualTo(1))
+    End Sub
 End Class
