@@ -79,10 +79,10 @@ Public Class CommandTests
         CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
     End Sub
 
-    ''' <summary>Clicks a button of any tab of the palette, closing the dialogs it opens (confirming the one titled confirm).</summary>
-    Private Shared Function Click(ByVal name As String, Optional ByVal confirm As String = Nothing) As List(Of String)
+    ''' <summary>Clicks a button of any tab of the palette, closing the dialogs it opens (confirming the one titled confirm, with typed in its text box).</summary>
+    Private Shared Function Click(ByVal name As String, Optional ByVal confirm As String = Nothing, Optional ByVal typed As String = Nothing) As List(Of String)
         Dim button As Control = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find(name, True)(0)
-        Return StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}), confirm)
+        Return StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}), confirm, typed)
     End Function
 
     ''' <summary>Runs the check from the palette on a drawing with two rooms of the same ID and one without an ID.</summary>
@@ -599,5 +599,56 @@ Public Class CommandTests
         StartTests.WithDialogsClosed(Sub() grid.ContextMenuStrip.Items(0).PerformClick())
         Assert.That(AttributeValues(doc), [Is].EqualTo({"RAUMNAME=Speis"}))
         Assert.That(RKVConfigDb.RunSkalar("SELECT VALUE_PROCESSED FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP WHERE ROW_ID = '99999999-9999-9999-9999-999999999999'"), [Is].EqualTo(1))
+    End Sub
+
+    <Test>
+    Public Sub ExportConfigNewTakesTheTypedNameStartSavesItsTicksAndDeleteDropsIt()
+        Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv export cfg.zip")
+        Dim palette = ExportTabWithTheTickedDrawing(exportFile)
+        If ImExportCfg.cfgs IsNot Nothing AndAlso ImExportCfg.cfgs.Contains("Projekt A") Then ImExportCfg.cfgs.Remove("Projekt A")
+        Click("cmdCfgNew", "Neue Konfiguration", "Projekt A")
+        Dim configs As ComboBox = palette.Controls.Find("cmbConfigs", True)(0)
+        Assert.That(configs.Text, [Is].EqualTo("Projekt A"))
+        StartTests.WithDialogsClosed(Sub()
+                                         palette.Controls.Find("txtStructPath", True)(0).Text = "/proj/"
+                                         palette.Controls.Find("txtExportfile", True)(0).Text = exportFile
+                                     End Sub)
+        CType(CType(palette.Controls.Find("dgMain", True)(0), DataGridView).DataSource, Data.DataTable).Rows(0)("Export") = True
+        Click("cmdStart")
+        ImExportCfg.cfgs = Nothing
+        ImExportCfg.LoadCfgs()
+        Dim saved As ImExportCfg = ImExportCfg.cfgs("Projekt A")
+        Assert.That((saved.structPath, saved.Expfile, saved.selectedfiles), [Is].EqualTo(("/proj/", exportFile, ";/PROJ/A/EG.DWG;")))
+        configs.DataSource = ImExportCfg.cfgs
+        configs.Text = "Projekt A"
+        Click("cmdCfgDelete")
+        Assert.That(ImExportCfg.cfgs.Contains("Projekt A"), [Is].False)
+    End Sub
+
+    <Test>
+    Public Sub ExportTabFilterShowsTheMatchingDrawingsAndSelectAllTicksOnlyThose()
+        ConfigDbTests.UseShippedConfigFile()
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_UEBERNAHME_LOG")
+        For Each dwg In {"/PROJ/A/EG.DWG", "/PROJ/A/OG.DWG"}
+            RKVConfigDb.RunNonQueryParams("INSERT INTO %SCHEMA%T_UEBERNAHME_LOG (DWG_NAME, UEB_DATE, UEB_TIME) VALUES (@Dwg, '20261224', '120000')", True, "@Dwg", dwg)
+        Next
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Dim palette As Form = RKV_UiMain.pRKVMainUI.FindForm
+        Dim filter As Control = palette.Controls.Find("txtFilter", True)(0)
+        Dim grid As DataGridView = palette.Controls.Find("dgMain", True)(0)
+        StartTests.WithDialogsClosed(Sub() palette.Controls.Find("txtStructPath", True)(0).Text = "/proj/")
+        Dim ticked = Function() CType(If(TypeOf grid.DataSource Is Data.DataView, CType(grid.DataSource, Data.DataView).Table, grid.DataSource), Data.DataTable).Rows.Cast(Of Data.DataRow).
+            Where(Function(r) Not IsDBNull(r("Export")) AndAlso CBool(r("Export"))).Select(Function(r) CStr(r("DWG_NAME"))).ToArray
+        filter.Text = "og"
+        Assert.That(CType(grid.DataSource, Data.DataView).Cast(Of Data.DataRowView).Select(Function(r) CStr(r("DWG_NAME"))), [Is].EqualTo({"/PROJ/A/OG.DWG"}))
+        Click("cmd_SelectAll")
+        ' Leaving the emptied box puts the hint back and lists every drawing again.
+        filter.Text = ""
+        GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(filter, {EventArgs.Empty})
+        Assert.That(filter.Text, [Is].EqualTo("Suchtext hier eingeben..."))
+        Assert.That(grid.RowCount, [Is].EqualTo(2))
+        Assert.That(ticked(), [Is].EqualTo({"/PROJ/A/OG.DWG"}))
+        Click("cmd_DeselectAll")
+        Assert.That(ticked(), [Is].Empty)
     End Sub
 End Class
