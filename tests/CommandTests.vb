@@ -196,10 +196,10 @@ Public Class CommandTests
         StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
         Dim palette As Form = RKV_UiMain.pRKVMainUI.FindForm
         Dim listed = Function() New Data.DataView(CType(palette.Controls.Find("dgMain", True)(0), DataGridView).DataSource).Cast(Of Data.DataRowView).Select(Function(r) CStr(r("DWG_NAME"))).ToArray
-        StartTests.WithDialogsClosed(Sub() palette.Controls.Find("txtStructPath", True)(0).Text = "/proj/")
-        Assert.That(listed(), [Is].EqualTo({"/PROJ/A/EG.DWG"}))
         StartTests.WithDialogsClosed(Sub() palette.Controls.Find("txtStructPath", True)(0).Text = "")
         Assert.That(listed(), [Is].EquivalentTo({"/PROJ/A/EG.DWG", "/OTHER/OG.DWG"}))
+        StartTests.WithDialogsClosed(Sub() palette.Controls.Find("txtStructPath", True)(0).Text = "/proj/")
+        Assert.That(listed(), [Is].EqualTo({"/PROJ/A/EG.DWG"}))
     End Sub
 
     ''' <summary>The export tab with drawing /PROJ/A/EG.DWG (room 101) logged and ticked, the tables alone to go to exportFile.</summary>
@@ -636,7 +636,11 @@ Public Class CommandTests
         Dim palette As Form = RKV_UiMain.pRKVMainUI.FindForm
         Dim filter As Control = palette.Controls.Find("txtFilter", True)(0)
         Dim grid As DataGridView = palette.Controls.Find("dgMain", True)(0)
-        StartTests.WithDialogsClosed(Sub() palette.Controls.Find("txtStructPath", True)(0).Text = "/proj/")
+        ' Afresh, even when the box shows the path already.
+        StartTests.WithDialogsClosed(Sub()
+                                         palette.Controls.Find("txtStructPath", True)(0).Text = ""
+                                         palette.Controls.Find("txtStructPath", True)(0).Text = "/proj/"
+                                     End Sub)
         Dim ticked = Function() CType(If(TypeOf grid.DataSource Is Data.DataView, CType(grid.DataSource, Data.DataView).Table, grid.DataSource), Data.DataTable).Rows.Cast(Of Data.DataRow).
             Where(Function(r) Not IsDBNull(r("Export")) AndAlso CBool(r("Export"))).Select(Function(r) CStr(r("DWG_NAME"))).ToArray
         filter.Text = "og"
