@@ -355,8 +355,8 @@ Public Class CommandTests
         Assert.That(LayoutManager.Current.CurrentLayout, [Is].EqualTo("A1"))
     End Sub
 
-    <Test>
-    Public Sub SettingsGridStoresAValueAndRefusesAnEmptyLayerName()
+    ''' <summary>The settings tab's grid showing group index (0 import … 3 cloud), as the user gets there.</summary>
+    Private Shared Function SettingsGridOfGroup(ByVal index As Integer) As PropertyGrid
         ' RKVLoad shows the palette, whose settings tab then lists its groups.
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({})
         StartTests.WithDialogsClosed(Sub()
@@ -368,7 +368,13 @@ Public Class CommandTests
         Dim tabs As TabControl = RKV_UiMain.pRKVMainUI.Parent.Parent
         tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).Single(Function(t) t.Contains(grid))
         System.Windows.Forms.Application.DoEvents()
-        CType(RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("COMB_ConfigGroup", True)(0), ComboBox).SelectedIndex = 0
+        CType(RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("COMB_ConfigGroup", True)(0), ComboBox).SelectedIndex = index
+        Return grid
+    End Function
+
+    <Test>
+    Public Sub SettingsGridStoresAValueAndRefusesAnEmptyLayerName()
+        Dim grid = SettingsGridOfGroup(0)
         ' As the grid does: the value goes to the settings object, then PropertyValueChanged.
         Dim change = Function(value As String) StartTests.WithDialogsClosed(
             Sub()
@@ -654,5 +660,16 @@ Public Class CommandTests
         Assert.That(ticked(), [Is].EqualTo({"/PROJ/A/OG.DWG"}))
         Click("cmd_DeselectAll")
         Assert.That(ticked(), [Is].Empty)
+    End Sub
+
+    <Test>
+    Public Sub SettingsGridCloudFieldsMakeTheCloudUserAfresh()
+        Dim grid = SettingsGridOfGroup(3)
+        Dim props = System.ComponentModel.TypeDescriptor.GetProperties(grid.SelectedObject)
+        props("RKVExport_CloudUrl").SetValue(grid.SelectedObject, "/srv/cloud")
+        props("RKVExport_CloudUser").SetValue(grid.SelectedObject, "planer")
+        props("RKVExport_CloudPassword").SetValue(grid.SelectedObject, "geheim")
+        Dim user = CloudServices.CloudServices.CurrentUser
+        Assert.That((user.URL, user.UserName, user.Password), [Is].EqualTo(("/srv/cloud", "planer", "geheim")))
     End Sub
 End Class
