@@ -79,10 +79,10 @@ Public Class CommandTests
         CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
     End Sub
 
-    ''' <summary>Clicks a button of any tab of the palette, closing the dialogs it opens (confirming the one titled confirm, with typed in its text box).</summary>
-    Private Shared Function Click(ByVal name As String, Optional ByVal confirm As String = Nothing, Optional ByVal typed As String = Nothing) As List(Of String)
+    ''' <summary>Clicks a button of any tab of the palette, closing the dialogs it opens (answering the one titled confirm).</summary>
+    Private Shared Function Click(ByVal name As String, Optional ByVal confirm As String = Nothing, Optional ByVal answer As Action(Of Form) = Nothing) As List(Of String)
         Dim button As Control = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find(name, True)(0)
-        Return StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}), confirm, typed)
+        Return StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}), confirm, answer)
     End Function
 
     ''' <summary>Runs the check from the palette on a drawing with two rooms of the same ID and one without an ID.</summary>
@@ -565,16 +565,49 @@ Public Class CommandTests
         End Try
     End Function
 
-    <Test>
-    Public Sub MultiImportWritesTheRoomsOfEveryDrawingOfTheFolder()
+    ''' <summary>A folder with the drawings EG.dwg (room 101) and OG.dwg (room 201) in the host stand-in's plain form.</summary>
+    Private Shared Function FolderWithTwoDrawings() As String
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv multi run")
         If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
         IO.Directory.CreateDirectory(folder)
-        ' Drawings in the host stand-in's plain form: one room each.
         IO.File.WriteAllLines(IO.Path.Combine(folder, "EG.dwg"), {"LAYER;RAUM;7", "PLINE;RAUM;BYLAYER;1;0,0 4,0 4,5 0,5", "TEXT;RAUM;BYLAYER;1,1;0.5;0;101"})
         IO.File.WriteAllLines(IO.Path.Combine(folder, "OG.dwg"), {"LAYER;RAUM;7", "PLINE;RAUM;BYLAYER;1;0,0 3,0 3,3 0,3", "TEXT;RAUM;BYLAYER;1,1;0.5;0;201"})
-        StartMultiImport(folder)
+        Return folder
+    End Function
+
+    <Test>
+    Public Sub MultiImportWritesTheRoomsOfEveryDrawingOfTheFolder()
+        StartMultiImport(FolderWithTwoDrawings())
         Assert.That(SavedRooms(), [Is].EqualTo({"101=20", "201=9"}))
+    End Sub
+
+    <Test>
+    Public Sub MultiImportListChosenInThePaletteLimitsTheStartToTheTickedDrawingAndCancelKeepsIt()
+        Dim folder = FolderWithTwoDrawings()
+        PaletteWithConfigRaumbuch()
+        Dim list As Control = ConfigDbTests.Find("Cmd_CfgMultiImport")
+        list.Tag = Nothing
+        Dim pressIn = Function(f As Form, name As String) GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.Controls.Find(name, True)(0), {EventArgs.Empty})
+        Click("Cmd_CfgMultiImport", "MultiImport Liste konfigurieren", Sub(f)
+                                                                            f.Controls.Find("txt_MultiImportPath", True)(0).Text = folder
+                                                                            CType(f.Controls.Find("cmb_SearchDepth", True)(0), ComboBox).SelectedIndex = 0
+                                                                            pressIn(f, "cmd_DeselectAll")
+                                                                            CType(f.Controls.Find("TREE_FILES", True)(0), TreeView).Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "EG.dwg").Checked = True
+                                                                            pressIn(f, "CMD_OK")
+                                                                        End Sub)
+        Try
+            Click("Cmd_CfgMultiImport", "MultiImport Liste konfigurieren", Sub(f) pressIn(f, "cmd_Cancel"))
+            Assert.That(CType(list.Tag, Specialized.StringCollection).Cast(Of String), [Is].EqualTo({IO.Path.Combine(folder, "EG.dwg")}))
+            CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
+            RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
+            RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory = IO.Path.GetTempPath()
+            Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({})
+            Click("sbStart")
+            Assert.That(SavedRooms(), [Is].EqualTo({"101=20"}))
+        Finally
+            list.Tag = Nothing
+            CType(ConfigDbTests.Find("CHK_RKVImport_ImportMultiple"), CheckBox).Checked = False
+        End Try
     End Sub
 
     <Test>
@@ -612,7 +645,10 @@ Public Class CommandTests
         Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv export cfg.zip")
         Dim palette = ExportTabWithTheTickedDrawing(exportFile)
         If ImExportCfg.cfgs IsNot Nothing AndAlso ImExportCfg.cfgs.Contains("Projekt A") Then ImExportCfg.cfgs.Remove("Projekt A")
-        Click("cmdCfgNew", "Neue Konfiguration", "Projekt A")
+        Click("cmdCfgNew", "Neue Konfiguration", Sub(f)
+                                                     f.Controls.OfType(Of TextBox).First.Text = "Projekt A"
+                                                     f.DialogResult = DialogResult.OK
+                                                 End Sub)
         Dim configs As ComboBox = palette.Controls.Find("cmbConfigs", True)(0)
         Assert.That(configs.Text, [Is].EqualTo("Projekt A"))
         StartTests.WithDialogsClosed(Sub()

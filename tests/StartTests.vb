@@ -8,17 +8,16 @@ Public Class StartTests
 
     ''' <summary>
     ''' Closes every dialog the code opens while the action runs and gives their texts (Mono's message
-    ''' box keeps its text in a field); a dialog titled confirm is confirmed instead, with typed in its text box.
+    ''' box keeps its text in a field); the dialog titled confirm is answered instead: by answer, or else confirmed.
     ''' </summary>
-    Friend Shared Function WithDialogsClosed(ByVal action As Action, Optional ByVal confirm As String = Nothing, Optional ByVal typed As String = Nothing) As List(Of String)
+    Friend Shared Function WithDialogsClosed(ByVal action As Action, Optional ByVal confirm As String = Nothing, Optional ByVal answer As Action(Of Form) = Nothing) As List(Of String)
         Dim texts As New List(Of String)
         Dim tm As New Timer With {.Interval = 300}
         AddHandler tm.Tick, Sub()
                                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
                                     If Not f.Modal Then Continue For
                                     If f.Text = confirm Then
-                                        If typed IsNot Nothing Then f.Controls.OfType(Of TextBox).First.Text = typed
-                                        f.DialogResult = DialogResult.OK
+                                        If answer Is Nothing Then f.DialogResult = DialogResult.OK Else answer(f)
                                         Continue For
                                     End If
                                     texts.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
