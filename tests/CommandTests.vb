@@ -309,12 +309,7 @@ Public Class CommandTests
 
     <Test>
     Public Sub PlotFieldsAreSavedToTheSettingsAndTheFileExtensionGetsItsDot()
-        ' RKVLoad shows the palette; the fields save only once it has loaded.
-        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({})
-        StartTests.WithDialogsClosed(Sub()
-                                         RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
-                                         RKV_UiMain.RKVCommands.RKVLoad()
-                                     End Sub)
+        PaletteShownByRKVLoad()
         ConfigDbTests.Find("TXT_PlotFunctions_MarkerLayerName").Text = "RKV_MARKER"
         ConfigDbTests.Find("TXT_PlotFunctions_MarkerScale").Text = "2,5"
         Dim ext As Control = ConfigDbTests.Find("TXT_PlotFunctions_FileExtension")
@@ -355,14 +350,18 @@ Public Class CommandTests
         Assert.That(LayoutManager.Current.CurrentLayout, [Is].EqualTo("A1"))
     End Sub
 
-    ''' <summary>The settings tab's grid showing group index (0 import … 3 cloud), as the user gets there.</summary>
-    Private Shared Function SettingsGridOfGroup(ByVal index As Integer) As PropertyGrid
-        ' RKVLoad shows the palette, whose settings tab then lists its groups.
+    ''' <summary>The palette as RKVLoad shows it: only then do its tab's fields save to the settings and its settings tab list its groups.</summary>
+    Private Shared Sub PaletteShownByRKVLoad()
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({})
         StartTests.WithDialogsClosed(Sub()
                                          RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
                                          RKV_UiMain.RKVCommands.RKVLoad()
                                      End Sub)
+    End Sub
+
+    ''' <summary>The settings tab's grid showing group index (0 import … 3 cloud), as the user gets there.</summary>
+    Private Shared Function SettingsGridOfGroup(ByVal index As Integer) As PropertyGrid
+        PaletteShownByRKVLoad()
         Dim grid As PropertyGrid = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("PG_RKVProperties_Detail", True)(0)
         ' The user opens the settings tab, which loads it.
         Dim tabs As TabControl = RKV_UiMain.pRKVMainUI.Parent.Parent
@@ -707,5 +706,34 @@ Public Class CommandTests
         props("RKVExport_CloudPassword").SetValue(grid.SelectedObject, "geheim")
         Dim user = CloudServices.CloudServices.CurrentUser
         Assert.That((user.URL, user.UserName, user.Password), [Is].EqualTo(("/srv/cloud", "planer", "geheim")))
+    End Sub
+
+    <Test>
+    Public Sub MainTabBoxesPanelTogglesAndTheMultiImportFolderAreSavedToTheSettings()
+        PaletteShownByRKVLoad()
+        Dim showErrors As CheckBox = ConfigDbTests.Find("CHK_RKVImport_ShowErrors")
+        showErrors.Checked = Not showErrors.Checked
+        Assert.That(ConfigDbTests.Setting("RKVImport_ShowErrors"), [Is].EqualTo(showErrors.Checked))
+        Dim panel As Control = ConfigDbTests.Find("PAN_RKVMain_Plot")
+        Dim minimize As CheckBox = ConfigDbTests.Find("CHKMinMax_RKVMain_Plot")
+        minimize.Checked = False
+        Dim height As Integer = panel.Height
+        minimize.Checked = True
+        Assert.That((panel.Height, ConfigDbTests.Setting("RKVMain_PanMinimized_Plot")), [Is].EqualTo((ConfigDbTests.Find("L_RKVMain_Plot").Height, True)))
+        minimize.Checked = False
+        Assert.That((panel.Height, ConfigDbTests.Setting("RKVMain_PanMinimized_Plot")), [Is].EqualTo((height, False)))
+        ' Only a folder that exists is stored.
+        Dim path As Control = ConfigDbTests.Find("TXT_RKVImport_ImportMultiplePath")
+        path.Text = IO.Path.GetTempPath()
+        path.Text = "/no/such/folder"
+        Assert.That(ConfigDbTests.Setting("RKVImportMultiplePath"), [Is].EqualTo(IO.Path.GetTempPath()))
+    End Sub
+
+    <Test>
+    Public Sub MultiImportFolderSelectCancelledEmptiesTheFolder()
+        PaletteShownByRKVLoad()
+        ConfigDbTests.Find("TXT_RKVImport_ImportMultiplePath").Text = IO.Path.GetTempPath()
+        Click("CMD_RKVImport_ImportMultiplePathSelect")
+        Assert.That(ConfigDbTests.Find("TXT_RKVImport_ImportMultiplePath").Text, [Is].Empty)
     End Sub
 End Class
