@@ -736,4 +736,17 @@ Public Class CommandTests
         Click("CMD_RKVImport_ImportMultiplePathSelect")
         Assert.That(ConfigDbTests.Find("TXT_RKVImport_ImportMultiplePath").Text, [Is].Empty)
     End Sub
+
+    <Test>
+    Public Sub ExportStartWithoutADrawingOrAnExportFileSaysSoAndWritesNoFile()
+        Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv export none.zip")
+        Dim palette = ExportTabWithTheTickedDrawing(exportFile)
+        Dim rows = CType(CType(palette.Controls.Find("dgMain", True)(0), DataGridView).DataSource, Data.DataTable).Rows
+        rows(0)("Export") = False
+        Assert.That(Click("cmdStart"), [Is].EqualTo({"Keine Dateien zum Export gewählt"}))
+        rows(0)("Export") = True
+        palette.Controls.Find("txtExportfile", True)(0).Text = ""
+        Assert.That(Click("cmdStart"), [Is].EqualTo({"Keine Exportdatei angegeben."}))
+        Assert.That(IO.File.Exists(exportFile), [Is].False)
+    End Sub
 End Class
