@@ -749,4 +749,14 @@ Public Class CommandTests
         Assert.That(Click("cmdStart"), [Is].EqualTo({"Keine Exportdatei angegeben."}))
         Assert.That(IO.File.Exists(exportFile), [Is].False)
     End Sub
+
+    <Test>
+    Public Sub PaletteHidesWithoutADocumentAndComesBackWithTheNext()
+        PaletteShownByRKVLoad()
+        Dim palette As Bricscad.Windows.PaletteSet = GetType(RKV_UiMain).GetProperty("pRKVPalette", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        StartTests.WithDialogsClosed(Sub() Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = Nothing)
+        Assert.That(palette.Visible, [Is].False)
+        StartTests.WithDialogsClosed(Sub() ActivateDrawingWithBlock({}, drawingName:="/plans/KG.dwg"))
+        Assert.That(palette.Visible, [Is].True)
+    End Sub
 End Class
