@@ -238,7 +238,7 @@ Public Class CommandTests
     End Sub
 
     <Test>
-    Public Sub MultiImportListOffersTheDrawingsToTheSearchDepthAndGivesTheTickedOnes()
+    Public Sub MultiImportListOffersTheDrawingsToTheSearchDepthGivesTheTickedOnesAndSelectsAll()
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv multi")
         If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
         IO.Directory.CreateDirectory(IO.Path.Combine(folder, "OG"))
@@ -260,6 +260,8 @@ Public Class CommandTests
             og.Checked = False
             GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(find("CMD_OK"), {EventArgs.Empty})
             Assert.That(dlg.selectedFiles.Cast(Of String), [Is].EqualTo({IO.Path.Combine(folder, "EG.dwg")}))
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(find("cmd_SelectAll"), {EventArgs.Empty})
+            Assert.That(og.Checked AndAlso og.Nodes(0).Checked, [Is].True)
         End Using
     End Sub
 
