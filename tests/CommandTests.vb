@@ -761,4 +761,22 @@ Public Class CommandTests
         StartTests.WithDialogsClosed(Sub() ActivateDrawingWithBlock({}, drawingName:="/plans/KG.dwg"))
         Assert.That(palette.Visible, [Is].True)
     End Sub
+
+    <Test>
+    Public Sub ExportTabOpenButtonsTakeTheTypedFileAndEndTheStructurePathWithABackslash()
+        ConfigDbTests.UseShippedConfigFile()
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        Dim palette As Form = RKV_UiMain.pRKVMainUI.FindForm
+        Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv gewählt.RKVExp")
+        ' The user types the file name (Mono's dialog: the second plain combo box) and opens it.
+        Click("cmdExpFileOpen", "Open", Sub(f)
+                                            f.Controls.OfType(Of ComboBox).Where(Function(c) c.GetType Is GetType(ComboBox)).ElementAt(1).Text = exportFile
+                                            f.Controls.OfType(Of Button).Single(Function(b) b.Text = "Open").PerformClick()
+                                        End Sub)
+        Assert.That(palette.Controls.Find("txtExportfile", True)(0).Text, [Is].EqualTo(exportFile))
+        ' A cancelled folder choice keeps the path and ends it with "\".
+        StartTests.WithDialogsClosed(Sub() palette.Controls.Find("txtStructPath", True)(0).Text = "X:\Proj")
+        Click("cmdStructPathOpen")
+        Assert.That(palette.Controls.Find("txtStructPath", True)(0).Text, [Is].EqualTo("X:\Proj\"))
+    End Sub
 End Class
