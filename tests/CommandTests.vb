@@ -342,13 +342,17 @@ Public Class CommandTests
 
 
     <Test>
-    Public Sub FindLayoutsListsTheExportLayoutAndGotoLayoutMakesItCurrent()
+    Public Sub FindLayoutsListsTheExportLayoutAndGotoLayoutAndTheLButtonMakeItCurrent()
         PaletteWithConfigRaumbuch()
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = DrawingWithExportLayout()
         Click("cmdFindLayouts")
         Dim layouts As ComboBox = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("cmbLayouts", True)(0)
         Assert.That(layouts.Items.Cast(Of TORTERIOLayout).Select(Function(l) l.Layoutname), [Is].EqualTo({"A1"}))
         Click("cmdGotoLayout")
+        Assert.That(LayoutManager.Current.CurrentLayout, [Is].EqualTo("A1"))
+        ' The main tab's "L" button goes there too.
+        LayoutManager.Current.CurrentLayout = "Model"
+        Click("Button1")
         Assert.That(LayoutManager.Current.CurrentLayout, [Is].EqualTo("A1"))
     End Sub
 
