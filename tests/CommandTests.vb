@@ -65,8 +65,7 @@ Public Class CommandTests
     Public Sub ClearAllIdsEmptiesTheIdAttributesOfTheBlocks()
         StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
         Dim doc = ActivateDrawingWithBlock({("ID", "R101"), ("RAUM_ID", "1A2"), ("RAUMNAME", "Büro")}, "RAUMSTEMPEL")
-        Dim button As Control = RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("CMD_Clear_all_IDs", True)(0)
-        StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
+        Click("CMD_Clear_all_IDs")
         Assert.That(AttributeValues(doc), [Is].EqualTo({"ID=", "RAUM_ID=", "RAUMNAME=Büro"}))
     End Sub
 
@@ -302,11 +301,9 @@ Public Class CommandTests
     <Test>
     Public Sub DevEnvButtonsWithoutTheirToolSayWhy()
         StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
-        Dim palette As Form = RKV_UiMain.pRKVMainUI.FindForm
-        Dim clickOn = Function(name As String) StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(palette.Controls.Find(name, True)(0), {EventArgs.Empty}))
-        Assert.That(clickOn("cmdGenerateGraph"), [Is].EqualTo({"Noch nicht implementiert"}))
+        Assert.That(Click("cmdGenerateGraph"), [Is].EqualTo({"Noch nicht implementiert"}))
         ' No configurator beside the plug-in folder.
-        Assert.That(clickOn("cmd_StartKonfigurator").Single, Does.StartWith("Konfigurator nicht gefunden"))
+        Assert.That(Click("cmd_StartKonfigurator").Single, Does.StartWith("Konfigurator nicht gefunden"))
     End Sub
 
     <Test>
@@ -327,10 +324,8 @@ Public Class CommandTests
         ConfigDbTests.UseShippedConfigFile()
         StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
         ActivateDrawingWithBlock({("RAUMNAME", "Küche"), ("FLAECHE", "12,5")}, "RAUMSTEMPEL", "/plans/OG.dwg")
-        Dim button As Control = RKV_UiMain.pRKVDoxConn.Controls.Find("btn_DB_export_test", True)(0)
-        For i As Integer = 1 To 2
-            StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
-        Next
+        Click("btn_DB_export_test")
+        Click("btn_DB_export_test")
         Const instances As String = "FROM RKV.T_PLAN_INSTANCES i JOIN RKV.T_PLAN_DEFINITIONS d ON i.PLAN_ID = d.PLAN_ID WHERE d.PLAN_FILE_NAME = 'OG.dwg'"
         Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) " & instances), [Is].EqualTo(2))
         Dim open = RKVConfigDb.RunQuery("SELECT t.PLAN_ATTRIBUTE_NAME, a.VALUE_STRING, a.VALUE_FLOAT FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES a " &
@@ -629,15 +624,14 @@ Public Class CommandTests
         StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
         Dim doc = ActivateDrawingWithBlock({("RAUMNAME", "Küche")}, "RAUMSTEMPEL", "/plans/DG.dwg")
         Dim dox As Control = RKV_UiMain.pRKVDoxConn
-        Dim clickOn = Sub(name As String) StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dox.Controls.Find(name, True)(0), {EventArgs.Empty}))
-        clickOn("btn_DB_export_test")
+        Click("btn_DB_export_test")
         ' The changed value comes in for the attribute of the plan instance just written.
         Dim attributeId = RKVConfigDb.RunSkalar("SELECT a.PLAN_ELEMENT_ATTRIBUTE_ID FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES a " &
                                                 "JOIN RKV.T_PLAN_ELEMENT_INSTANCES e ON a.PLAN_ELEMENT_INSTANCE_ID = e.PLAN_ELEMENT_INSTANCE_ID " &
                                                 "JOIN RKV.T_PLAN_INSTANCES i ON e.PLAN_INSTANCE_ID = i.PLAN_INSTANCE_ID " &
                                                 "JOIN RKV.T_PLAN_DEFINITIONS d ON i.PLAN_ID = d.PLAN_ID WHERE d.PLAN_FILE_NAME = 'DG.dwg' AND i.END_DATE IS NULL")
         RKVConfigDb.RunNonQueryParams("INSERT INTO RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP (ROW_ID, PLAN_ELEMENT_ATTRIBUTE_ID, VALUE_STRING) VALUES ('99999999-9999-9999-9999-999999999999', @Att, 'Speis')", True, "@Att", attributeId.ToString)
-        clickOn("cmd_LoadChanges")
+        Click("cmd_LoadChanges")
         Dim grid As DataGridView = dox.Controls.Find("dgChanges", True)(0)
         grid.Rows(0).Selected = True
         StartTests.WithDialogsClosed(Sub() grid.ContextMenuStrip.Items(0).PerformClick())
