@@ -109,6 +109,15 @@ Public Class CommandTests
     End Sub
 
     <Test>
+    Public Sub CheckAfterASaveOfSettingsNotYetReadDrawsItsMarks()
+        ' As at a start from empty user settings: nothing read yet, then a save (choosing the config saves), then read back.
+        ConfigDbTests.SettingsObject().Reload()
+        ConfigDbTests.SettingsObject().Save()
+        ConfigDbTests.SettingsObject().Reload()
+        Assert.That(ErrorMarks(CheckedDrawing()), [Is].EqualTo({"RKV_ERROR_ID", "RKV_ERROR_ID", "RKV_ERROR_ID"}))
+    End Sub
+
+    <Test>
     Public Sub EraseIdErrorObjectsRemovesTheMarksOfTheCheck()
         Dim doc = CheckedDrawing()
         Click("CMD_RKVImport_EraseIdErrorObjects")
