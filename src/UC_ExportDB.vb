@@ -23,6 +23,7 @@ Public Class UC_ExportDB
         End If
         loadcfg()
         loadDwgData()
+        FilldwgList(txtFilter.Text)
 
     End Sub
 

@@ -210,7 +210,7 @@ Public Class CommandTests
         Assert.That(listed(), [Is].EqualTo({"/PROJ/A/EG.DWG"}))
     End Sub
 
-    ''' <summary>The export tab with drawing /PROJ/A/EG.DWG (room 101) logged and ticked, the tables alone to go to exportFile.</summary>
+    ''' <summary>The export tab with drawing /PROJ/A/EG.DWG (room 101) logged and ticked right after the tab's load, the tables alone to go to exportFile.</summary>
     Private Shared Function ExportTabWithTheTickedDrawing(ByVal exportFile As String) As Form
         ConfigDbTests.UseShippedConfigFile()
         RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_UEBERNAHME_LOG")
@@ -222,6 +222,10 @@ Public Class CommandTests
         IO.File.Delete(exportFile)
         StartTests.WithDialogsClosed(Sub()
                                          palette.Controls.Find("txtStructPath", True)(0).Text = "/proj/"
+                                         ' The tab's first showing (Load) reads the list afresh; the tick goes to the list it shows.
+                                         Dim exportTab As Control = palette.Controls.Find("dgMain", True)(0)
+                                         Do Until TypeOf exportTab Is UC_ExportDB : exportTab = exportTab.Parent : Loop
+                                         GetType(UserControl).GetMethod("OnLoad", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(exportTab, {EventArgs.Empty})
                                          palette.Controls.Find("txtExportfile", True)(0).Text = exportFile
                                          ' Only the tables: no drawings, no RKVView files.
                                          CType(palette.Controls.Find("chk_IncDwg", True)(0), CheckBox).Checked = False
