@@ -118,6 +118,25 @@ Public Class CommandTests
     End Sub
 
     <Test>
+    Public Sub ExtendedCheckPassesAValidRoomNumberAndListsAnInvalidOne()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv values.dwg")
+        IO.File.WriteAllLines(file, {"LAYER;RAUM;3", "BLOCK;RAUMSTEMPEL;0,0", "ATTDEF;0;BYBLOCK;RAUMNR;0,0;0.2;", "ENDBLOCK",
+                                     "PLINE;RAUM;BYLAYER;1;0,0 6,0 6,4 0,4", "INSERT;RAUM;BYLAYER;RAUMSTEMPEL;1,1;1;0;RAUMNR=E101",
+                                     "PLINE;RAUM;BYLAYER;1;10,0 15,0 15,4 10,4", "INSERT;RAUM;BYLAYER;RAUMSTEMPEL;11,1;1;0;RAUMNR=2X3"})
+        PaletteWithConfigRaumbuch()
+        Bricscad.ApplicationServices.Application.DocumentManager.Open(file)
+        Dim extended As CheckBox = ConfigDbTests.Find("CHK_RKVImport_ShowErrorsExtended")
+        extended.Checked = True
+        Try
+            Click("CMD_RKVCheck_START")
+        Finally
+            extended.Checked = False
+        End Try
+        Dim listed As List(Of RKVBase.RKVResultObj) = GetType(F_ErrOutput).GetField("pErrObjList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Assert.That(listed.Select(Function(r) r.pErrString.Trim), [Is].EqualTo({"Raumnummer nicht im Format 101 oder E101 (RAUMNR='2X3')"}))
+    End Sub
+
+    <Test>
     Public Sub EraseIdErrorObjectsRemovesTheMarksOfTheCheck()
         Dim doc = CheckedDrawing()
         Click("CMD_RKVImport_EraseIdErrorObjects")
@@ -133,6 +152,7 @@ Public Class CommandTests
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101"), (10.0, 3.0, 3.0, "102")})
         Click("sbStart")
         Assert.That(SavedRooms(), [Is].EqualTo({"101=20", "102=9"}))
+        Assert.That(RKVConfigDb.RunQuery("SELECT DISTINCT CONFIG_ID FROM %SCHEMA%T_ITEMS_AREA").Rows(0)(0), [Is].EqualTo(1))
     End Sub
 
     Private Shared Function SavedRooms() As String()

@@ -19,8 +19,8 @@ INSERT INTO T_ATT_TRANSLATE (ATT_TEXT, ATT_TRANSLATION) VALUES
   ('RAUMNR', 'Raumnummer'), ('RAUMNAME', 'Raumname'), ('FLAECHE', 'Fläche'), ('MELDERNR', 'Meldernummer');
 
 INSERT INTO T_CHECK_ATT_VALUE (GEWERK_ID, ATT_TAG, VALUE_PATTERN, ERR_TEXT) VALUES
-  (1, 'RAUMNR', '^[A-Z]?[0-9]{3}$', 'Raumnummer nicht im Format 101 oder E101'),
-  (3, 'MELDERNR', '^BM[0-9]+$', 'Meldernummer nicht im Format BM1');
+  (1, 'RAUMNR', '*###', 'Raumnummer nicht im Format 101 oder E101'),
+  (3, 'MELDERNR', 'BM#*', 'Meldernummer nicht im Format BM1');
 
 INSERT INTO T_ADDFUNC (ADDFUNC_ID, CONFIG_ID, FUNC_BEZ, FUNC_NAME, FUNC_PARAM, SORT_NR) VALUES
   (1, 1, 'Flächenabweichung Raumstempel', 'RoomAreaDiffPercent', 'FLAECHE', 1);

@@ -29,7 +29,7 @@ CREATE TABLE T_ATT_TRANSLATE (
   ATT_TEXT VARCHAR(255) NOT NULL,
   ATT_TRANSLATION VARCHAR(255) NOT NULL DEFAULT ''
 );
--- Checks of attribute values (getCheckAttValueItems): VALUE_PATTERN is a regular expression.
+-- Checks of attribute values (getCheckAttValueItems): VALUE_PATTERN is a VB Like pattern.
 CREATE TABLE T_CHECK_ATT_VALUE (
   GEWERK_ID INT NOT NULL,
   ATT_TAG VARCHAR(255) NOT NULL,

@@ -565,8 +565,9 @@ Public Class RKVGeomLib
                         End If
                     Next
 
-                    ' The objects read carry their trade and ID for later runs and the export.
+                    ' The objects read carry the config's ID, and their trade and ID for later runs and the export.
                     For Each res In gwResults
+                        res.ConfigID = ConfigID
                         Dim ent As DBObject = tr.GetObject(res.pOrigEntID, OpenMode.ForWrite)
                         SetEed(ent, EedKindResult, gw.GewerkID.ToString, res.pIDResultValue)
                     Next
