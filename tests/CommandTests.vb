@@ -137,6 +137,24 @@ Public Class CommandTests
     End Sub
 
     <Test>
+    Public Sub MarkErrorInTheErrorListInsertsTheMarkerBlockAtEachError()
+        Dim doc = CheckedDrawing()
+        Click("CMD_RKVImport_ErrorObjectsShow")
+        Dim errorList As Form = System.Windows.Forms.Application.OpenForms.OfType(Of F_ErrOutput).Single
+        Try
+            Dim dialogs = StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(errorList.Controls.Find("CMD_MarkError", True)(0), {EventArgs.Empty}))
+            Assert.That(dialogs, [Is].Empty)
+        Finally
+            errorList.Close()
+        End Try
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead)
+            Dim markers = ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference).Select(Function(br) br.Name & "@" & br.Layer)
+            Assert.That(markers, [Is].EqualTo(Enumerable.Repeat("TORTERIO_NORM_AUSWERTUNG@TORTERIO_NORM_ANMERKUNG", 3)))
+        End Using
+    End Sub
+
+    <Test>
     Public Sub EraseIdErrorObjectsRemovesTheMarksOfTheCheck()
         Dim doc = CheckedDrawing()
         Click("CMD_RKVImport_EraseIdErrorObjects")
@@ -329,6 +347,29 @@ Public Class CommandTests
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
         Click("sbStart")
         Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM %SCHEMA%T_UEBERNAHME_LOG WHERE LAYOUT_NAME = 'A1'"), [Is].EqualTo(1))
+    End Sub
+
+    <Test>
+    Public Sub StartWithRkvViewExportWritesTheXmlAndTheDwfOfTheExportLayout()
+        PaletteWithConfigRaumbuch()
+        CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_UEBERNAHME_LOG")
+        Dim rkvView As CheckBox = ConfigDbTests.Find("CHK_RKVImport_SaveToRkvView")
+        Dim outDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv view")
+        If IO.Directory.Exists(outDir) Then IO.Directory.Delete(outDir, True)
+        IO.Directory.CreateDirectory(outDir)
+        RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory = outDir & "/"
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = DrawingWithExportLayout()
+        rkvView.Checked = True
+        Try
+            Assert.That(Click("sbStart"), [Is].Empty)
+        Finally
+            rkvView.Checked = False
+        End Try
+        Dim dwf As String = IO.Directory.GetFiles(outDir, "*_A1.dwf").Single
+        Assert.That(IO.File.Exists(IO.Path.ChangeExtension(dwf, ".xml")), [Is].True)
+        Assert.That(RKVConfigDb.RunSkalar("SELECT DWF_FULLPATH FROM %SCHEMA%T_UEBERNAHME_LOG WHERE LAYOUT_NAME = 'A1'"), [Is].EqualTo(dwf))
     End Sub
 
     <Test>
