@@ -587,6 +587,8 @@ Public Class UC_ExportDB
                         ' query provides. Names no longer than structPath are skipped and do not
                         ' go into DWGFilesRel.
                         Dim relPath As String = dwg.Substring(structPath.Length)
+                        ' With no structure path, or one without its closing separator, the rest is still rooted; its root goes.
+                        relPath = relPath.Substring(Path.GetPathRoot(relPath).Length)
                         dwgnameRel += relPath + ";"
                         x += 1
                         ' dwg is a full path here. Path.Combine returns a rooted second argument
@@ -779,6 +781,8 @@ Public Class UC_ExportDB
 
 
                         Dim relPath As String = dwg.Substring(txtStructPath.Text.Length)
+                        ' With no structure path, or one without its closing separator, the rest is still rooted; its root goes.
+                        relPath = relPath.Substring(Path.GetPathRoot(relPath).Length)
                         dwgnameRel += relPath + ";"
                         x += 1
                         Dim srcdwg As String = Path.Combine(txtStructPath.Text, dwg)

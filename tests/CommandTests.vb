@@ -349,27 +349,61 @@ Public Class CommandTests
         Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM %SCHEMA%T_UEBERNAHME_LOG WHERE LAYOUT_NAME = 'A1'"), [Is].EqualTo(1))
     End Sub
 
-    <Test>
-    Public Sub StartWithRkvViewExportWritesTheXmlAndTheDwfOfTheExportLayout()
+    Private Shared ReadOnly RkvViewFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv view")
+    Private Shared ReadOnly PlanFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv plans")
+
+    ''' <summary>
+    ''' Runs start (a palette button) with config "Raumbuch", DB and RKVView export (output folder RkvViewFolder) on the
+    ''' drawing file PlanFolder/Og2.dwg: room 101 and layout A1 with the config's export marker. Gives the dialogs' texts.
+    ''' </summary>
+    Private Shared Function StartWithRkvViewExportOnADrawingFile(ByVal start As Func(Of List(Of String))) As List(Of String)
         PaletteWithConfigRaumbuch()
         CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
         RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
         RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_UEBERNAHME_LOG")
+        For Each folder In {RkvViewFolder, PlanFolder}
+            If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+            IO.Directory.CreateDirectory(folder)
+        Next
+        RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory = RkvViewFolder & "/"
+        IO.File.WriteAllLines(IO.Path.Combine(PlanFolder, "Og2.dwg"), {"LAYER;RAUM;3", "PLINE;RAUM;BYLAYER;1;0,0 4,0 4,5 0,5", "TEXT;RAUM;BYLAYER;1,1;0.5;0;101",
+                                     "LAYER;RKV_EXPORT;7", "BLOCK;RKV_EXPORT;0,0", "ENDBLOCK", "LAYOUT;A1", "INSERT;RKV_EXPORT;BYLAYER;RKV_EXPORT;0,0;1;0;", "ENDLAYOUT"})
+        Bricscad.ApplicationServices.Application.DocumentManager.Open(IO.Path.Combine(PlanFolder, "Og2.dwg"))
         Dim rkvView As CheckBox = ConfigDbTests.Find("CHK_RKVImport_SaveToRkvView")
-        Dim outDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv view")
-        If IO.Directory.Exists(outDir) Then IO.Directory.Delete(outDir, True)
-        IO.Directory.CreateDirectory(outDir)
-        RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory = outDir & "/"
-        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = DrawingWithExportLayout()
         rkvView.Checked = True
         Try
-            Assert.That(Click("sbStart"), [Is].Empty)
+            Return start()
         Finally
             rkvView.Checked = False
         End Try
-        Dim dwf As String = IO.Directory.GetFiles(outDir, "*_A1.dwf").Single
-        Assert.That(IO.File.Exists(IO.Path.ChangeExtension(dwf, ".xml")), [Is].True)
+    End Function
+
+    <Test>
+    Public Sub StartWithRkvViewExportWritesTheXmlAndTheDwfOfTheExportLayout()
+        Assert.That(StartWithRkvViewExportOnADrawingFile(Function() Click("sbStart")), [Is].Empty)
+        Dim dwf As String = IO.Path.Combine(RkvViewFolder, "Og2_A1.dwf")
+        Assert.That(IO.File.Exists(dwf) AndAlso IO.File.Exists(IO.Path.ChangeExtension(dwf, ".xml")), [Is].True)
         Assert.That(RKVConfigDb.RunSkalar("SELECT DWF_FULLPATH FROM %SCHEMA%T_UEBERNAHME_LOG WHERE LAYOUT_NAME = 'A1'"), [Is].EqualTo(dwf))
+    End Sub
+
+    <Test>
+    Public Sub ExportTabTakesTheStartedDrawingAndItsRkvViewFilesIntoTheExportFile()
+        StartWithRkvViewExportOnADrawingFile(Function() Click("sbStart"))
+        Dim palette As Form = RKV_UiMain.pRKVMainUI.FindForm
+        Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv export with files.zip")
+        IO.File.Delete(exportFile)
+        StartTests.WithDialogsClosed(Sub()
+                                         ' No structure path: every logged drawing is listed, each below dwg/ by its full path.
+                                         palette.Controls.Find("txtStructPath", True)(0).Text = ""
+                                         palette.Controls.Find("txtExportfile", True)(0).Text = exportFile
+                                         CType(palette.Controls.Find("chk_IncDwg", True)(0), CheckBox).Checked = True
+                                         CType(palette.Controls.Find("chk_incRKVFiles", True)(0), CheckBox).Checked = True
+                                     End Sub)
+        CType(CType(palette.Controls.Find("dgMain", True)(0), DataGridView).DataSource, Data.DataTable).Rows(0)("Export") = True
+        Click("cmdStart")
+        Using zip = Ionic.Zip.ZipFile.Read(exportFile)
+            Assert.That(zip.EntryFileNames, Has.Member("dwg" & PlanFolder & "/Og2.dwg").And.Member("RKVView/Og2_A1.dwf").And.Member("RKVView/Og2_A1.xml").And.Member("Exportinfo.xml"))
+        End Using
     End Sub
 
     <Test>
@@ -612,6 +646,17 @@ Public Class CommandTests
         Dim cloud = CloudWithClientHid1()
         Assert.That(Click("cmdCloud", "Exportieren"), [Is].EqualTo({"Die Daten wurden erfolgreich exportiert."}))
         Assert.That(IO.File.ReadAllBytes(IO.Path.Combine(cloud, "planer", "HID1", "RKV Übernahme", "rkv cloud.RKVExp")), [Is].EqualTo(IO.File.ReadAllBytes(IO.Path.Combine(IO.Path.GetTempPath(), "rkv cloud.RKVExp"))))
+    End Sub
+
+    <Test>
+    Public Sub CloudStartUploadsThePackageWithTheRkvViewFilesOfTheDrawing()
+        Dim cloud = CloudWithClientHid1()
+        Dim cloudStart As ToolStripItem = GetType(UC_RKVMainUI).GetProperty("cmsiCloudStart", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(RKV_UiMain.pRKVMainUI)
+        Dim dialogs = StartWithRkvViewExportOnADrawingFile(Function() StartTests.WithDialogsClosed(Sub() cloudStart.PerformClick(), "Exportieren"))
+        Assert.That(dialogs, [Is].EqualTo({"Die Daten wurden erfolgreich exportiert."}))
+        Using zip = Ionic.Zip.ZipFile.Read(IO.Directory.GetFiles(IO.Path.Combine(cloud, "planer", "HID1"), "*.RKVExp", IO.SearchOption.AllDirectories).Single)
+            Assert.That(zip.EntryFileNames, Has.Member("RKVView/Og2_A1.dwf"))
+        End Using
     End Sub
 
     <Test>

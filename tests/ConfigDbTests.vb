@@ -76,6 +76,15 @@ Public Class ConfigDbTests
     End Sub
 
     <Test>
+    Public Sub TopOfTheGivenSqlTakesTheFirstRowsOfItsQueryOrSubquery()
+        UseShippedConfigFile()
+        Dim names = Function(sql As String) RKVConfigDb.RunQuery(sql).Rows.Cast(Of Data.DataRow).Select(Function(r) r(0)).ToArray
+        Assert.That(names("select top 1 CONFIG_NAME from %SCHEMA%T_CONFIG order by CONFIG_NAME"), [Is].EqualTo({"Haustechnik"}))
+        ' The limit goes before the subquery's closing parenthesis, not one inside a quoted text.
+        Assert.That(names("Select a.CONFIG_NAME from (select top 1 CONFIG_NAME From %SCHEMA%T_CONFIG where CONFIG_NAME <> 'x)' order by CONFIG_NAME DESC) as a"), [Is].EqualTo({"Raumbuch"}))
+    End Sub
+
+    <Test>
     Public Sub SchemaOfTheConfigFileReplacesThePlaceholder()
         UseShippedConfigFile()
         Assert.That(RKVConfigDb.RunSkalar("SELECT '%SCHEMA%T_CONFIG'"), [Is].EqualTo("RKV.T_CONFIG"))

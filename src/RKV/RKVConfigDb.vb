@@ -230,9 +230,28 @@ Namespace RKV
             Return sql.Replace("%SCHEMA%", If(schema = "", "", schema & "."))
         End Function
 
+        ''' <summary>
+        ''' SQL Server's "select top n ..." as MariaDB runs it: "select ... limit n", the limit at the end of
+        ''' the (sub)query that holds it (before its closing parenthesis; quoted text is skipped).
+        ''' </summary>
+        Private Shared Function ReplaceTop(ByVal sql As String) As String
+            Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(sql, "\bselect\s+top\s+(\d+)\s+", Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If Not m.Success Then Return sql
+            Dim i As Integer = m.Index + m.Length
+            Dim depth As Integer = 0
+            Do While i < sql.Length AndAlso Not (sql(i) = ")"c AndAlso depth = 0)
+                If sql(i) = "("c Then depth += 1
+                If sql(i) = ")"c Then depth -= 1
+                If sql(i) = "'"c Then i = If(sql.IndexOf("'"c, i + 1) < 0, sql.Length, sql.IndexOf("'"c, i + 1))
+                i += 1
+            Loop
+            i = Math.Min(i, sql.Length)
+            Return ReplaceTop(sql.Substring(0, m.Index) & "select " & sql.Substring(m.Index + m.Length, i - m.Index - m.Length) & " limit " & m.Groups(1).Value & sql.Substring(i))
+        End Function
+
         ''' <summary>A command on the open connection; args are pairs of parameter name and value.</summary>
         Private Shared Function NewCommand(ByVal sql As String, ByVal args() As Object) As MySqlCommand
-            Dim cmd As New MySqlCommand(ReplaceSchema(sql), pConnection)
+            Dim cmd As New MySqlCommand(ReplaceTop(ReplaceSchema(sql)), pConnection)
             If args IsNot Nothing Then
                 For i As Integer = 0 To args.Length - 2 Step 2
                     cmd.Parameters.AddWithValue(CStr(args(i)), If(args(i + 1), DBNull.Value))

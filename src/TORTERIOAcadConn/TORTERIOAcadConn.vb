@@ -110,9 +110,12 @@ Namespace TORTERIOAcadConn
             Return tr.GetObject(bt(BlockTableRecord.ModelSpace), mode)
         End Function
 
-        ''' <summary>The drawing's full file name in upper case, as the result tables store it in DWG_NAME.</summary>
+        ''' <summary>
+        ''' The drawing's full file name as the result tables store it in DWG_NAME, in its own case so
+        ''' that the file is found; the SQL compares names through Upper() or the case-insensitive collation.
+        ''' </summary>
         Public Function getAcadDocFileName(ByVal doc As Document) As String
-            Return doc.Name.ToUpper
+            Return doc.Name
         End Function
 
         ''' <summary>
