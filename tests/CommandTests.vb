@@ -315,11 +315,13 @@ Public Class CommandTests
         End Using
     End Sub
 
-    ''' <summary>A drawing with room 101 and a layout A1 that carries the config's export block RKV_EXPORT on its layer.</summary>
-    Private Shared Function DrawingWithExportLayout() As Document
+    ''' <summary>
+    ''' A drawing with room 101 and layouts (A1 unless named) that show it and carry the config's export block RKV_EXPORT on its layer.
+    ''' </summary>
+    Private Shared Function DrawingWithExportLayout(ParamArray layoutNames As String()) As Document
         Dim doc = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101")})
         HostApplicationServices.WorkingDatabase = doc.Database
-        Dim layId As ObjectId = LayoutManager.Current.CreateLayout("A1")
+        Dim layIds = If(layoutNames.Length = 0, {"A1"}, layoutNames).Select(Function(n) LayoutManager.Current.CreateLayout(n)).ToList
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
             Dim def As New BlockTableRecord With {.Name = "RKV_EXPORT"}
@@ -327,26 +329,34 @@ Public Class CommandTests
             Dim lt As LayerTable = tr.GetObject(doc.Database.LayerTableId, OpenMode.ForWrite)
             Dim layer As New LayerTableRecord With {.Name = "RKV_EXPORT"}
             lt.Add(layer) : tr.AddNewlyCreatedDBObject(layer, True)
-            Dim ps As BlockTableRecord = tr.GetObject(CType(tr.GetObject(layId, OpenMode.ForRead), Layout).BlockTableRecordId, OpenMode.ForWrite)
-            Dim vp As New Viewport With {.CenterPoint = New Point3d(100, 100, 0), .Width = 200, .Height = 100, .ViewCenter = New Point2d(10, 5), .ViewHeight = 10}
-            ps.AppendEntity(vp) : tr.AddNewlyCreatedDBObject(vp, True)
-            Dim br As New BlockReference(Point3d.Origin, def.ObjectId) With {.Layer = "RKV_EXPORT"}
-            ps.AppendEntity(br) : tr.AddNewlyCreatedDBObject(br, True)
+            For Each layId In layIds
+                Dim ps As BlockTableRecord = tr.GetObject(CType(tr.GetObject(layId, OpenMode.ForRead), Layout).BlockTableRecordId, OpenMode.ForWrite)
+                Dim vp As New Viewport With {.CenterPoint = New Point3d(100, 100, 0), .Width = 200, .Height = 100, .ViewCenter = New Point2d(10, 5), .ViewHeight = 10}
+                ps.AppendEntity(vp) : tr.AddNewlyCreatedDBObject(vp, True)
+                Dim br As New BlockReference(Point3d.Origin, def.ObjectId) With {.Layer = "RKV_EXPORT"}
+                ps.AppendEntity(br) : tr.AddNewlyCreatedDBObject(br, True)
+            Next
             tr.Commit()
         End Using
         Return doc
     End Function
 
     <Test>
-    Public Sub StartWithAnExportLayoutWritesALogRow()
+    Public Sub StartWithExportLayoutsWritesALogRowAndARoomReferenceForEach()
         PaletteWithConfigRaumbuch()
         CType(ConfigDbTests.Find("CHK_RKVImport_SaveToDB"), CheckBox).Checked = True
         RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_UEBERNAHME_LOG")
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_AREA")
+        RKVConfigDb.RunNonQuery("DELETE FROM %SCHEMA%T_ITEMS_DRAWING_REF")
         RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory = IO.Path.GetTempPath()
-        Dim doc = DrawingWithExportLayout()
+        Dim doc = DrawingWithExportLayout("A1", "A2")
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
         Click("sbStart")
         Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM %SCHEMA%T_UEBERNAHME_LOG WHERE LAYOUT_NAME = 'A1'"), [Is].EqualTo(1))
+        ' A second start takes over the references of the first, one for each layout.
+        Click("sbStart")
+        Assert.That(RKVConfigDb.RunSkalar("SELECT GROUP_CONCAT(LAYOUT_NAME ORDER BY LAYOUT_NAME) FROM %SCHEMA%T_ITEMS_DRAWING_REF WHERE RKV_ID = '101' AND END_DATE = ''"), [Is].EqualTo("A1,A2"))
+        Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM %SCHEMA%T_ITEMS_DRAWING_REF"), [Is].EqualTo(2))
     End Sub
 
     Private Shared ReadOnly RkvViewFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv view")

@@ -697,7 +697,7 @@ Public Class RKVGeomLib
     ''' <summary>
     ''' Writes the row of an object: it takes over its row of the running import (END_DATE TEMP,
     ''' set by setEndDatesTEMP) or its current row, else it is inserted. Keys: DWG_NAME, GEWERK_ID,
-    ''' RKV_ID. True when the database took it.
+    ''' RKV_ID and, in the drawing references, LAYOUT_NAME. True when the database took it.
     ''' </summary>
     Private Shared Function WriteRow(ByVal row As DataRow) As Boolean
         Dim t As DataTable = row.Table
@@ -710,7 +710,8 @@ Public Class RKVGeomLib
         Next
         args.Add("@Temp") : args.Add(RKVConfigDb.EndDateTemp)
         Dim n As Integer = RKVConfigDb.RunNonQueryParams("UPDATE %SCHEMA%" & t.TableName & " SET " & String.Join(", ", sets) &
-                                                         " WHERE DWG_NAME = @DWG_NAME AND GEWERK_ID = @GEWERK_ID AND RKV_ID = @RKV_ID AND (END_DATE = @Temp OR END_DATE = '')", True, args.ToArray)
+                                                         " WHERE DWG_NAME = @DWG_NAME AND GEWERK_ID = @GEWERK_ID AND RKV_ID = @RKV_ID AND (END_DATE = @Temp OR END_DATE = '')" &
+                                                         If(t.Columns.Contains("LAYOUT_NAME"), " AND LAYOUT_NAME = @LAYOUT_NAME", ""), True, args.ToArray)
         If n < 0 Then Return False
         If n > 0 Then Return True
         Dim cols = t.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToList
