@@ -26,7 +26,7 @@ Public Class ExportTests
     End Sub
 
     Private Shared Function Room(ByVal id As String, ByVal x As Double, ByVal errText As String) As RKVResultArea
-        Dim r As New RKVResultArea With {.pIDResultValue = id, .GewerkID = 1, .pObjectType = "AREA", .pArea = 20.0, .pPosition = New Point3d(x + 2, 2, 0)}
+        Dim r As New RKVResultArea With {.pIDResultValue = id, .GewerkID = 1, .pObjectType = "AREA", .pArea = 20.0}
         For Each p In {New Point3d(x, 0, 0), New Point3d(x + 4, 0, 0), New Point3d(x + 4, 5, 0), New Point3d(x, 5, 0)}
             r.pPoints.Add(p)
         Next
@@ -47,6 +47,7 @@ Public Class ExportTests
         Dim ids = x.Root.Elements("Object").Select(Function(e) e.Attribute("ID").Value).ToList
         Assert.That(ids, [Is].EqualTo({"R101"}), "the room with an ID error is not exported")
         Assert.That(x.Root.Element("Object").Attribute("Area").Value, [Is].EqualTo("20"))
+        Assert.That((x.Root.Element("Object").Attribute("X").Value, x.Root.Element("Object").Attribute("Y").Value), [Is].EqualTo(("2", "2.5")), "the middle of the room")
     End Sub
 
     <Test>

@@ -260,8 +260,11 @@ Namespace RKV
                 If TypeOf res Is RKVResultArea Then el.SetAttribute("Area", CType(res, RKVResultArea).pArea.ToString(inv))
                 If TypeOf res Is RKVResultLine Then el.SetAttribute("Length", CType(res, RKVResultLine).pLength.ToString(inv))
                 el.SetAttribute("Handle", res.pOrigEntHandle)
-                el.SetAttribute("X", res.pPosition.X.ToString(inv))
-                el.SetAttribute("Y", res.pPosition.Y.ToString(inv))
+                ' A point at its position, an area or line at the middle of its outline (as the database has it).
+                Dim ext As Extents3d = res.getExtents(Nothing, False)
+                Dim pos As Point3d = If(TypeOf res Is RKVResultPoint, res.pPosition, New Point3d((ext.MinPoint.X + ext.MaxPoint.X) / 2, (ext.MinPoint.Y + ext.MaxPoint.Y) / 2, 0))
+                el.SetAttribute("X", pos.X.ToString(inv))
+                el.SetAttribute("Y", pos.Y.ToString(inv))
                 If res.pPoints IsNot Nothing AndAlso res.pPoints.Count > 0 Then
                     Dim pts As New List(Of String)
                     For Each p As Point3d In res.pPoints
