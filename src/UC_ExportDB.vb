@@ -21,8 +21,9 @@ Public Class UC_ExportDB
                 Me.cmbConfigs.SelectedItem = ImExportCfg.cfgs(My.Settings.RKVImExport_LastCfgName)
             End If
         End If
-        loadcfg()
+        ' The list is read before the config ticks its drawings in it.
         loadDwgData()
+        loadcfg()
         FilldwgList(txtFilter.Text)
 
     End Sub

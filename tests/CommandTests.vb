@@ -248,6 +248,13 @@ Public Class CommandTests
         Assert.That(listed(), [Is].EqualTo({"/PROJ/A/EG.DWG"}))
     End Sub
 
+    ''' <summary>The export tab's first showing (its Load) on the palette.</summary>
+    Private Shared Sub LoadExportTab(ByVal palette As Form)
+        Dim exportTab As Control = palette.Controls.Find("dgMain", True)(0)
+        Do Until TypeOf exportTab Is UC_ExportDB : exportTab = exportTab.Parent : Loop
+        GetType(UserControl).GetMethod("OnLoad", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(exportTab, {EventArgs.Empty})
+    End Sub
+
     ''' <summary>The export tab with drawing /PROJ/A/EG.DWG (room 101) logged and ticked right after the tab's load, the tables alone to go to exportFile.</summary>
     Private Shared Function ExportTabWithTheTickedDrawing(ByVal exportFile As String) As Form
         ConfigDbTests.UseShippedConfigFile()
@@ -260,10 +267,8 @@ Public Class CommandTests
         IO.File.Delete(exportFile)
         StartTests.WithDialogsClosed(Sub()
                                          palette.Controls.Find("txtStructPath", True)(0).Text = "/proj/"
-                                         ' The tab's first showing (Load) reads the list afresh; the tick goes to the list it shows.
-                                         Dim exportTab As Control = palette.Controls.Find("dgMain", True)(0)
-                                         Do Until TypeOf exportTab Is UC_ExportDB : exportTab = exportTab.Parent : Loop
-                                         GetType(UserControl).GetMethod("OnLoad", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(exportTab, {EventArgs.Empty})
+                                         ' The tab's first showing reads the list afresh; the tick goes to the list it shows.
+                                         LoadExportTab(palette)
                                          palette.Controls.Find("txtExportfile", True)(0).Text = exportFile
                                          ' Only the tables: no drawings, no RKVView files.
                                          CType(palette.Controls.Find("chk_IncDwg", True)(0), CheckBox).Checked = False
@@ -789,6 +794,13 @@ Public Class CommandTests
         ImExportCfg.LoadCfgs()
         Dim saved As ImExportCfg = ImExportCfg.cfgs("Projekt A")
         Assert.That((saved.structPath, saved.Expfile, saved.selectedfiles), [Is].EqualTo(("/proj/", exportFile, ";/PROJ/A/EG.DWG;")))
+        ' The program started afresh: the tab's first showing lists the config's drawings with its ticks.
+        StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
+        palette = RKV_UiMain.pRKVMainUI.FindForm
+        StartTests.WithDialogsClosed(Sub() LoadExportTab(palette))
+        Dim list As Data.DataTable = CType(palette.Controls.Find("dgMain", True)(0), DataGridView).DataSource
+        Assert.That(list.Select("Export = True").Select(Function(r) r("DWG_NAME")), [Is].EqualTo({"/PROJ/A/EG.DWG"}))
+        configs = palette.Controls.Find("cmbConfigs", True)(0)
         configs.DataSource = ImExportCfg.cfgs
         configs.Text = "Projekt A"
         Click("cmdCfgDelete")
