@@ -9,6 +9,8 @@
 '   TEXT;layer;colour;x,y;height;rotation;text        MTEXT;layer;colour;x,y;height;text
 '   ATTDEF;layer;colour;tag;x,y;height;default        INSERT;layer;colour;block;x,y;scale;rotation;TAG=value|TAG=value
 '   HATCH;layer;colour;pattern;vertices|vertices      XDATA;app;code=value|code=value   (extended data of the entity before)
+'   VIEWPORT;layer;colour;cx,cy;width;height;vx,vy;viewheight   (centre and size on the sheet; model space view centre and
+'   height; a layout's overall paper viewport is made by the stand-in itself and not written)
 ' colour is a palette index or BYLAYER/BYBLOCK; lines starting with # are comments.
 Imports System.Globalization
 Imports System.IO
@@ -134,6 +136,8 @@ Namespace Teigha.DatabaseServices
                             ent = New DBText() With {.Position = P3(f(3)), .Height = D(f(4)), .Rotation = D(f(5)) * Math.PI / 180, .TextString = rest(6)}
                         Case "MTEXT"
                             ent = New MText() With {.Location = P3(f(3)), .TextHeight = D(f(4)), .Contents = rest(5)}
+                        Case "VIEWPORT"
+                            ent = New Viewport() With {.CenterPoint = P3(f(3)), .Width = D(f(4)), .Height = D(f(5)), .ViewCenter = P2(f(6)), .ViewHeight = D(f(7))}
                         Case "ATTDEF"
                             ent = New AttributeDefinition() With {.Tag = f(3), .Position = P3(f(4)), .Height = D(f(5)), .TextString = rest(6)}
                         Case "INSERT"
@@ -259,6 +263,7 @@ Namespace Teigha.DatabaseServices
         End Sub
 
         Private Sub WriteEntities(b As BlockTableRecord, o As List(Of String))
+            Dim overall = If(b.IsLayout, b.Entities.OfType(Of Viewport)().FirstOrDefault(), Nothing)
             For Each e In b.Entities.Cast(Of Entity)()
                 Dim head = e.pLayer & ";" & ColText(e.pColor) & ";"
                 Select Case True
@@ -295,7 +300,9 @@ Namespace Teigha.DatabaseServices
                                                     End Function)
                         o.Add("HATCH;" & head & h.PatternName & ";" & String.Join("|", loops))
                     Case TypeOf e Is Viewport
-                        Continue For
+                        If e Is overall Then Continue For
+                        Dim v = CType(e, Viewport)
+                        o.Add("VIEWPORT;" & head & PT(v.CenterPoint) & ";" & N(v.Width) & ";" & N(v.Height) & ";" & PT(v.ViewCenter) & ";" & N(v.ViewHeight))
                     Case Else
                         o.Add("# not kept: " & e.GetType().Name)
                         Continue For
