@@ -66,7 +66,8 @@ Public Class ImExportCfg
         Try
             Dim targetpath As String = IO.Path.Combine(IO.Path.GetDirectoryName(My.Application.Info.DirectoryPath), "ImExpCfgs.xml")
             Dim myFormatter As New SoapFormatter
-            If IO.File.Exists(targetpath) Then
+            ' An unset list, as after a failed load, leaves the stored file as it is.
+            If IO.File.Exists(targetpath) AndAlso cfgs IsNot Nothing Then
                 IO.File.Delete(targetpath)
             End If
             If Not cfgs Is Nothing AndAlso cfgs.Count > 0 Then

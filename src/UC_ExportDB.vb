@@ -106,10 +106,11 @@ Public Class UC_ExportDB
         If UCase(selStr) = UCase("Suchtext hier eingeben...") Then selStr = ""
         'funkt nicht, wneN dateiname gleich, und structpath unterschiedlich :) =>DWG_NAME Spalte dazu
         If selStr <> String.Empty Then
-            ' In a RowFilter, "*" on both sides makes this a contains match. The view shares
+            ' In a RowFilter, "*" on both sides makes this a contains match; a typed wildcard or
+            ' bracket is taken as itself. The view shares
             ' dt_dwgList's rows, so ticks set while filtered are still seen by Savecfg and the
             ' export.
-            selStr = "DWG_NAME like '*" + selStr.Replace("'", "''") + "*'"
+            selStr = "DWG_NAME like '*" + System.Text.RegularExpressions.Regex.Replace(selStr.Replace("'", "''"), "[\[\]*%]", "[$0]") + "*'"
             Dim dwgView As DataView = New DataView(dt_dwgList, selStr, "DWG_NAME", DataViewRowState.CurrentRows)
             dgMain.DataSource = dwgView
         Else
@@ -264,8 +265,7 @@ Public Class UC_ExportDB
             chk_IncDwg.Checked = cfg.incdwgFiles
             Me.txt_CusDWGPath.Text = cfg.Cust_DwgPath
             Me.txt_CusRKVViewPath.Text = cfg.Cust_RKVViewPath
-            ' This only ever sets ticks. A tick left on a row from an earlier configuration stays
-            ' set.
+            ' Each row gets this configuration's tick, so none is left from an earlier one.
             If dt_dwgList IsNot Nothing Then
                 For Each rowdwg As DataRow In dt_dwgList.Rows
                     ' selectedfiles is stored as ";name1;name2;" by Savecfg. Searching for
@@ -273,6 +273,8 @@ Public Class UC_ExportDB
                     ' sides are upper-cased, so the match ignores case.
                     If (cfg.selectedfiles + " ").ToUpper.Contains(";" + rowdwg.Item("DWG_NAME").ToString.ToUpper + ";") Then
                         rowdwg.Item("Export") = True
+                    Else
+                        rowdwg.Item("Export") = False
                     End If
                 Next
             End If
@@ -366,10 +368,11 @@ Public Class UC_ExportDB
             ' change is not persisted until SaveCfgs.
             ImExportCfg.cfgs.Remove(cmbConfigs.Text)
             Me.cmbConfigs.DataSource = Nothing
+            Me.cmbConfigs.DisplayMember = "Name"
             Me.cmbConfigs.DataSource = ImExportCfg.cfgs
             If ImExportCfg.cfgs IsNot Nothing AndAlso ImExportCfg.cfgs.Count > 0 Then
 
-                Me.cmbConfigs.Text = CType(ImExportCfg.cfgs(0), ImExportCfg).Name
+                Me.cmbConfigs.Text = CType(ImExportCfg.cfgs(1), ImExportCfg).Name
             Else
                 Me.cmbConfigs.Text = ""
             End If
@@ -986,10 +989,11 @@ Public Class UC_ExportDB
                 ' whether to replace the file.
                 exportfile = IO.Path.GetTempPath + Now.ToString("yyyyMMdd_HHmm") + "_RKVExport.RKVExp"
             End If
+            Dim oldWrite As Date = File.GetLastWriteTimeUtc(exportfile)
             StartExport(exportfile, cusRKVViewPath, cusDWGPath, structPath, incDwg, incRKVFiles, dwgnames)
-            ' StartExport reports its own errors, so the presence of the file is taken as the sign
-            ' that the export worked.
-            If File.Exists(exportfile) Then
+            ' StartExport reports its own errors, so a file written by it is taken as the sign
+            ' that the export worked; an old file the user kept is not uploaded.
+            If File.Exists(exportfile) AndAlso File.GetLastWriteTimeUtc(exportfile) <> oldWrite Then
                 If CloudServices.CloudServices.CurrentUser IsNot Nothing Then
                     Dim filename As String = IO.Path.GetFileName(exportfile)
                     Dim Appname As String = "RKV Übernahme"

@@ -679,6 +679,9 @@ Public Class CommandTests
         Dim cloud = CloudWithClientHid1()
         Assert.That(Click("cmdCloud"), [Is].EqualTo({Nothing}))
         Assert.That(IO.Directory.GetFiles(cloud, "*", IO.SearchOption.AllDirectories), [Is].Empty)
+        ' An old export file that the user keeps is not uploaded.
+        Assert.That(Click("cmdCloud", "Datei ersetzen?", Sub(f) f.DialogResult = DialogResult.No), [Is].EqualTo({"Es wurden keine Daten zum Exportieren in die Cloud gefunden!"}))
+        Assert.That(IO.Directory.GetFiles(cloud, "*", IO.SearchOption.AllDirectories), [Is].Empty)
     End Sub
 
     ''' <summary>Runs the start of the palette (config "Raumbuch", saving to the database) on every drawing of folder.</summary>
@@ -777,7 +780,9 @@ Public Class CommandTests
     Public Sub ExportConfigNewTakesTheTypedNameStartSavesItsTicksAndDeleteDropsIt()
         Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv export cfg.zip")
         Dim palette = ExportTabWithTheTickedDrawing(exportFile)
-        If ImExportCfg.cfgs IsNot Nothing AndAlso ImExportCfg.cfgs.Contains("Projekt A") Then ImExportCfg.cfgs.Remove("Projekt A")
+        For Each name In {"Projekt A", "Projekt B"}
+            If ImExportCfg.cfgs IsNot Nothing AndAlso ImExportCfg.cfgs.Contains(name) Then ImExportCfg.cfgs.Remove(name)
+        Next
         Click("cmdCfgNew", "Neue Konfiguration", Sub(f)
                                                      f.Controls.OfType(Of TextBox).First.Text = "Projekt A"
                                                      f.DialogResult = DialogResult.OK
@@ -790,7 +795,11 @@ Public Class CommandTests
                                      End Sub)
         CType(CType(palette.Controls.Find("dgMain", True)(0), DataGridView).DataSource, Data.DataTable).Rows(0)("Export") = True
         Click("cmdStart")
+        ImExportCfg.cfgs.Add(New ImExportCfg(False, "/proj/", exportFile, ";", False, False) With {.Name = "Projekt B"}, "Projekt B")
+        ImExportCfg.SaveCfgs()
         ImExportCfg.cfgs = Nothing
+        ' A save with the list unset, as after a failed load, keeps the stored configs.
+        ImExportCfg.SaveCfgs()
         ImExportCfg.LoadCfgs()
         Dim saved As ImExportCfg = ImExportCfg.cfgs("Projekt A")
         Assert.That((saved.structPath, saved.Expfile, saved.selectedfiles), [Is].EqualTo(("/proj/", exportFile, ";/PROJ/A/EG.DWG;")))
@@ -800,11 +809,16 @@ Public Class CommandTests
         StartTests.WithDialogsClosed(Sub() LoadExportTab(palette))
         Dim list As Data.DataTable = CType(palette.Controls.Find("dgMain", True)(0), DataGridView).DataSource
         Assert.That(list.Select("Export = True").Select(Function(r) r("DWG_NAME")), [Is].EqualTo({"/PROJ/A/EG.DWG"}))
+        ' Another config with the same structure path ticks only its own drawings.
         configs = palette.Controls.Find("cmbConfigs", True)(0)
-        configs.DataSource = ImExportCfg.cfgs
-        configs.Text = "Projekt A"
+        configs.SelectedItem = ImExportCfg.cfgs("Projekt B")
+        Assert.That(list.Select("Export = True"), [Is].Empty)
+        configs.SelectedItem = ImExportCfg.cfgs("Projekt A")
+        Dim lastID As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
         Click("cmdCfgDelete")
         Assert.That(ImExportCfg.cfgs.Contains("Projekt A"), [Is].False)
+        ' The first config left is chosen and listed by its name.
+        Assert.That((configs.Text, configs.GetItemText(configs.SelectedItem), TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(lastID)), [Is].EqualTo(("Projekt B", "Projekt B", False)))
     End Sub
 
     <Test>
@@ -827,6 +841,10 @@ Public Class CommandTests
             Where(Function(r) Not IsDBNull(r("Export")) AndAlso CBool(r("Export"))).Select(Function(r) CStr(r("DWG_NAME"))).ToArray
         filter.Text = "og"
         Assert.That(CType(grid.DataSource, Data.DataView).Cast(Of Data.DataRowView).Select(Function(r) CStr(r("DWG_NAME"))), [Is].EqualTo({"/PROJ/A/OG.DWG"}))
+        ' A typed bracket is a plain character.
+        filter.Text = "og["
+        Assert.That(grid.RowCount, [Is].EqualTo(0))
+        filter.Text = "og"
         Click("cmd_SelectAll")
         ' Leaving the emptied box puts the hint back and lists every drawing again.
         filter.Text = ""
