@@ -912,11 +912,20 @@ Public Class CommandTests
     <Test>
     Public Sub PaletteHidesWithoutADocumentAndComesBackWithTheNext()
         PaletteShownByRKVLoad()
-        Dim palette As Bricscad.Windows.PaletteSet = GetType(RKV_UiMain).GetProperty("pRKVPalette", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Dim field = GetType(RKV_UiMain).GetProperty("pRKVPalette", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim palette As Bricscad.Windows.PaletteSet = field.GetValue(Nothing)
         StartTests.WithDialogsClosed(Sub() Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = Nothing)
         Assert.That(palette.Visible, [Is].False)
         StartTests.WithDialogsClosed(Sub() ActivateDrawingWithBlock({}, drawingName:="/plans/KG.dwg"))
         Assert.That(palette.Visible, [Is].True)
+        ' A load after a failed start, with no palette, leaves the drawing switches alone.
+        field.SetValue(Nothing, Nothing)
+        Try
+            StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVCommands.RKVLoad())
+            StartTests.WithDialogsClosed(Sub() ActivateDrawingWithBlock({}, drawingName:="/plans/DG.dwg"))
+        Finally
+            field.SetValue(Nothing, palette)
+        End Try
     End Sub
 
     <Test>

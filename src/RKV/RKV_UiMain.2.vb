@@ -188,6 +188,7 @@ Namespace RKV
 
                         If (Err.Number) Then
                             TORTERIOTools.TORTERIOMessaging.MessageAdd("RKVMain loading (" + PalName_RKVMainUI + ") - Error(" + Err.Description + ")", "TORTERIO.RKV.RKV_UiMain.RKVInitialize.InitializeValues_UserInterface", Err, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                            Err.Clear()
                         Else
                             TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(PalName_RKVMainUI & " loaded", True, False, True)
                         End If
@@ -195,6 +196,7 @@ Namespace RKV
                         pRKVPalette.Add(PalName_RKVAppProps, pRKVProperties)
                         If (Err.Number) Then
                             TORTERIOTools.TORTERIOMessaging.MessageAdd("RKVAppProps loading (" + PalName_RKVAppProps + ") - Error", "TORTERIO.RKV.RKV_UiMain.RKVInitialize.InitializeValues_UserInterface", Err, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                            Err.Clear()
                         Else
                             TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(PalName_RKVAppProps & " loaded", True, False, True)
                         End If
@@ -202,18 +204,21 @@ Namespace RKV
                         pRKVPalette.Add(PalName_RKVDevEnv, pRKVDevEnv)
                         If (Err.Number) Then
                             TORTERIOTools.TORTERIOMessaging.MessageAdd("RKDevEnv loading (" + PalName_RKVDevEnv + ") - Error", "TORTERIO.RKV.RKV_UiMain.RKVInitialize.InitializeValues_UserInterface", Err, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                            Err.Clear()
                         Else
                             TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(PalName_RKVDevEnv & " loaded", True, False, True)
                         End If
                         pRKVPalette.Add(PalName_DoxConnector, pRKVDoxConn)
                         If (Err.Number) Then
                             TORTERIOTools.TORTERIOMessaging.MessageAdd("RKDoxConn loading (" + PalName_DoxConnector + ") - Error", "TORTERIO.RKV.RKV_UiMain.RKVInitialize.InitializeValues_UserInterface", Err, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                            Err.Clear()
                         Else
                             TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(PalName_DoxConnector & " loaded", True, False, True)
                         End If
                         pRKVPalette.Add(PalName_RKVExportDB, pRKVExportDB)
                         If (Err.Number) Then
                             TORTERIOTools.TORTERIOMessaging.MessageAdd("RKVExport loading (" + PalName_RKVExportDB + ") - Error", "TORTERIO.RKV.RKV_UiMain.RKVInitialize.InitializeValues_UserInterface", Err, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                            Err.Clear()
                         Else
                             TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(PalName_RKVExportDB & " loaded", True, False, True)
                         End If
@@ -361,10 +366,16 @@ Namespace RKV
 
                 pAcadDocMan = Application.DocumentManager
                 RKVCfgFromBlk()
-                AddHandler pAcadDocMan.DocumentActivated, AddressOf DocumentActivated
-                ' Both events go to the same handler. The name check there makes a second event
-                ' for the same drawing do nothing.
-                AddHandler pAcadDocMan.DocumentToBeDeactivated, AddressOf DocumentActivated
+                ' A repeated load attaches the handlers once, and a failed start, with no palette
+                ' to show, none.
+                RemoveHandler pAcadDocMan.DocumentActivated, AddressOf DocumentActivated
+                RemoveHandler pAcadDocMan.DocumentToBeDeactivated, AddressOf DocumentActivated
+                If pRKVPalette IsNot Nothing Then
+                    AddHandler pAcadDocMan.DocumentActivated, AddressOf DocumentActivated
+                    ' Both events go to the same handler. The name check there makes a second event
+                    ' for the same drawing do nothing.
+                    AddHandler pAcadDocMan.DocumentToBeDeactivated, AddressOf DocumentActivated
+                End If
 
                 Try
                     ' The export path is filled from the current drawing's folder only when it is

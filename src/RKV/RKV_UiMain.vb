@@ -309,6 +309,7 @@ Public Class RKV_UiMain
                 If Err.Number Then
                     TORTERIOTools.TORTERIOMessaging.MessageAdd("RKVMain loading (" & PalName_RKVMainUI & ") - Error(" & Err.Description & ")", "TORTERIO.RKV.RKV_UiMain.RKVInitialize.InitializeValues_UserInterface",
                                                      Err, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                    Err.Clear()
                 Else
                     TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(PalName_RKVMainUI & " loaded", True, False, True)
                 End If
@@ -317,6 +318,7 @@ Public Class RKV_UiMain
                 If Err.Number Then
                     TORTERIOTools.TORTERIOMessaging.MessageAdd("RKVAppProps loading (" & PalName_RKVAppProps & ") - Error", "TORTERIO.RKV.RKV_UiMain.RKVInitialize.InitializeValues_UserInterface",
                                                      Err, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                    Err.Clear()
                 Else
                     TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(PalName_RKVAppProps & " loaded", True, False, True)
                 End If
@@ -325,6 +327,7 @@ Public Class RKV_UiMain
                 If Err.Number Then
                     TORTERIOTools.TORTERIOMessaging.MessageAdd("RKDevEnv loading (" & PalName_RKVDevEnv & ") - Error", "TORTERIO.RKV.RKV_UiMain.RKVInitialize.InitializeValues_UserInterface",
                                                      Err, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                    Err.Clear()
                 Else
                     TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(PalName_RKVDevEnv & " loaded", True, False, True)
                 End If
@@ -333,6 +336,7 @@ Public Class RKV_UiMain
                 If Err.Number Then
                     TORTERIOTools.TORTERIOMessaging.MessageAdd("RKDoxConn loading (" & PalName_DoxConnector & ") - Error", "TORTERIO.RKV.RKV_UiMain.RKVInitialize.InitializeValues_UserInterface",
                                                      Err, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                    Err.Clear()
                 Else
                     TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(PalName_DoxConnector & " loaded", True, False, True)
                 End If
@@ -341,6 +345,7 @@ Public Class RKV_UiMain
                 If Err.Number Then
                     TORTERIOTools.TORTERIOMessaging.MessageAdd("RKVExport loading (" & PalName_RKVExportDB & ") - Error", "TORTERIO.RKV.RKV_UiMain.RKVInitialize.InitializeValues_UserInterface",
                                                      Err, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                    Err.Clear()
                 Else
                     TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(PalName_RKVExportDB & " loaded", True, False, True)
                 End If
@@ -392,6 +397,9 @@ Public Class RKV_UiMain
                 ' Setting the fields to Nothing is what makes RKVLoad and
                 ' InitializeValues_UserInterface rebuild these objects on the next load.
                 pRKVPalette = Nothing
+                ' The drawing events go with the palette; the next RKVLoad attaches them again.
+                RemoveHandler pAcadDocMan.DocumentActivated, AddressOf RKVCommands.DocumentActivated
+                RemoveHandler pAcadDocMan.DocumentToBeDeactivated, AddressOf RKVCommands.DocumentActivated
             End If
             If pRKVDevEnv IsNot Nothing AndAlso Not (pRKVDevEnv.IsDisposed) Then
                 pRKVDevEnv.myFinalize()
@@ -451,10 +459,16 @@ Public Class RKV_UiMain
             ' Applies the active drawing's block settings right away, because the activation
             ' events only fire on later switches.
             RKVCfgFromBlk()
-            AddHandler pAcadDocMan.DocumentActivated, AddressOf DocumentActivated
-            ' The same handler serves the about-to-deactivate event. There e.Document is the
-            ' drawing being left, whose name equals CurDocName, so the handler does nothing.
-            AddHandler pAcadDocMan.DocumentToBeDeactivated, AddressOf DocumentActivated
+            ' A repeated load attaches the handlers once, and a failed start, with no palette to
+            ' show, none.
+            RemoveHandler pAcadDocMan.DocumentActivated, AddressOf DocumentActivated
+            RemoveHandler pAcadDocMan.DocumentToBeDeactivated, AddressOf DocumentActivated
+            If pRKVPalette IsNot Nothing Then
+                AddHandler pAcadDocMan.DocumentActivated, AddressOf DocumentActivated
+                ' The same handler serves the about-to-deactivate event. There e.Document is the
+                ' drawing being left, whose name equals CurDocName, so the handler does nothing.
+                AddHandler pAcadDocMan.DocumentToBeDeactivated, AddressOf DocumentActivated
+            End If
 
             Try
                 ' Defaults the export structure path to the folder of the current drawing when it
