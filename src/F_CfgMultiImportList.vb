@@ -93,15 +93,20 @@ Public Class F_CfgMultiImportList
         If maxdepth = -1 OrElse maxdepth > curdepth Then
 
             ' durchsuche Ordner
-            For Each act_DirPath As String In IO.Directory.GetDirectories(searchpath)
-                Dim actNode As New TreeNode
-                actNode.Tag = New IO.DirectoryInfo(act_DirPath)
-                actNode.Text = act_DirPath.Substring(act_DirPath.LastIndexOf("\") + 1)
-                AddFiles2Node(actNode, act_DirPath, curdepth + 1, maxdepth)
-                actNode.ImageKey = "DIR"
-                actNode.Checked = True
-                nd.Nodes.Add(actNode)
-            Next
+            Try
+                ' A folder whose subfolders cannot be read lists only its files.
+                For Each act_DirPath As String In IO.Directory.GetDirectories(searchpath)
+                    Dim actNode As New TreeNode
+                    actNode.Tag = New IO.DirectoryInfo(act_DirPath)
+                    actNode.Text = act_DirPath.Substring(act_DirPath.LastIndexOf("\") + 1)
+                    AddFiles2Node(actNode, act_DirPath, curdepth + 1, maxdepth)
+                    actNode.ImageKey = "DIR"
+                    actNode.Checked = True
+                    nd.Nodes.Add(actNode)
+                Next
+            Catch ex As Exception
+
+            End Try
         End If
 
         ' durchsuche Dateien

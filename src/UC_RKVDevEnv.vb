@@ -395,7 +395,8 @@ Public Class UC_RKVDevEnv
                         ' Layer, color, linetype, closure and width are copied so the replacement
                         ' looks like the original without the arc bulges.
                         cPLNew.ConstantWidth = cPoly.ConstantWidth
-                        modsp.AppendEntity(cPLNew)
+                        ' The replacement goes where the original was, in its own coordinates.
+                        btr.AppendEntity(cPLNew)
                         ta.AddNewlyCreatedDBObject(cPLNew, True)
                         cPoly.Erase()
                     End If

@@ -563,17 +563,20 @@ Public Class CommandTests
         StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVInitialize.InitializeValues_UserInterface())
         Dim doc = GeomLibTests.Drawing({})
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
-        ' A ring of two semicircles around (1,0) with radius 1, and a square, both 0.5 wide.
+        ' A ring of two semicircles around (1,0) with radius 1, and a square, both 0.5 wide; the ring once more in a block definition.
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-            For Each shape In {(bulge:=1.0, pts:={New Point2d(0, 0), New Point2d(2, 0)}), (bulge:=0.0, pts:={New Point2d(5, 0), New Point2d(6, 0), New Point2d(6, 1), New Point2d(5, 1)})}
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
+            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            Dim def As New BlockTableRecord With {.Name = "RING"}
+            bt.Add(def) : tr.AddNewlyCreatedDBObject(def, True)
+            For Each shape In {(owner:=ms, bulge:=1.0, pts:={New Point2d(0, 0), New Point2d(2, 0)}), (owner:=ms, bulge:=0.0, pts:={New Point2d(5, 0), New Point2d(6, 0), New Point2d(6, 1), New Point2d(5, 1)}), (owner:=def, bulge:=1.0, pts:={New Point2d(0, 0), New Point2d(2, 0)})}
                 Dim pl As New Polyline With {.Layer = "RAUM"}
                 For Each p In shape.pts
                     pl.AddVertexAt(pl.NumberOfVertices, p, shape.bulge, 0, 0)
                 Next
                 pl.Closed = True
                 pl.ConstantWidth = 0.5
-                ms.AppendEntity(pl) : tr.AddNewlyCreatedDBObject(pl, True)
+                shape.owner.AppendEntity(pl) : tr.AddNewlyCreatedDBObject(pl, True)
             Next
             tr.Commit()
         End Using
@@ -589,6 +592,9 @@ Public Class CommandTests
             Assert.That(vertices.Select(Function(i) ring.GetBulgeAt(i)).Distinct, [Is].EqualTo({0.0}))
             Assert.That(vertices.Select(Function(i) Math.Sqrt((ring.GetPoint2dAt(i).X - 1) ^ 2 + ring.GetPoint2dAt(i).Y ^ 2)), Has.All.EqualTo(1.0).Within(0.001))
             Assert.That((ring.Closed, ring.ConstantWidth, ring.Layer), [Is].EqualTo((True, 0.5, "RAUM")))
+            ' The block's ring is replaced in the block.
+            Dim inBlock As Polyline = CType(tr.GetObject(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)("RING"), OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).Single
+            Assert.That(inBlock.GetBulgeAt(0), [Is].EqualTo(0.0))
         End Using
     End Sub
 
