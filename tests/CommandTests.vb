@@ -638,6 +638,8 @@ Public Class CommandTests
         PlotFieldsForRoom101()
         CType(ConfigDbTests.Find("CHK_PlotFunctions_RaumFilter"), CheckBox).Checked = False
         Assert.That(Click("CMD_PlotFunctions_Start").Select(Function(t) t.Trim), [Is].EqualTo({"In BricsCAD aktuell nicht unterstützt", "Fehler bei Plotausgabe aufgetreten, Funktion abgebrochen"}))
+        ' The plot releases the drawing's lock when it ends.
+        Assert.That(Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.IsLocked, [Is].False)
     End Sub
 
     <Test>

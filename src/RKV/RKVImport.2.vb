@@ -732,6 +732,7 @@ Public Class RKVImport
                     getAcadDocCOM(AcadDoc, True).SetVariable("BACKGROUNDPLOT", oldBackGroundPlot)
                 End If
             End If
+            If DwgLock IsNot Nothing Then DwgLock.Dispose()
 
         Else
             TORTERIOMessaging.MessageAdd("Umzureichende Parameter für Raumplot, Funktion abgebrochen", "TORTERIO.RKV.RKVImport.doRaumPlot", Nothing, TORTERIOMessaging.MsgTypes.Everything)

@@ -968,6 +968,7 @@ Public Class RKVImport
                 End If
 
             End If
+            If Not lock Is Nothing Then lock.Dispose()
 
         Else
             MessageAdd("Umzureichende Parameter für Raumplot, Funktion abgebrochen", "TORTERIO.RKV.RKVImport.doRaumPlot", Nothing, MsgTypes.Error, False, Nothing)
