@@ -209,7 +209,7 @@ Partial Public Class UC_RKVMainUI
             DoImport(False, sbStart, False)
             ' The file is named "RKVExport", then the timestamp from the format string, then
             ' ".RKVExp".
-            Dim filePath As String = IO.Path.Combine(RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory, "RKVExport" + Now.ToString("yyyyMMddhhmmss") + ".RKVExp")
+            Dim filePath As String = IO.Path.Combine(RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory, "RKVExport" + Now.ToString("yyyyMMddHHmmss") + ".RKVExp")
             Call UC_ExportDB.CloudExport(filePath, "", "", "", False, True, TORTERIOAcConn.AcadDocument_Current.Name)
             Try
                 ' If the temporary export file cannot be deleted, the error is ignored. Errors
