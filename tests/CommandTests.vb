@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports NUnit.Framework
 Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
@@ -171,6 +171,15 @@ Public Class CommandTests
         Click("sbStart")
         Assert.That(SavedRooms(), [Is].EqualTo({"101=20", "102=9"}))
         Assert.That(RKVConfigDb.RunQuery("SELECT DISTINCT CONFIG_ID FROM %SCHEMA%T_ITEMS_AREA").Rows(0)(0), [Is].EqualTo(1))
+        ' The rooms' layer locked: the geometry can't be read, so the stored rooms are not ended.
+        Dim locked = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101"), (10.0, 3.0, 3.0, "102")})
+        Using tr As Transaction = locked.Database.TransactionManager.StartTransaction()
+            CType(tr.GetObject(CType(tr.GetObject(locked.Database.LayerTableId, OpenMode.ForRead), LayerTable)("RAUM"), OpenMode.ForWrite), LayerTableRecord).IsLocked = True
+            tr.Commit()
+        End Using
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = locked
+        Click("sbStart")
+        Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM %SCHEMA%T_ITEMS_AREA WHERE END_DATE IS NOT NULL AND END_DATE <> ''"), [Is].EqualTo(0))
     End Sub
 
     Private Shared Function SavedRooms() As String()

@@ -1,4 +1,4 @@
-Imports Bricscad.ApplicationServices
+﻿Imports Bricscad.ApplicationServices
 Imports Bricscad.PlottingServices
 Imports Bricscad.Publishing
 Imports Teigha.DatabaseServices
@@ -332,10 +332,10 @@ Public Class RKVImport
                             checkDwgNames = GetDwgNames2ResObjs(ResultObjects, RKVCurrentSettings.getSharedInstance.RKVConfig_CheckLastPathToleranceIgnoreGewerke)
                         End If
 
-                        ' This assignment replaces boolcheck. DoCheckOnly skips the drawing-name
-                        ' dialog. The value set here decides whether the view, check, database and
+                        ' An earlier failure stays. DoCheckOnly skips the drawing-name dialog.
+                        ' The value set here decides whether the view, check, database and
                         ' export steps below run.
-                        boolcheck = DoCheckOnly OrElse DwgNameCheck(checkDwgNames, ACADDoc.Name)
+                        boolcheck = boolcheck AndAlso (DoCheckOnly OrElse DwgNameCheck(checkDwgNames, ACADDoc.Name))
 
                         'look id combined export
                         If boolcheck Then

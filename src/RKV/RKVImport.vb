@@ -482,10 +482,10 @@ Public Class RKVImport
                             End If
 
 
-                            ' DoCheckOnly short-circuits the OrElse, so in check-only runs no
-                            ' dialog appears and dwgOpenErr is set to False at this point;
-                            ' otherwise the flag follows the outcome of DwgNameCheck.
-                            dwgOpenErr = Not (DoCheckOnly OrElse DwgNameCheck(myresultIDObject, acDoc.Name))
+                            ' An earlier error stays. DoCheckOnly short-circuits the OrElse, so in
+                            ' check-only runs no dialog appears; otherwise the flag follows the
+                            ' outcome of DwgNameCheck.
+                            dwgOpenErr = dwgOpenErr OrElse Not (DoCheckOnly OrElse DwgNameCheck(myresultIDObject, acDoc.Name))
 
                             ' Ab hier OK
 
