@@ -103,6 +103,7 @@ and attValImp.PLAN_ELEMENT_ATTRIBUTE_ID is not null AND PLAN_FILE_NAME='%FILENAM
         Dim tr As Teigha.DatabaseServices.Transaction = Nothing
         ' Only messages added after this ID are checked and shown in the Finally block.
         Dim lastMessageID As Long = TORTERIOMessaging.MessagesLastID()
+        Dim processedRows As New List(Of Guid)
         Try
             Dim cCurrent As Boolean = True
             docCurrent = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
@@ -130,13 +131,15 @@ and attValImp.PLAN_ELEMENT_ATTRIBUTE_ID is not null AND PLAN_FILE_NAME='%FILENAM
 
                     dbAtt.TextString = newVal
 
-                    ' The import row is marked processed inside the loop, before the drawing
-                    ' transaction commits.
-                    RKV.RKVConfigDb.RunNonQuery("UPDATE [RKV].[T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP] SET VALUE_PROCESSED=1 WHERE ROW_ID='" & guidRowID.ToString & "'", True)
+                    ' The import row is marked processed once the drawing transaction has committed.
+                    processedRows.Add(guidRowID)
 
                 End If
             Next
             tr.Commit()
+            For Each guidRowID As Guid In processedRows
+                RKV.RKVConfigDb.RunNonQuery("UPDATE [RKV].[T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP] SET VALUE_PROCESSED=1 WHERE ROW_ID='" & guidRowID.ToString & "'", True)
+            Next
             docLock.Dispose()
             docLock = Nothing
         Catch ex

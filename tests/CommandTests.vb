@@ -780,10 +780,11 @@ Public Class CommandTests
         Dim dox As Control = RKV_UiMain.pRKVDoxConn
         Click("btn_DB_export_test")
         ' The changed value comes in for the attribute of the plan instance just written.
-        Dim attributeId = RKVConfigDb.RunSkalar("SELECT a.PLAN_ELEMENT_ATTRIBUTE_ID FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES a " &
-                                                "JOIN RKV.T_PLAN_ELEMENT_INSTANCES e ON a.PLAN_ELEMENT_INSTANCE_ID = e.PLAN_ELEMENT_INSTANCE_ID " &
-                                                "JOIN RKV.T_PLAN_INSTANCES i ON e.PLAN_INSTANCE_ID = i.PLAN_INSTANCE_ID " &
-                                                "JOIN RKV.T_PLAN_DEFINITIONS d ON i.PLAN_ID = d.PLAN_ID WHERE d.PLAN_FILE_NAME = 'DG.dwg' AND i.END_DATE IS NULL")
+        Dim attributeIds As String = "SELECT a.PLAN_ELEMENT_ATTRIBUTE_ID FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES a " &
+                                     "JOIN RKV.T_PLAN_ELEMENT_INSTANCES e ON a.PLAN_ELEMENT_INSTANCE_ID = e.PLAN_ELEMENT_INSTANCE_ID " &
+                                     "JOIN RKV.T_PLAN_INSTANCES i ON e.PLAN_INSTANCE_ID = i.PLAN_INSTANCE_ID " &
+                                     "JOIN RKV.T_PLAN_DEFINITIONS d ON i.PLAN_ID = d.PLAN_ID WHERE d.PLAN_FILE_NAME = 'DG.dwg' AND i.END_DATE IS NULL"
+        Dim attributeId = RKVConfigDb.RunSkalar(attributeIds)
         RKVConfigDb.RunNonQueryParams("INSERT INTO RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP (ROW_ID, PLAN_ELEMENT_ATTRIBUTE_ID, VALUE_STRING) VALUES ('99999999-9999-9999-9999-999999999999', @Att, 'Speis')", True, "@Att", attributeId.ToString)
         Click("cmd_LoadChanges")
         Dim grid As DataGridView = dox.Controls.Find("dgChanges", True)(0)
@@ -791,6 +792,22 @@ Public Class CommandTests
         StartTests.WithDialogsClosed(Sub() grid.ContextMenuStrip.Items(0).PerformClick())
         Assert.That(AttributeValues(doc), [Is].EqualTo({"RAUMNAME=Speis"}))
         Assert.That(RKVConfigDb.RunSkalar("SELECT VALUE_PROCESSED FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP WHERE ROW_ID = '99999999-9999-9999-9999-999999999999'"), [Is].EqualTo(1))
+        ' Two rows, one of whose attributes is gone from the drawing: nothing is taken over, no row marked processed.
+        doc = ActivateDrawingWithBlock({("RAUMNAME", "Küche"), ("RAUMNR", "101")}, "RAUMSTEMPEL", "/plans/DG.dwg")
+        Click("btn_DB_export_test")
+        For Each row As Data.DataRow In RKVConfigDb.RunQuery(attributeIds).Rows
+            RKVConfigDb.RunNonQueryParams("INSERT INTO RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP (ROW_ID, PLAN_ELEMENT_ATTRIBUTE_ID, VALUE_STRING) VALUES (UUID(), @Att, 'neu')", True, "@Att", row(0).ToString)
+        Next
+        Click("cmd_LoadChanges")
+        grid.SelectAll()
+        Dim lastRow As Data.DataRow = CType(grid.SelectedRows(grid.SelectedRows.Count - 1).DataBoundItem, Data.DataRowView).Row
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            tr.GetObject(doc.Database.GetObjectId(False, New Handle(Convert.ToInt64(CStr(lastRow("FOREIGN_KEY")), 16)), 0), OpenMode.ForWrite).Erase()
+            tr.Commit()
+        End Using
+        StartTests.WithDialogsClosed(Sub() grid.ContextMenuStrip.Items(0).PerformClick())
+        Assert.That(AttributeValues(doc, Function(a) a.TextString), Has.None.EqualTo("neu"))
+        Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP WHERE VALUE_STRING = 'neu' AND VALUE_PROCESSED = 1"), [Is].EqualTo(0))
     End Sub
 
     <Test>
