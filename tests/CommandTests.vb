@@ -808,6 +808,7 @@ Public Class CommandTests
         StartTests.WithDialogsClosed(Sub() grid.ContextMenuStrip.Items(0).PerformClick())
         Assert.That(AttributeValues(doc, Function(a) a.TextString), Has.None.EqualTo("neu"))
         Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP WHERE VALUE_STRING = 'neu' AND VALUE_PROCESSED = 1"), [Is].EqualTo(0))
+        RKVConfigDb.RunNonQuery("DELETE FROM RKV.T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP WHERE VALUE_STRING = 'neu'")
     End Sub
 
     <Test>
