@@ -155,9 +155,10 @@ Public Class F_ErrOutput
                                 tr = curDoc.TransactionManager.StartTransaction()
                             End If
                             Dim pExt As Extents3d = curRKVResultObj.getExtents(tr, False)
-                            ' Degenerate extents, such as those of a point, would give a zero-size
-                            ' view. For example, a point at (10,10) becomes (9,9)-(11,11).
-                            If mmath.GetDist2d(pExt.MinPoint, pExt.MaxPoint) < mmath.Tolerance Then
+                            ' Degenerate extents, such as those of a point or of a horizontal or vertical
+                            ' line, would give a view of zero height or width. For example, a point at
+                            ' (10,10) becomes (9,9)-(11,11).
+                            If pExt.MaxPoint.X - pExt.MinPoint.X < mmath.Tolerance OrElse pExt.MaxPoint.Y - pExt.MinPoint.Y < mmath.Tolerance Then
                                 pExt = New Extents3d(New Point3d(pExt.MinPoint.X - 1, pExt.MinPoint.Y - 1, 0), New Point3d(pExt.MaxPoint.X + 1, pExt.MaxPoint.Y + 1, 0))
                             End If
 
@@ -213,6 +214,11 @@ Public Class F_ErrOutput
             ' Only the children of the first file node are marked.
             If Me.TREE_ErrObjs.Nodes.Count > 0 AndAlso Me.TREE_ErrObjs.Nodes.Item(0).Nodes.Count > 0 Then
                 Dim acDoc As Document = TORTERIOAcConn.AcadDocument_Current
+                ' The markers go into the current document, so the errors of another file are refused.
+                If Me.TREE_ErrObjs.Nodes.Item(0).Text <> acDoc.Name Then
+                    MsgBox("Element liegt nicht im aktuellen Dokument." + vbNewLine + "Bitte vorerst Datei öffnen und aktiv schalten.")
+                    Exit Sub
+                End If
                 docLock = acDoc.LockDocument
                 tr = acDoc.TransactionManager.StartTransaction()
 

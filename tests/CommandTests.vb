@@ -141,9 +141,17 @@ Public Class CommandTests
         Dim doc = CheckedDrawing()
         Click("CMD_RKVImport_ErrorObjectsShow")
         Dim errorList As Form = System.Windows.Forms.Application.OpenForms.OfType(Of F_ErrOutput).Single
+        Dim markError As Action = Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(errorList.Controls.Find("CMD_MarkError", True)(0), {EventArgs.Empty})
         Try
-            Dim dialogs = StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(errorList.Controls.Find("CMD_MarkError", True)(0), {EventArgs.Empty}))
-            Assert.That(dialogs, [Is].Empty)
+            ' Another drawing current: its errors are not those of the list, so nothing is marked in it.
+            Dim other = ActivateDrawingWithBlock({("ID", "R101")}, "RAUMSTEMPEL", "/plans/OG.dwg")
+            Assert.That(StartTests.WithDialogsClosed(markError).Single, Does.StartWith("Element liegt nicht im aktuellen Dokument"))
+            Using tr As Transaction = other.Database.TransactionManager.StartTransaction()
+                Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(other.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead)
+                Assert.That(ms.Cast(Of ObjectId).Count, [Is].EqualTo(1))
+            End Using
+            Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
+            Assert.That(StartTests.WithDialogsClosed(markError), [Is].Empty)
         Finally
             errorList.Close()
         End Try
@@ -152,6 +160,26 @@ Public Class CommandTests
             Dim markers = ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference).Select(Function(br) br.Name & "@" & br.Layer)
             Assert.That(markers, [Is].EqualTo(Enumerable.Repeat("TORTERIO_NORM_AUSWERTUNG@TORTERIO_NORM_ANMERKUNG", 3)))
         End Using
+    End Sub
+
+    <Test>
+    Public Sub ZoomToAHorizontalLineOfTheErrorListGivesAViewOfSomeHeight()
+        PaletteWithConfigRaumbuch()
+        Dim doc = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101")})
+        Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = doc
+        Dim lineId As ObjectId = GeomLibTests.Read(doc)(0).pOrigEntID
+        F_ErrOutput.setErrObjList(New List(Of RKVBase.RKVResultObj) From {New RKVBase.RKVResultLine With {.pPoints = New Point3dCollection({New Point3d(0, 2, 0), New Point3d(8, 2, 0)}), .pAcadDocName = doc.Name, .pOrigEntInModelSpace = True, .pOrigEntID = lineId, .pErrString = "Linie"}})
+        Click("CMD_RKVImport_ErrorObjectsShow")
+        Dim errorList As Form = System.Windows.Forms.Application.OpenForms.OfType(Of F_ErrOutput).Single
+        Try
+            Dim tree As TreeView = errorList.Controls.Find("TREE_ErrObjs", True)(0)
+            tree.SelectedNode = tree.Nodes(0).Nodes(0)
+            Assert.That(StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(errorList.Controls.Find("CMD_ZoomToObject", True)(0), {EventArgs.Empty})), [Is].Empty)
+        Finally
+            errorList.Close()
+        End Try
+        Dim view = doc.Editor.GetCurrentView()
+        Assert.That({view.Width, view.Height}, [Is].EqualTo({20.0, 4.0}))
     End Sub
 
     <Test>
