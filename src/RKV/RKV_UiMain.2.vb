@@ -365,7 +365,7 @@ Namespace RKV
                 If TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(LastErrID) Then TORTERIOTools.TORTERIOMessaging.MessagesShow(LastErrID, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False, False)
 
                 pAcadDocMan = Application.DocumentManager
-                RKVCfgFromBlk()
+                If pRKVPalette IsNot Nothing Then RKVCfgFromBlk()
                 ' A repeated load attaches the handlers once, and a failed start, with no palette
                 ' to show, none.
                 RemoveHandler pAcadDocMan.DocumentActivated, AddressOf DocumentActivated
@@ -383,7 +383,7 @@ Namespace RKV
                     If pRKVExportDB.txtStructPath.Text = String.Empty Then
                         pRKVExportDB.txtStructPath.Text = Path.GetDirectoryName(TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Name)
                     End If
-                Catch ex As Exception
+                Catch ex As System.Exception
                 End Try
 
                 LoadCounter += 1
@@ -626,8 +626,8 @@ Namespace RKV
             End Sub
 
             ''' <summary>
-            ''' Shows the palette docked on the left and initializes the main controls. Exceptions
-            ''' are swallowed.
+            ''' Shows the palette docked on the left and initializes the main controls. A caught
+            ''' exception is added as a message, which RKVLoad shows.
             ''' </summary>
             Friend Shared Sub RKVLoadInternal()
                 Try
@@ -652,6 +652,7 @@ Namespace RKV
                     End If
 
                 Catch ex As Exception
+                    TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Start von RKV", "TORTERIO.RKV.RKV_UiMain.RKVCommands.RKVLoad", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
                 End Try
             End Sub
 

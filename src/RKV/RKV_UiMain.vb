@@ -458,7 +458,7 @@ Public Class RKV_UiMain
             pAcadDocMan = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
             ' Applies the active drawing's block settings right away, because the activation
             ' events only fire on later switches.
-            RKVCfgFromBlk()
+            If pRKVPalette IsNot Nothing Then RKVCfgFromBlk()
             ' A repeated load attaches the handlers once, and a failed start, with no palette to
             ' show, none.
             RemoveHandler pAcadDocMan.DocumentActivated, AddressOf DocumentActivated
@@ -476,7 +476,7 @@ Public Class RKV_UiMain
                 If pRKVExportDB.txtStructPath.Text = String.Empty Then
                     pRKVExportDB.txtStructPath.Text = System.IO.Path.GetDirectoryName(TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Name)
                 End If
-            Catch ex As Exception
+            Catch ex As System.Exception
             End Try
 
             LoadCounter = LoadCounter + 1
@@ -744,7 +744,7 @@ Public Class RKV_UiMain
 
         ''' <summary>
         ''' Shows the palette docked on the left and then lets the main UI finish setting up its
-        ''' controls. Exceptions are swallowed.
+        ''' controls. A caught exception is added as a message, which RKVLoad shows.
         ''' </summary>
         Friend Shared Sub RKVLoadInternal()
             Dim LastID As Long
@@ -768,6 +768,7 @@ Public Class RKV_UiMain
                     MsgBox("Ihre Lizenz ist leider abgelaufen. Wenden Sie sich bitte an die Musterfirma Technik um sie zu verlängern." & vbCrLf & "+43 000 0000000" & vbCrLf & "hotline@support.example", MsgBoxStyle.OkOnly, "Lizenz abgelaufen")
                 End If
             Catch ex As Exception
+                TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Start von RKV", "TORTERIO.RKV.RKV_UiMain.RKVCommands.RKVLoad", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
             End Try
         End Sub
 
