@@ -1,4 +1,4 @@
-﻿Imports Bricscad.ApplicationServices
+Imports Bricscad.ApplicationServices
 Imports Bricscad.PlottingServices
 Imports Bricscad.Publishing
 Imports Teigha.DatabaseServices
@@ -46,10 +46,9 @@ Public Class RKVImport
             Dim parts As String() = strColl.Split(";".ToCharArray())
 
             For Each igGw In parts
-                ' StringDictionary keys ignore case. Add throws on a repeated key, such as "3;3",
-                ' and nothing here catches it. An empty entry from a trailing ";" is added as an
-                ' empty key.
-                IgnDict.Add(igGw, igGw)
+                ' StringDictionary keys ignore case. A repeated key, such as "3;3", is kept once.
+                ' An empty entry from a trailing ";" is added as an empty key.
+                IgnDict(igGw) = igGw
             Next
         End If
 
@@ -70,7 +69,7 @@ Public Class RKVImport
                             If resultStr <> String.Empty Then
                                 ' A name that is already in the list, ignoring case, is not added
                                 ' again. Names keep their first-seen order.
-                                If Not (rstring.ToUpper.Contains(resultStr.ToUpper)) Then
+                                If Not ((";" & rstring).ToUpper.Contains(";" & resultStr.ToUpper & ";")) Then
                                     rstring = rstring & resultStr & ";"
                                 End If
 
@@ -284,12 +283,13 @@ Public Class RKVImport
                     ' Additional functions run whatever boolcheck holds at this point.
                     If ConfigItem.Execute_AddFuncIDs <> String.Empty Then
 
-                        ' Commas and semicolons both separate IDs. CInt throws on an empty or
-                        ' non-numeric entry, such as the one after the ";" in "3;". That throw
+                        ' Commas and semicolons both separate IDs. A blank entry, such as the one
+                        ' after the ";" in "3;", is skipped. CInt throws on a non-numeric one. That throw
                         ' happens outside the inner Try, so the outer handler ends the work on
                         ' this drawing.
                         Dim addFuncIDStrArray As String() = ConfigItem.Execute_AddFuncIDs.Replace(",", ";").Split(";".ToCharArray())
                         For Each addfuncidstr As String In addFuncIDStrArray
+                            If addfuncidstr.Trim = String.Empty Then Continue For
                             ' SelectedItem is shared state and is overwritten for each ID.
                             RKVAddFuncItem.SelectedItem = RKVAddFuncItem.GetAddFuncItemByID(CInt(addfuncidstr))
                             If RKVAddFuncItem.SelectedItem IsNot Nothing Then
@@ -433,7 +433,7 @@ Public Class RKVImport
 
                     saveLog(ACADDoc, ResultObjects, RKVSettings, GewerkItems, SaveToDB, RKVViewExport, Layouts2Export, dtToday, dtTime)
                     If RKVConfigDb.RKVConfig_MdbFullFileName.ToLower Like "*.webdef" Then
-                        If SaveToDB OrElse RKVViewExport Then
+                        If boolcheck AndAlso (SaveToDB OrElse RKVViewExport) Then
                             Dim folderTmp = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "tempExp")
                             RKVGeomLib.CleanTmpDir(folderTmp)
                             Dim folderDWFExp = System.IO.Path.Combine(folderTmp, "RKVView")
@@ -546,11 +546,13 @@ Public Class RKVImport
                             ' "Plan.RKVExp".
                             Dim strRKVExportPath As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(ACADDWGName), System.IO.Path.GetFileNameWithoutExtension(ACADDWGName) & ".RKVExp")
 
-                            zip.Save(strRKVExportPath)
+                            Using zip
+                                zip.Save(strRKVExportPath)
+                            End Using
 
                             ' Callers cannot await an Async Sub. It returns at its first Await, so
-                            ' doImport moves on while the upload runs, and upload errors are not
-                            ' seen here.
+                            ' doImport moves on while the upload runs, and the upload reports its
+                            ' errors itself.
                             UploadRKVExport(strRKVExportPath)
 
                         End If
@@ -625,7 +627,7 @@ Public Class RKVImport
 
 
                         For myindex As Integer = 0 To selSet.Count - 1
-                            Dim obj As BlockReference = getObjectByObjectID(ACADTrans, selSet.GetObjectIds(myindex), OpenMode.ForRead)
+                            Dim obj As BlockReference = selSet.GetObjectIds(myindex).Open(OpenMode.ForRead)
                             result.Add(obj)
                         Next
 
@@ -634,8 +636,8 @@ Public Class RKVImport
                 Catch ex As Exception
                     TORTERIOMessaging.MessageAdd("Fehler bei Konfigurationsblock-Suche", "TORTERIO.RKV.RKVImport.getKonfigBlocks", ex, TORTERIOMessaging.MsgTypes.Everything)
                 Finally
-                    ' Disposing without Commit ends the transaction. The blocks were only opened
-                    ' for read.
+                    ' Disposing without Commit ends the transaction. The blocks were opened
+                    ' outside it and stay open for read until the caller disposes them.
                     If ACADTrans IsNot Nothing Then
                         ACADTrans.Dispose()
                         ACADTrans = Nothing
@@ -796,17 +798,23 @@ Public Class RKVImport
         'RKV Package hochladen
         Dim urlRKVExp = RKVConfigDb.apiurlBase & "/UploadPlanPackage"
 
-        Using httpClient As New HttpClient()
+        ' Nobody awaits this Async Sub, so a failure or an error status is reported here.
+        Try
+            Using httpClient As New HttpClient()
 
-            httpClient.DefaultRequestHeaders.Authorization = New AuthenticationHeaderValue("Bearer", RKVConfigDb.apiurltoken)
-            Dim formData As MultipartFormDataContent = New MultipartFormDataContent()
-            formData.Add(New StringContent(IO.Path.GetFileName(Filename)), "name")
-            Dim fileContent = New ByteArrayContent(IO.File.ReadAllBytes(Filename))
-            fileContent.Headers().ContentType = New MediaTypeHeaderValue("application/octet-stream")
-            formData.Add(fileContent, "file", IO.Path.GetFileName(Filename))
-            Dim reply = Await httpClient.PostAsync(urlRKVExp, formData)
-            Dim res = Await reply.Content.ReadAsStringAsync()
-        End Using
+                httpClient.DefaultRequestHeaders.Authorization = New AuthenticationHeaderValue("Bearer", RKVConfigDb.apiurltoken)
+                Dim formData As MultipartFormDataContent = New MultipartFormDataContent()
+                formData.Add(New StringContent(IO.Path.GetFileName(Filename)), "name")
+                Dim fileContent = New ByteArrayContent(IO.File.ReadAllBytes(Filename))
+                fileContent.Headers().ContentType = New MediaTypeHeaderValue("application/octet-stream")
+                formData.Add(fileContent, "file", IO.Path.GetFileName(Filename))
+                Dim reply = Await httpClient.PostAsync(urlRKVExp, formData)
+                Dim res = Await reply.Content.ReadAsStringAsync()
+                If Not reply.IsSuccessStatusCode Then TORTERIOMessaging.MessageAdd("Fehler beim Hochladen von '" & Filename & "' (" & CInt(reply.StatusCode) & "): " & res, "TORTERIO.RKV.RKVImport.UploadRKVExport", Nothing, TORTERIOMessaging.MsgTypes.Everything, True)
+            End Using
+        Catch ex As Exception
+            TORTERIOMessaging.MessageAdd("Fehler beim Hochladen von '" & Filename & "'", "TORTERIO.RKV.RKVImport.UploadRKVExport", ex, TORTERIOMessaging.MsgTypes.Everything, True)
+        End Try
     End Sub
 
 End Class

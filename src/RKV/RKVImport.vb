@@ -72,7 +72,7 @@ Public Class RKVImport
             ' the results of trades 3 and 7 out of the lookup.
             Dim myIgnoreArr() As String = ignoreGewerke.Split(";".ToCharArray)
             For Each myIg As String In myIgnoreArr
-                myIgnores.Add(myIg, myIg)
+                myIgnores(myIg) = myIg
             Next
         End If
         ' Gets one text line per looked-up ID that has a recorded drawing, for the log file;
@@ -98,10 +98,10 @@ Public Class RKVImport
                 If Not oVal Is Nothing Then
                     Dim oS As String = oVal.ToString
                     If oS <> String.Empty Then
-                        ' A name is appended only if it does not already occur in the accumulated
+                        ' A name is appended only if it is not yet an entry of the accumulated
                         ' text, compared upper-cased, so each drawing is listed once in the
                         ' result.
-                        If Not dwgsStr.ToUpper.Contains(oS.ToUpper) Then
+                        If Not (";" & dwgsStr).ToUpper.Contains(";" & oS.ToUpper & ";") Then
                             dwgsStr &= oS & ";"
                         End If
                         myNoIDDrawingList &= "ID: '" & myResObj.pIDResultValue & "' Gewerk: " & CStr(myResObj.GewerkID) & " DWG: " & oS & vbCrLf
@@ -405,10 +405,11 @@ Public Class RKVImport
                             ' Configured extra functions run before any results are collected.
                             ' Commas and semicolons are both accepted as separators, so "4,9;12"
                             ' runs functions 4, 9 and 12 in that order. Each entry is parsed with
-                            ' CInt, so a blank or non-numeric entry throws and the outer Catch
-                            ' abandons the whole drawing.
+                            ' CInt, so a non-numeric entry throws and the outer Catch abandons
+                            ' the whole drawing. A blank entry is skipped.
                             Dim addFuncIDStr() As String = ConfigItem.Execute_AddFuncIDs.Replace(",", ";").Split(";".ToCharArray)
                             For Each addFuncID As String In addFuncIDStr
+                                If addFuncID.Trim = String.Empty Then Continue For
                                 ' SelectedItem is shared static state; it is overwritten for each
                                 ' ID and left pointing at the last one looked up.
                                 RKVAddFuncItem.SelectedItem = RKVAddFuncItem.GetAddFuncItemByID(CInt(addFuncID))
@@ -603,7 +604,7 @@ Public Class RKVImport
                                 myIsoLayouts, Now.ToString("yyyyMMdd"), Now.ToString("HHmmss"))
 
                         ' Bei Webdefinition die Exportdaten packen und übertragen
-                        If RKVConfigDb.RKVConfig_MdbFullFileName.ToLower Like "*.webdef" AndAlso (SaveToDB OrElse RKVViewExport) Then
+                        If Not dwgOpenErr AndAlso RKVConfigDb.RKVConfig_MdbFullFileName.ToLower Like "*.webdef" AndAlso (SaveToDB OrElse RKVViewExport) Then
 
                             ' Web packaging needs the writing or export flag. The temporary folder
                             ' under the add-in directory is passed to CleanTmpDir first, and its
@@ -698,7 +699,9 @@ Public Class RKVImport
                             Dim zip As New ZipFile()
                             zip.AddDirectory(tmpExpDir)
                             Dim zipFileName As String = Path.Combine(Path.GetDirectoryName(dwgFullName), Path.GetFileNameWithoutExtension(dwgFullName) & ".RKVExp")
-                            zip.Save(zipFileName)
+                            Using zip
+                                zip.Save(zipFileName)
+                            End Using
                             ' UploadRKVExport is an Async Sub, so this call returns when the
                             ' upload reaches its first Await and the loop goes on with the next
                             ' drawing while the transfer runs; its outcome is not reported back
@@ -804,9 +807,10 @@ Public Class RKVImport
 
                         Dim id As Integer
                         ' GetObjectIds is called on each pass and indexed by id, so the id-th
-                        ' selected object is opened for reading and added to the list.
+                        ' selected object is opened for reading and added to the list. It is
+                        ' opened outside the transaction and stays open until the caller disposes it.
                         For id = 0 To AcSelSet.Count - 1
-                            Dim blr As BlockReference = TORTERIOAcTools.getObjectByObjectID(acTrans, AcSelSet.GetObjectIds(id), OpenMode.ForRead)
+                            Dim blr As BlockReference = AcSelSet.GetObjectIds(id).Open(OpenMode.ForRead)
                             getKonfigBlocks.Add(blr)
                         Next id
 
@@ -1378,21 +1382,27 @@ Public Class RKVImport
         ' memory first. As an Async Sub it gives callers nothing to wait on; the client is
         ' disposed once the response body has been read.
         Dim myapiEndpoint As String = RKVConfigDb.apiurlBase & "/UploadPlanPackage"
-        Using client As New System.Net.Http.HttpClient()
-            client.DefaultRequestHeaders.Authorization = New System.Net.Http.Headers.AuthenticationHeaderValue("Bearer", RKVConfigDb.apiurltoken)
-            Dim content As New System.Net.Http.MultipartFormDataContent()
+        ' Nobody awaits this Async Sub, so a failure or an error status is reported here.
+        Try
+            Using client As New System.Net.Http.HttpClient()
+                client.DefaultRequestHeaders.Authorization = New System.Net.Http.Headers.AuthenticationHeaderValue("Bearer", RKVConfigDb.apiurltoken)
+                Dim content As New System.Net.Http.MultipartFormDataContent()
 
-            ' Machien data in form to send via web request
-            content.Add(New System.Net.Http.StringContent(IO.Path.GetFileName(Filename)), "name")
-            Dim mybytecont As New System.Net.Http.ByteArrayContent(File.ReadAllBytes(Filename))
-            mybytecont.Headers.ContentType = New System.Net.Http.Headers.MediaTypeHeaderValue("application/octet-stream")
-            content.Add(mybytecont, "file", IO.Path.GetFileName(Filename))
+                ' Machien data in form to send via web request
+                content.Add(New System.Net.Http.StringContent(IO.Path.GetFileName(Filename)), "name")
+                Dim mybytecont As New System.Net.Http.ByteArrayContent(File.ReadAllBytes(Filename))
+                mybytecont.Headers.ContentType = New System.Net.Http.Headers.MediaTypeHeaderValue("application/octet-stream")
+                content.Add(mybytecont, "file", IO.Path.GetFileName(Filename))
 
-            ' Send to server
-            Dim resp As System.Net.Http.HttpResponseMessage = Await client.PostAsync(myapiEndpoint, content)
-            Dim sres As String = Await resp.Content.ReadAsStringAsync
+                ' Send to server
+                Dim resp As System.Net.Http.HttpResponseMessage = Await client.PostAsync(myapiEndpoint, content)
+                Dim sres As String = Await resp.Content.ReadAsStringAsync
+                If Not resp.IsSuccessStatusCode Then MessageAdd("Fehler beim Hochladen von '" & Filename & "' (" & CInt(resp.StatusCode) & "): " & sres, "TORTERIO.RKV.RKVImport.UploadRKVExport", Nothing, MsgTypes.Error, True)
 
-        End Using
+            End Using
+        Catch ex As Exception
+            MessageAdd("Fehler beim Hochladen von '" & Filename & "'", "TORTERIO.RKV.RKVImport.UploadRKVExport", ex, MsgTypes.Error, True)
+        End Try
 
     End Sub
 

@@ -91,6 +91,10 @@ Namespace Teigha.DatabaseServices
                 Return Obj.pDb
             End Get
         End Property
+        ''' <summary>Opens the object outside any transaction.</summary>
+        Public Function Open(mode As OpenMode) As DBObject
+            Return Transaction.OpenObject(Obj, mode, False, False, Nothing)
+        End Function
         ''' <summary>Opens the object in the top transaction of its database.</summary>
         Public Function GetObject(mode As OpenMode) As DBObject
             Return GetObject(mode, False, False)
