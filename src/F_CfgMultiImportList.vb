@@ -26,9 +26,9 @@ Public Class F_CfgMultiImportList
 
         Catch ex As Exception
         End Try
-        ' A cancelled or failed folder dialog clears the path and leaves only the root in the
-        ' tree. The text box is bound to the RKVImport_MultiimpPath setting, so the new value is
-        ' written into it too.
+        ' A cancelled or failed folder dialog keeps the path and the tree. The text box is bound
+        ' to the RKVImport_MultiimpPath setting, so a new value is written into it too.
+        If acp_path = "" Then Exit Sub
         txt_MultiImportPath.Text = acp_path
         RegenFileList()
     End Sub

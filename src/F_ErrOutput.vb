@@ -243,7 +243,7 @@ Public Class F_ErrOutput
                 tr.Commit()
             End If
         Catch ex As Exception
-
+            MsgBox("Fehler beim Markieren der Elemente" + vbNewLine + ex.Message)
         Finally
             If Not tr Is Nothing Then
                 tr.Dispose() : tr = Nothing

@@ -66,8 +66,8 @@ Public Class ImExportCfg
         Try
             Dim targetpath As String = IO.Path.Combine(IO.Path.GetDirectoryName(My.Application.Info.DirectoryPath), "ImExpCfgs.xml")
             Dim myFormatter As New SoapFormatter
-            ' An unset list, as after a failed load, leaves the stored file as it is.
-            If IO.File.Exists(targetpath) AndAlso cfgs IsNot Nothing Then
+            ' An unset list, as after a failed load, or a failed serialization leaves the stored file as it is.
+            If IO.File.Exists(targetpath) AndAlso cfgs IsNot Nothing AndAlso cfgs.Count = 0 Then
                 IO.File.Delete(targetpath)
             End If
             If Not cfgs Is Nothing AndAlso cfgs.Count > 0 Then
@@ -75,8 +75,9 @@ Public Class ImExportCfg
                 For Each citem As ImExportCfg In cfgs
                     mlist.Add(citem)
                 Next
-                Using stream As New IO.FileStream(targetpath, IO.FileMode.OpenOrCreate)
+                Using stream As New IO.MemoryStream
                     myFormatter.Serialize(stream, mlist)
+                    IO.File.WriteAllBytes(targetpath, stream.ToArray)
                 End Using
 
             End If

@@ -62,7 +62,8 @@ Public Class UC_RKVDevEnv
 
 
         Catch ex As Exception
-
+            cmbLayouts.DataSource = New List(Of TORTERIOLayout)
+            AcSendMessage("Fehler beim Lesen der Layouts: " & ex.Message, True, False, True)
         End Try
     End Sub
 
@@ -232,10 +233,10 @@ Public Class UC_RKVDevEnv
             ' changed.
             cT.Commit()
         Catch ex As Exception
-
+            MsgBox("Fehler beim Einfügen des Blocks." & vbCrLf & ex.Message)
         Finally
             ' Runs after Commit or after an exception. An exception disposes the transaction
-            ' without committing, so the insert is rolled back silently.
+            ' without committing, so the insert is rolled back.
             If cT IsNot Nothing Then cT.Dispose()
             If cT IsNot Nothing Then cT = Nothing
             If cDocLock IsNot Nothing Then cDocLock.Dispose()

@@ -78,6 +78,7 @@ and attValImp.PLAN_ELEMENT_ATTRIBUTE_ID is not null AND PLAN_FILE_NAME='%FILENAM
 
         'Mnü erzeugen
 
+        If mnuDoxChange IsNot Nothing Then mnuDoxChange.Dispose()
         mnuDoxChange = New ContextMenuStrip()
         ' The menu is built on load, so it is only there after changes have been loaded.
         mnuDoxChange.Items.Add("Änderung übernehmen", Nothing, AddressOf MarkElAsSolved)
@@ -137,6 +138,8 @@ and attValImp.PLAN_ELEMENT_ATTRIBUTE_ID is not null AND PLAN_FILE_NAME='%FILENAM
                 End If
             Next
             tr.Commit()
+            tr.Dispose()
+            tr = Nothing
             For Each guidRowID As Guid In processedRows
                 RKV.RKVConfigDb.RunNonQuery("UPDATE [RKV].[T_PLAN_ELEMENT_INSTANCE_ATTRIBUTES_VALUEIMP] SET VALUE_PROCESSED=1 WHERE ROW_ID='" & guidRowID.ToString & "'", True)
             Next

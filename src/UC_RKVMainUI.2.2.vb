@@ -208,7 +208,7 @@ Partial Public Class UC_RKVMainUI
             ' The local check runs first. The cloud export follows only if it did not throw.
             DoImport(False, sbStart, False)
 
-            Dim tempFilePath As String = Path.Combine(RKV.RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory, "RKVExport" & Now.ToString("yyyyMMddhhmmss") & ".RKVExp")
+            Dim tempFilePath As String = Path.Combine(RKV.RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory, "RKVExport" & Now.ToString("yyyyMMddHHmmss") & ".RKVExp")
             Dim csvFilename As String = ""
             Dim clientProjectFolder As String = ""
             Dim tempDir2 As String = ""

@@ -482,9 +482,8 @@ Partial Public Class UC_RKVMainUI
             If damitErgebnis = DialogResult.OK Then
                 strDir = pFBD.SelectedPath
             ElseIf damitErgebnis = DialogResult.Cancel Then
-                ' Cancel, and an exception in the dialog, both leave strDir empty. Assigning it
-                ' clears the text box, and the TextChanged handler then saves nothing because the
-                ' text is empty.
+                ' Cancel, and an exception in the dialog, both leave strDir empty. The text box
+                ' then keeps its path.
                 strDir = ""
             End If
 
@@ -493,7 +492,7 @@ Partial Public Class UC_RKVMainUI
                                                            "TORTERIO." + nameof([UC_RKVMainUI]) + "." + nameof([CMD_RKVImport_ImportMultiplePathSelect_Click]),
                                                             ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Import, False, Nothing)
         End Try
-        TXT_RKVImport_ImportMultiplePath.Text = strDir
+        If strDir <> "" Then TXT_RKVImport_ImportMultiplePath.Text = strDir
 
     End Sub
 
@@ -559,6 +558,7 @@ Partial Public Class UC_RKVMainUI
                 End If
             End If
         Catch ex As Exception
+            TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage("Fehler beim Lesen der Layouts: " & ex.Message, True, False, True)
         End Try
     End Sub
 
@@ -631,6 +631,7 @@ Partial Public Class UC_RKVMainUI
         If (Me.TXT_PlotFunctions_FileExtension.Text.Trim.Length > 0) Then
             If Not Me.TXT_PlotFunctions_FileExtension.Text.StartsWith(".") Then
                 Me.TXT_PlotFunctions_FileExtension.Text = "." & Me.TXT_PlotFunctions_FileExtension.Text
+                Me.TXT_PlotFunctions_FileExtension.SelectionStart = Me.TXT_PlotFunctions_FileExtension.TextLength
             End If
             My.Settings.RKVPlotFunctions_FileExtension = Me.TXT_PlotFunctions_FileExtension.Text
         Else

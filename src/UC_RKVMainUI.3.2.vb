@@ -300,20 +300,20 @@ Partial Public Class UC_RKVMainUI
             If TXT_RKVImport_ImportMultiplePath.Text.Length > 0 Then
                 tDialog.SelectedPath = TXT_RKVImport_ImportMultiplePath.Text
             End If
-            ' Cancel and a dialog error both leave the path empty. DoImport then switches multiple
-            ' import off.
+            ' Cancel and a dialog error both leave tPath empty. The text box then keeps its path.
             tDialogRes = tDialog.ShowDialog()
             If tDialogRes = DialogResult.OK Then
                 tPath = tDialog.SelectedPath
             ElseIf tDialogRes = DialogResult.Cancel Then
                 tPath = ""
             End If
+            tDialog.Dispose()
 
         Catch ex As Exception
             TORTERIOMessaging.MessageAdd("Fehler bei Verzeichnisauswahl-Dialog", "TORTERIO.UC_RKVMainUI.CMD_RKVImport_ImportMultiplePathSelect_Click", ex)
         End Try
 
-        TXT_RKVImport_ImportMultiplePath.Text = tPath
+        If tPath <> "" Then TXT_RKVImport_ImportMultiplePath.Text = tPath
 
     End Sub
 
@@ -358,6 +358,7 @@ Partial Public Class UC_RKVMainUI
                 'das gleiche File wurde erneut aktiviert
             End If
         Catch ex As Exception
+            TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage("Fehler beim Lesen der Layouts: " & ex.Message, True, False, True)
         End Try
 
     End Sub

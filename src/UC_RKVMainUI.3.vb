@@ -417,13 +417,14 @@ Partial Public Class UC_RKVMainUI
     ''' that error.
     ''' </summary>
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        Dim acadDocLock As Autodesk.AutoCAD.ApplicationServices.DocumentLock = Nothing
         Try
             Dim rkvSettings As RKV.RKVBase.RKVSettings = RKV.RKVCurrentSettings.getSharedInstance()
-            Dim acadDocLock As Autodesk.AutoCAD.ApplicationServices.DocumentLock = Nothing
             Dim acCurDwg As Autodesk.AutoCAD.ApplicationServices.Document = Nothing
             acCurDwg = TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current
             Dim liLayouts As List(Of RKV.TORTERIOLayout) = RKV.RKVExport.getDwfLayouts(acCurDwg, CType(COMB_RKVConfig_Selected.SelectedItem, RKV.RKVBase.RKVConfigItem).ExportDwfBlockName, CType(COMB_RKVConfig_Selected.SelectedItem, RKV.RKVBase.RKVConfigItem).ExportDwfBlockLayer)
             If Not liLayouts Is Nothing AndAlso liLayouts.Count > 0 Then
+                acadDocLock = acCurDwg.LockDocument()
                 Autodesk.AutoCAD.DatabaseServices.LayoutManager.Current.CurrentLayout = liLayouts(0).Layoutname
 
                 Dim acLayout As Autodesk.AutoCAD.Interop.Common.AcadLayout
@@ -442,6 +443,8 @@ Partial Public Class UC_RKVMainUI
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If acadDocLock IsNot Nothing Then acadDocLock.Dispose()
         End Try
     End Sub
 

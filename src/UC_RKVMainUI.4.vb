@@ -430,17 +430,18 @@ Partial Public Class UC_RKVMainUI
     ''' and is shown as a message box.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click
+        Dim tDwgLock As Bricscad.ApplicationServices.DocumentLock = Nothing
         Try
             Dim tRKVSettings As RKVSettings = RKVCurrentSettings.getSharedInstance
             Dim tmpLastIDStartProcess As Long = TORTERIOMessaging.MessagesLastID(255)
 
             Dim tDwg As Bricscad.ApplicationServices.Document = Nothing
-            Dim tDwgLock As Bricscad.ApplicationServices.DocumentLock = Nothing
 
             Dim tLayouts As List(Of RKV.TORTERIOLayout) = Nothing
             tDwg = TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current
             tLayouts = RKVExport.getDwfLayouts(tDwg, CType(COMB_RKVConfig_Selected.SelectedItem, RKVConfigItem).ExportDwfBlockName, CType(COMB_RKVConfig_Selected.SelectedItem, RKVConfigItem).ExportDwfBlockLayer)
             If Not tLayouts Is Nothing AndAlso tLayouts.Count > 0 Then
+                tDwgLock = tDwg.LockDocument()
                 ' The layout is set through the .NET LayoutManager and then again as the COM
                 ' document's ActiveLayout.
                 LayoutManager.Current.CurrentLayout = tLayouts(0).Layoutname
@@ -456,6 +457,8 @@ Partial Public Class UC_RKVMainUI
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If tDwgLock IsNot Nothing Then tDwgLock.Dispose()
         End Try
 
     End Sub

@@ -949,6 +949,10 @@ Public Class UC_RKVProperties
             Return True
         End Function
 
+        Public Overrides Function GetStandardValuesExclusive(ByVal context As System.ComponentModel.ITypeDescriptorContext) As Boolean
+            Return True
+        End Function
+
         Public Overrides Function GetStandardValues(ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
             ' The list shows the display texts and not the IDs. ConvertFrom maps the chosen text
             ' back to the ID that is stored.
@@ -969,10 +973,8 @@ Public Class UC_RKVProperties
                 End If
             Next
 
-            ' If the text matches no list entry, -1 is returned and the setter stores it as is.
-            ' This happens because GetStandardValuesExclusive is not overridden and keeps the
-            ' TypeConverter default of False, so the grid also accepts typed text that is not in
-            ' the list.
+            ' If the text matches no list entry, -1 is returned. GetStandardValuesExclusive keeps
+            ' the grid from accepting such text.
             Return ret_value
         End Function
 
@@ -1012,6 +1014,10 @@ Public Class UC_RKVProperties
         Private pArr() As String = {"Abbruch", "Warnung", "Ignorieren(nicht prüfen)"}
 
         Public Overloads Overrides Function GetStandardValuesSupported(ByVal context As System.ComponentModel.ITypeDescriptorContext) As Boolean
+            Return True
+        End Function
+
+        Public Overrides Function GetStandardValuesExclusive(ByVal context As System.ComponentModel.ITypeDescriptorContext) As Boolean
             Return True
         End Function
 
@@ -1069,14 +1075,17 @@ Public Class UC_RKVProperties
             Return True
         End Function
 
+        Public Overrides Function GetStandardValuesExclusive(ByVal context As System.ComponentModel.ITypeDescriptorContext) As Boolean
+            Return True
+        End Function
+
         Public Overrides Function GetStandardValues(ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
             Return New TypeConverter.StandardValuesCollection(pArr)
         End Function
 
         Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
             ' If the text matches no entry, the result stays True, which the list pairs with
-            ' "gegen Uhrzeigersinn". Typed text outside the list therefore switches the direction
-            ' to counter-clockwise.
+            ' "gegen Uhrzeigersinn".
             Dim ret_value As Boolean = True,
                 found As Boolean = False
 

@@ -189,6 +189,13 @@ Public Class CommandTests
         Assert.That(ErrorMarks(doc), [Is].Empty)
     End Sub
 
+    Private Shared Sub SetRoomLayerLocked(ByVal doc As Document, ByVal locked As Boolean)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            CType(tr.GetObject(CType(tr.GetObject(doc.Database.LayerTableId, OpenMode.ForRead), LayerTable)("RAUM"), OpenMode.ForWrite), LayerTableRecord).IsLocked = locked
+            tr.Commit()
+        End Using
+    End Sub
+
     <Test>
     Public Sub StartWritesTheRoomsToTheDatabase()
         PaletteWithConfigRaumbuch()
@@ -201,13 +208,48 @@ Public Class CommandTests
         Assert.That(RKVConfigDb.RunQuery("SELECT DISTINCT CONFIG_ID FROM %SCHEMA%T_ITEMS_AREA").Rows(0)(0), [Is].EqualTo(1))
         ' The rooms' layer locked: the geometry can't be read, so the stored rooms are not ended.
         Dim locked = GeomLibTests.Drawing({(0.0, 4.0, 5.0, "101"), (10.0, 3.0, 3.0, "102")})
-        Using tr As Transaction = locked.Database.TransactionManager.StartTransaction()
-            CType(tr.GetObject(CType(tr.GetObject(locked.Database.LayerTableId, OpenMode.ForRead), LayerTable)("RAUM"), OpenMode.ForWrite), LayerTableRecord).IsLocked = True
-            tr.Commit()
-        End Using
+        SetRoomLayerLocked(locked, True)
         Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = locked
         Click("sbStart")
         Assert.That(RKVConfigDb.RunSkalar("SELECT COUNT(*) FROM %SCHEMA%T_ITEMS_AREA WHERE END_DATE IS NOT NULL AND END_DATE <> ''"), [Is].EqualTo(0))
+    End Sub
+
+    <Test>
+    Public Sub StartInWebModeReportsAnUploadTheServerRefusesAndPacksNoFailedDrawing()
+        Dim listener As New Net.HttpListener
+        listener.Prefixes.Add("http://localhost:8766/")
+        listener.Start()
+        listener.BeginGetContext(Sub(ar)
+                                     Dim ctx = listener.EndGetContext(ar)
+                                     ctx.Response.StatusCode = 500
+                                     ctx.Response.Close()
+                                 End Sub, Nothing)
+        Dim webdef As String = IO.Path.Combine(IO.Path.GetTempPath(), "rkv web.webdef")
+        IO.File.WriteAllLines(webdef, IO.File.ReadAllLines(IO.Path.ChangeExtension(ConfigDbTests.ShippedConfigFile, Nothing).Replace("_local", "_web.webdef")).Select(Function(l) If(l.StartsWith("apiurl="), "apiurl=http://localhost:8766", l)))
+        Try
+            ' The upload runs on after the start has returned; its reply comes in while the messages are pumped.
+            Dim dialogs = StartWithRkvViewExportOnADrawingFile(Function() StartTests.WithDialogsClosed(Sub()
+                                                           ConfigDbTests.Find("CMB_RKVConfig_MdbFullFileName").Text = webdef
+                                                           CType(ConfigDbTests.Find("COMB_RKVConfig_Selected"), ComboBox).SelectedIndex = 1
+                                                           GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(RKV_UiMain.pRKVMainUI.FindForm.Controls.Find("sbStart", True)(0), {EventArgs.Empty})
+                                                           Dim until As Date = Now.AddSeconds(3)
+                                                           Do While Now < until
+                                                               System.Windows.Forms.Application.DoEvents() : Threading.Thread.Sleep(50)
+                                                           Loop
+                                                       End Sub))
+            Assert.That(dialogs, Has.Some.Contains("Fehler beim Hochladen"))
+            ' The rooms' layer locked: the geometry can't be read, so no package is made.
+            Dim package As String = IO.Path.Combine(PlanFolder, "Og2.RKVExp")
+            IO.File.Delete(package)
+            Dim doc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+            SetRoomLayerLocked(doc, True)
+            Click("sbStart")
+            SetRoomLayerLocked(doc, False)
+            Assert.That(IO.File.Exists(package), [Is].False)
+        Finally
+            listener.Close()
+            ConfigDbTests.ChooseShippedConfigFile()
+        End Try
     End Sub
 
     Private Shared Function SavedRooms() As String()
@@ -860,6 +902,9 @@ Public Class CommandTests
         Click("cmdStart")
         ImExportCfg.cfgs.Add(New ImExportCfg(False, "/proj/", exportFile, ";", False, False) With {.Name = "Projekt B"}, "Projekt B")
         ImExportCfg.SaveCfgs()
+        ' A save that fails on an entry keeps the stored configs.
+        ImExportCfg.cfgs.Add(New Object, "Projekt C")
+        StartTests.WithDialogsClosed(Sub() ImExportCfg.SaveCfgs())
         ImExportCfg.cfgs = Nothing
         ' A save with the list unset, as after a failed load, keeps the stored configs.
         ImExportCfg.SaveCfgs()
@@ -952,11 +997,11 @@ Public Class CommandTests
     End Sub
 
     <Test>
-    Public Sub MultiImportFolderSelectCancelledEmptiesTheFolder()
+    Public Sub MultiImportFolderSelectCancelledKeepsTheFolder()
         PaletteShownByRKVLoad()
         ConfigDbTests.Find("TXT_RKVImport_ImportMultiplePath").Text = IO.Path.GetTempPath()
         Click("CMD_RKVImport_ImportMultiplePathSelect")
-        Assert.That(ConfigDbTests.Find("TXT_RKVImport_ImportMultiplePath").Text, [Is].Empty)
+        Assert.That(ConfigDbTests.Find("TXT_RKVImport_ImportMultiplePath").Text, [Is].EqualTo(IO.Path.GetTempPath()))
     End Sub
 
     <Test>
@@ -982,12 +1027,18 @@ Public Class CommandTests
         StartTests.WithDialogsClosed(Sub() ActivateDrawingWithBlock({}, drawingName:="/plans/KG.dwg"))
         Assert.That(palette.Visible, [Is].True)
         ' A load after a failed start, with no palette, leaves the drawing switches alone.
+        Dim exportField = GetType(RKV_UiMain).GetField("pRKVExportDB", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim mainUI = RKV_UiMain.pRKVMainUI, exportTab = exportField.GetValue(Nothing)
+        RKV_UiMain.pRKVMainUI = Nothing
+        exportField.SetValue(Nothing, Nothing)
         field.SetValue(Nothing, Nothing)
         Try
             StartTests.WithDialogsClosed(Sub() RKV_UiMain.RKVCommands.RKVLoad())
             StartTests.WithDialogsClosed(Sub() ActivateDrawingWithBlock({}, drawingName:="/plans/DG.dwg"))
         Finally
             field.SetValue(Nothing, palette)
+            RKV_UiMain.pRKVMainUI = mainUI
+            exportField.SetValue(Nothing, exportTab)
         End Try
     End Sub
 
