@@ -181,7 +181,7 @@ Partial Public Class UC_RKVMainUI
         DoImport(True, sender, False)
     End Sub
 
-    Private Sub SplitButton1_Click(sender As Object, e As EventArgs)
+    Private Sub RepeatLastStart_Click(sender As Object, e As EventArgs)
         ' Repeats whichever start item was chosen last. Before either item has been used, it falls
         ' back to the local start.
         Select Case m_LastStartClick
@@ -193,7 +193,7 @@ Partial Public Class UC_RKVMainUI
                 cmsiStart.PerformClick()
         End Select
     End Sub
-    Private Sub StartToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles cmsiStart.Click
+    Private Sub cmsiStart_Click(sender As Object, e As EventArgs) Handles cmsiStart.Click
         m_LastStartClick = cmsiStart.Name
         sbStart.Text = "Start"
         DoImport(False, sbStart, False)
@@ -202,7 +202,7 @@ Partial Public Class UC_RKVMainUI
     ''' Runs the same local check as the plain start, then exports to a file named with a timestamp
     ''' in the export output directory. That file is deleted after the cloud export.
     ''' </summary>
-    Private Sub StartCloudToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles cmsiCloudStart.Click
+    Private Sub cmsiCloudStart_Click(sender As Object, e As EventArgs) Handles cmsiCloudStart.Click
         m_LastStartClick = cmsiCloudStart.Name
         sbStart.Text = "Start (Cloud)"
         Try

@@ -28,7 +28,7 @@ Partial Class UC_RKVMainUI
         Me.Cmd_CfgMultiImport = New System.Windows.Forms.Button()
         Me.CMD_RKVImport_ErrorObjectsShow = New System.Windows.Forms.Button()
         Me.CMD_RKVImport_EraseIdErrorObjects = New System.Windows.Forms.Button()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.CMD_RKVImport_GotoLayout = New System.Windows.Forms.Button()
         Me.CMD_RKVImport_ShowIdError = New System.Windows.Forms.Button()
         Me.TXT_RKVImport_ImportMultiplePath = New System.Windows.Forms.TextBox()
         Me.CMD_RKVImport_ImportMultiplePathSelect = New System.Windows.Forms.Button()
@@ -87,7 +87,7 @@ Partial Class UC_RKVMainUI
         Me.LCOMB_RKVConfig_Selected = New System.Windows.Forms.Panel()
         Me.COMB_RKVConfig_Selected = New System.Windows.Forms.ComboBox()
         Me.lblConfig = New System.Windows.Forms.Label()
-        Me.CMD_DWGProperties_TemplateReimport = New System.Windows.Forms.Button()
+        Me.CMD_RKVConfig_MdbSelect = New System.Windows.Forms.Button()
         Me.lblConfigDB = New System.Windows.Forms.Label()
         Me.CHKMinMax_RKVMain_Config = New System.Windows.Forms.CheckBox()
         Me.L_RKVMain_Config = New System.Windows.Forms.Label()
@@ -267,7 +267,7 @@ Partial Class UC_RKVMainUI
         Me.PAN_RKVImportB.Controls.Add(Me.Cmd_CfgMultiImport)
         Me.PAN_RKVImportB.Controls.Add(Me.CMD_RKVImport_ErrorObjectsShow)
         Me.PAN_RKVImportB.Controls.Add(Me.CMD_RKVImport_EraseIdErrorObjects)
-        Me.PAN_RKVImportB.Controls.Add(Me.Button1)
+        Me.PAN_RKVImportB.Controls.Add(Me.CMD_RKVImport_GotoLayout)
         Me.PAN_RKVImportB.Controls.Add(Me.CMD_RKVImport_ShowIdError)
         Me.PAN_RKVImportB.Controls.Add(Me.TXT_RKVImport_ImportMultiplePath)
         Me.PAN_RKVImportB.Controls.Add(Me.CMD_RKVImport_ImportMultiplePathSelect)
@@ -377,21 +377,21 @@ Partial Class UC_RKVMainUI
         Me.TTMain.SetToolTip(Me.CMD_RKVImport_EraseIdErrorObjects, "angezeigte Flächenfehler-Elemente aus der aktuellen Zeichnung löschen")
         Me.CMD_RKVImport_EraseIdErrorObjects.UseVisualStyleBackColor = False
         '
-        'Button1
+        'CMD_RKVImport_GotoLayout
         '
-        Me.Button1.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Button1.BackColor = System.Drawing.SystemColors.Control
-        Me.Button1.FlatAppearance.BorderColor = System.Drawing.Color.Gray
-        Me.Button1.FlatAppearance.MouseOverBackColor = System.Drawing.Color.SkyBlue
-        Me.Button1.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.Button1.Location = New System.Drawing.Point(538, 40)
-        Me.Button1.Margin = New System.Windows.Forms.Padding(1)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(36, 34)
-        Me.Button1.TabIndex = 24
-        Me.Button1.Text = "L"
-        Me.TTMain.SetToolTip(Me.Button1, "Springt zum Übernahmelayout")
-        Me.Button1.UseVisualStyleBackColor = False
+        Me.CMD_RKVImport_GotoLayout.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.CMD_RKVImport_GotoLayout.BackColor = System.Drawing.SystemColors.Control
+        Me.CMD_RKVImport_GotoLayout.FlatAppearance.BorderColor = System.Drawing.Color.Gray
+        Me.CMD_RKVImport_GotoLayout.FlatAppearance.MouseOverBackColor = System.Drawing.Color.SkyBlue
+        Me.CMD_RKVImport_GotoLayout.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CMD_RKVImport_GotoLayout.Location = New System.Drawing.Point(538, 40)
+        Me.CMD_RKVImport_GotoLayout.Margin = New System.Windows.Forms.Padding(1)
+        Me.CMD_RKVImport_GotoLayout.Name = "CMD_RKVImport_GotoLayout"
+        Me.CMD_RKVImport_GotoLayout.Size = New System.Drawing.Size(36, 34)
+        Me.CMD_RKVImport_GotoLayout.TabIndex = 24
+        Me.CMD_RKVImport_GotoLayout.Text = "L"
+        Me.TTMain.SetToolTip(Me.CMD_RKVImport_GotoLayout, "Springt zum Übernahmelayout")
+        Me.CMD_RKVImport_GotoLayout.UseVisualStyleBackColor = False
         '
         'CMD_RKVImport_ShowIdError
         '
@@ -1085,7 +1085,7 @@ Partial Class UC_RKVMainUI
         Me.PAN_RKVMain_Config.Controls.Add(Me.CMB_RKVConfig_MdbFullFileName)
         Me.PAN_RKVMain_Config.Controls.Add(Me.LCOMB_RKVConfig_Selected)
         Me.PAN_RKVMain_Config.Controls.Add(Me.lblConfig)
-        Me.PAN_RKVMain_Config.Controls.Add(Me.CMD_DWGProperties_TemplateReimport)
+        Me.PAN_RKVMain_Config.Controls.Add(Me.CMD_RKVConfig_MdbSelect)
         Me.PAN_RKVMain_Config.Controls.Add(Me.lblConfigDB)
         Me.PAN_RKVMain_Config.Controls.Add(Me.CHKMinMax_RKVMain_Config)
         Me.PAN_RKVMain_Config.Controls.Add(Me.L_RKVMain_Config)
@@ -1163,21 +1163,21 @@ Partial Class UC_RKVMainUI
         Me.lblConfig.Text = "Konfiguration:"
         Me.lblConfig.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
-        'CMD_DWGProperties_TemplateReimport
+        'CMD_RKVConfig_MdbSelect
         '
-        Me.CMD_DWGProperties_TemplateReimport.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.CMD_DWGProperties_TemplateReimport.BackColor = System.Drawing.SystemColors.Control
-        Me.CMD_DWGProperties_TemplateReimport.FlatAppearance.BorderColor = System.Drawing.Color.Gray
-        Me.CMD_DWGProperties_TemplateReimport.FlatAppearance.MouseOverBackColor = System.Drawing.Color.SkyBlue
-        Me.CMD_DWGProperties_TemplateReimport.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.CMD_DWGProperties_TemplateReimport.Image = CType(resources.GetObject("CMD_DWGProperties_TemplateReimport.Image"), System.Drawing.Image)
-        Me.CMD_DWGProperties_TemplateReimport.Location = New System.Drawing.Point(655, 34)
-        Me.CMD_DWGProperties_TemplateReimport.Margin = New System.Windows.Forms.Padding(1)
-        Me.CMD_DWGProperties_TemplateReimport.Name = "CMD_DWGProperties_TemplateReimport"
-        Me.CMD_DWGProperties_TemplateReimport.Size = New System.Drawing.Size(36, 32)
-        Me.CMD_DWGProperties_TemplateReimport.TabIndex = 20
-        Me.TTMain.SetToolTip(Me.CMD_DWGProperties_TemplateReimport, "RKV-Konfigurationsdatenbank auswählen")
-        Me.CMD_DWGProperties_TemplateReimport.UseVisualStyleBackColor = False
+        Me.CMD_RKVConfig_MdbSelect.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.CMD_RKVConfig_MdbSelect.BackColor = System.Drawing.SystemColors.Control
+        Me.CMD_RKVConfig_MdbSelect.FlatAppearance.BorderColor = System.Drawing.Color.Gray
+        Me.CMD_RKVConfig_MdbSelect.FlatAppearance.MouseOverBackColor = System.Drawing.Color.SkyBlue
+        Me.CMD_RKVConfig_MdbSelect.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CMD_RKVConfig_MdbSelect.Image = CType(resources.GetObject("CMD_RKVConfig_MdbSelect.Image"), System.Drawing.Image)
+        Me.CMD_RKVConfig_MdbSelect.Location = New System.Drawing.Point(655, 34)
+        Me.CMD_RKVConfig_MdbSelect.Margin = New System.Windows.Forms.Padding(1)
+        Me.CMD_RKVConfig_MdbSelect.Name = "CMD_RKVConfig_MdbSelect"
+        Me.CMD_RKVConfig_MdbSelect.Size = New System.Drawing.Size(36, 32)
+        Me.CMD_RKVConfig_MdbSelect.TabIndex = 20
+        Me.TTMain.SetToolTip(Me.CMD_RKVConfig_MdbSelect, "RKV-Konfigurationsdatenbank auswählen")
+        Me.CMD_RKVConfig_MdbSelect.UseVisualStyleBackColor = False
         '
         'lblConfigDB
         '

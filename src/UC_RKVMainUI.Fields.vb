@@ -42,7 +42,7 @@ Partial Class UC_RKVMainUI
     Friend WithEvents lblConfigDB As System.Windows.Forms.Label
     Friend WithEvents LCOMB_RKVConfig_Selected As System.Windows.Forms.Panel
     Friend WithEvents lblConfig As System.Windows.Forms.Label
-    Friend WithEvents CMD_DWGProperties_TemplateReimport As System.Windows.Forms.Button
+    Friend WithEvents CMD_RKVConfig_MdbSelect As System.Windows.Forms.Button
     Friend WithEvents TTMain As System.Windows.Forms.ToolTip
     Friend WithEvents PAN_RKVImportB As System.Windows.Forms.Panel
     Friend WithEvents TXT_RKVImport_ImportMultiplePath As System.Windows.Forms.TextBox
@@ -92,7 +92,7 @@ Partial Class UC_RKVMainUI
     Friend WithEvents CMD_RKVCheck_START As System.Windows.Forms.Button
     Friend WithEvents CMB_RKVConfig_MdbFullFileName As ComboBox
     Friend WithEvents CHK_RKVImport_ShowSuccessHatch As CheckBox
-    Friend WithEvents Button1 As Button
+    Friend WithEvents CMD_RKVImport_GotoLayout As Button
     Friend WithEvents CMD_HELP As Button
     Friend WithEvents cmsPruef As ContextMenuStrip
     Friend WithEvents cmsiStart As ToolStripMenuItem

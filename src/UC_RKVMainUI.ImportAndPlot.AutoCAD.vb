@@ -59,9 +59,9 @@ Partial Public Class UC_RKVMainUI
         ' The larger of the last Import and CheckResults IDs becomes the baseline. For example,
         ' Import 120 and CheckResults 135 give 135, so only messages written during this run count
         ' at the end.
-        Dim MsgLastID_ReadCfg As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.CheckResults)
-        If (MsgLastID_ReadCfg > MsgLastID) Then
-            MsgLastID = MsgLastID_ReadCfg
+        Dim MsgLastID_CheckResults As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.CheckResults)
+        If (MsgLastID_CheckResults > MsgLastID) Then
+            MsgLastID = MsgLastID_CheckResults
         End If
 
         '<------------------
@@ -71,26 +71,26 @@ Partial Public Class UC_RKVMainUI
         'prüfen, ob Checked und entsprechend in die Gewerke-Liste übernehmen
 
 
-        Dim GewerkeNode As TreeNode
-        Dim FachNode As TreeNode
+        Dim GroupNode As TreeNode
+        Dim GewerkNode As TreeNode
         Dim gewerkItem As TORTERIO.RKV.RKVBase.RKVGewerkItem
         Dim pRKVGewerkList As New List(Of TORTERIO.RKV.RKVBase.RKVGewerkItem)
 
         ' Only the children of the first root node are trade groups, and only their checked leaf
         ' nodes are collected; each leaf carries its RKVGewerkItem in the Tag.
         If Not (TREE_Gewerke.Nodes Is Nothing) AndAlso TREE_Gewerke.Nodes.Count > 0 Then
-            For Each GewerkeNode In TREE_Gewerke.Nodes.Item(0).Nodes
-                For Each FachNode In GewerkeNode.Nodes
-                    If FachNode.Checked Then
-                        gewerkItem = CType(FachNode.Tag, RKV.RKVBase.RKVGewerkItem)
+            For Each GroupNode In TREE_Gewerke.Nodes.Item(0).Nodes
+                For Each GewerkNode In GroupNode.Nodes
+                    If GewerkNode.Checked Then
+                        gewerkItem = CType(GewerkNode.Tag, RKV.RKVBase.RKVGewerkItem)
                         pRKVGewerkList.Add(gewerkItem)
                     End If
                 Next
             Next
         End If
 
-        Dim CfgIO As New Collection
-        Dim DWGPath As String
+        Dim DwgList As New Collection
+        Dim DwgFolder As String
 
         ' The folder is scanned only for the start and check buttons, and only when
         ' Cmd_CfgMultiImport holds no drawing list in its Tag. Any other sender, such as the
@@ -100,27 +100,27 @@ Partial Public Class UC_RKVMainUI
              Cmd_CfgMultiImport.Tag Is Nothing) Then
 
             '-------------------------------------------------------------
-            'CfgIO vorbereiten; Collection zur Übernahme mit entsprechenden Dwg-Pfaden füllen 
+            'DwgList vorbereiten; Collection zur Übernahme mit entsprechenden Dwg-Pfaden füllen 
             '-------------------------------------------------------------
             'Falls CHK_RKVImport_ImportMultiple.Checked=True
             '--> Prüfen, ob Pfad und *.DWG-Files in dem Verzeichnis vorhanden sind
             'dafür Textfeld und Checkbox prüfen
 
-            DWGPath = TXT_RKVImport_ImportMultiplePath.Text
+            DwgFolder = TXT_RKVImport_ImportMultiplePath.Text
 
-            If (Not (DWGPath Is Nothing) AndAlso DWGPath.Length > 0) Then
-                If My.Computer.FileSystem.DirectoryExists(DWGPath) Then
+            If (Not (DwgFolder Is Nothing) AndAlso DwgFolder.Length > 0) Then
+                If My.Computer.FileSystem.DirectoryExists(DwgFolder) Then
                     Dim FilesColl As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
                     ' Only the top level of the folder is searched for *.dwg files; drawings in
                     ' subfolders are not picked up.
-                    FilesColl = My.Computer.FileSystem.GetFiles(DWGPath, FileIO.SearchOption.SearchTopLevelOnly, "*.dwg")
+                    FilesColl = My.Computer.FileSystem.GetFiles(DwgFolder, FileIO.SearchOption.SearchTopLevelOnly, "*.dwg")
                     If (Not (FilesColl Is Nothing) AndAlso FilesColl.Count > 0) Then
-                        Dim p As String
-                        For Each p In FilesColl
-                            CfgIO.Add(p)
+                        Dim DwgFile As String
+                        For Each DwgFile In FilesColl
+                            DwgList.Add(DwgFile)
                         Next
                     Else
-                        ' CfgIO stays empty here, so the general message that no drawings are
+                        ' DwgList stays empty here, so the general message that no drawings are
                         ' defined is added further down as well.
                         TORTERIOTools.TORTERIOMessaging.MessageAdd("Keine Zeichnungen für 'MultipleImport' im angegebenen Verzeichnis gefunden",
                                                           "TORTERIO." + nameof([UC_RKVMainUI]) + "." + nameof([CMD_RKVImport_START_Click]),
@@ -141,25 +141,25 @@ Partial Public Class UC_RKVMainUI
             (CType(sender, Control).Name = sbStart.Name OrElse CType(sender, Control).Name = CMD_RKVCheck_START.Name) AndAlso
             Not Cmd_CfgMultiImport Is Nothing) Then
 
-            Dim p As String
+            Dim DwgFile As String
             ' The Tag holds a StringCollection of drawing paths prepared elsewhere; each path is
             ' taken over unchanged.
-            For Each p In CType(Cmd_CfgMultiImport.Tag, System.Collections.Specialized.StringCollection)
-                CfgIO.Add(p)
+            For Each DwgFile In CType(Cmd_CfgMultiImport.Tag, System.Collections.Specialized.StringCollection)
+                DwgList.Add(DwgFile)
             Next
         Else
             'den Pfad der aktuellen Config freischalten
-            CfgIO.Add("<CURRENT_DWG>")
+            DwgList.Add("<CURRENT_DWG>")
         End If
 
-        If CfgIO.Count > 0 Then
-            Dim DBDwgNameCheckResult As String
+        If DwgList.Count > 0 Then
+            Dim WrongDwgNames As String
 
 
             ' The name check only warns. The import continues whatever the result.
             If My.Settings.RKVConfig_CheckDWGNames Then
-                DBDwgNameCheckResult = ""
-                For Each entry As String In CfgIO
+                WrongDwgNames = ""
+                For Each entry As String In DwgList
                     Dim CurDwgPath As String
                     Dim DBDwgName As String
                     'aktuellen Pfad ermitteln 
@@ -168,13 +168,13 @@ Partial Public Class UC_RKVMainUI
                     ' A hyphen in the bare file name flags it, e.g. "C:\Plans\Haus-A.dwg" gives
                     ' "Haus-A" and is listed, while "HausA.dwg" is not.
                     If DBDwgName.Contains("-") Then
-                        DBDwgNameCheckResult = DBDwgNameCheckResult & DBDwgName & vbNewLine
+                        WrongDwgNames = WrongDwgNames & DBDwgName & vbNewLine
                     End If
                 Next
 
-                If DBDwgNameCheckResult <> String.Empty Then
+                If WrongDwgNames <> String.Empty Then
                     MsgBox("Folgende Dateinamen enstprechen nicht der empfohlenen Namensgebung" & vbNewLine & vbNewLine &
-                           DBDwgNameCheckResult)
+                           WrongDwgNames)
                 End If
 
             End If
@@ -183,7 +183,7 @@ Partial Public Class UC_RKVMainUI
             Dim DoContinue As Boolean = True
             ' Only lists with two or more drawings ask for confirmation. In SilentMode the
             ' question is skipped and the run continues.
-            If (CfgIO.Count > 1) Then
+            If (DwgList.Count > 1) Then
                 If Not SilentMode AndAlso MsgBox("Achtung, Sie möchten mehr als eine Zeichnung übernehmen, " _
                        & "dies kann eine längere Zeit dauern." & vbNewLine & "Möchten sie fortfahren?",
                        MsgBoxStyle.YesNo, "Mehrfachübernahme") = MsgBoxResult.No Then
@@ -202,15 +202,15 @@ Partial Public Class UC_RKVMainUI
                         Dim pRKVSettings As RKV.RKVBase.RKVSettings
                         Dim selConfigItem As RKV.RKVBase.RKVConfigItem = CType(COMB_RKVConfig_Selected.SelectedItem, RKV.RKVBase.RKVConfigItem)
                         Dim doShowErrors As Boolean = CHK_RKVImport_ShowErrors.Checked
-                        Dim doShowErrorsBoxes As Boolean = CHK_RKVImport_ShowErrorsExtended.Checked
+                        Dim doShowErrorsExtended As Boolean = CHK_RKVImport_ShowErrorsExtended.Checked
                         ' Saving is ANDed with Not DoCheckOnly, so a check-only run never writes
                         ' to the database or the view, whatever the boxes show.
                         Dim doSaveToDB As Boolean = CHK_RKVImport_SaveToDB.Checked And Not DoCheckOnly
                         Dim doSaveToRKVView As Boolean = CHK_RKVImport_SaveToRkvView.Checked And Not DoCheckOnly
                         pRKVSettings = RKV.RKVCurrentSettings.getSharedInstance()
 
-                        RKV.RKVImport.doImport(CfgIO, pRKVGewerkList, selConfigItem,
-                                                    doShowErrors, doShowErrorsBoxes,
+                        RKV.RKVImport.doImport(DwgList, pRKVGewerkList, selConfigItem,
+                                                    doShowErrors, doShowErrorsExtended,
                                                     doSaveToDB, doSaveToRKVView,
                                                     pRKVSettings,
                                                     TXT_RKVImport_ImportMultiplePath.Text, RebuildStructureForOutPut,
@@ -227,13 +227,13 @@ Partial Public Class UC_RKVMainUI
                         Dim selConfigItem As RKV.RKVBase.RKVConfigItem = CType(COMB_RKVConfig_Selected.SelectedItem, RKV.RKVBase.RKVConfigItem)
                         Dim doShowErrors As Boolean = True        'erzwungen! 20140620
                         '                                          sonst können die Fehler-Layer nicht angeschaltet werden
-                        Dim doShowErrorsBoxes As Boolean = CHK_RKVImport_ShowErrorsExtended.Checked
+                        Dim doShowErrorsExtended As Boolean = CHK_RKVImport_ShowErrorsExtended.Checked
                         Dim doSaveToDB As Boolean = False
                         Dim doSaveToRKVView As Boolean = False
                         pRKVSettings = RKV.RKVCurrentSettings.getSharedInstance()
 
-                        RKV.RKVImport.doImport(CfgIO, pRKVGewerkList, selConfigItem,
-                                                    doShowErrors, doShowErrorsBoxes,
+                        RKV.RKVImport.doImport(DwgList, pRKVGewerkList, selConfigItem,
+                                                    doShowErrors, doShowErrorsExtended,
                                                     doSaveToDB, doSaveToRKVView,
                                                     pRKVSettings,
                                                     TXT_RKVImport_ImportMultiplePath.Text, RebuildStructureForOutPut,
@@ -256,7 +256,7 @@ Partial Public Class UC_RKVMainUI
 
         ' Zuerst Meldungsausgabe der CheckResults
         ' Anschliessend, erst die Meldungen, die beim Öffnen der Zeichnung entstanden sind
-        If ((Not SilentMode) AndAlso (TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(MsgLastID) OrElse MsgLastID_ReadCfg <> TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.CheckResults))) Then
+        If ((Not SilentMode) AndAlso (TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(MsgLastID) OrElse MsgLastID_CheckResults <> TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.CheckResults))) Then
             ' Shows CheckResults messages newer than the baseline ID taken at the start.
             TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgLastID, TORTERIOTools.TORTERIOMessaging.MsgTypes.CheckResults, Nothing, False, False, False)
         End If
@@ -291,7 +291,7 @@ Partial Public Class UC_RKVMainUI
     ''' Assigning the dialog result to the combo text raises the TextChanged handler below whenever
     ''' the text changes, and that handler stores the path and reloads the configurations.
     ''' </summary>
-    Private Sub CMD_DWGProperties_TemplateReimport_Click(sender As Object, e As EventArgs)
+    Private Sub CMD_RKVConfig_MdbSelect_Click(sender As Object, e As EventArgs)
 
         '
         ' DB-Auswahldialog starten
@@ -304,11 +304,11 @@ Partial Public Class UC_RKVMainUI
     ''' Stores the new database path, validates it, takes over schema and export directory, then
     ''' refills the configuration combo. An empty or rejected path clears the stored setting.
     ''' </summary>
-    Private Sub TXT_RKVConfig_MdbFullFileName_TextChanged(sender As Object, e As EventArgs) _
+    Private Sub CMB_RKVConfig_MdbFullFileName_TextChanged(sender As Object, e As EventArgs) _
             Handles CMB_RKVConfig_MdbFullFileName.TextChanged
 
-        Dim s As String = CMB_RKVConfig_MdbFullFileName.Text
-        If Not (s Is Nothing) AndAlso (s.Length > 0) Then
+        Dim ConfigFile As String = CMB_RKVConfig_MdbFullFileName.Text
+        If Not (ConfigFile Is Nothing) AndAlso (ConfigFile.Length > 0) Then
             'prüfen, ob es zu einer neuen Angabe für die RKV_Config_DB kommt
             'dann, werden die Infos zwischen spitchern
 
@@ -316,11 +316,11 @@ Partial Public Class UC_RKVMainUI
             If Not (CMB_RKVConfig_MdbFullFileName.SelectedItem Is Nothing) Then
                 ' A chosen list entry is an ISHDBCfgFile, and its FullFilename wins over the
                 ' displayed text.
-                s = CType(CMB_RKVConfig_MdbFullFileName.SelectedItem, ISHDBCfgFile).FullFilename
+                ConfigFile = CType(CMB_RKVConfig_MdbFullFileName.SelectedItem, ISHDBCfgFile).FullFilename
             End If
             Dim oldValue As String
             oldValue = My.Settings.RKVConfig_MdbFullFileName
-            My.Settings.RKVConfig_MdbFullFileName = s
+            My.Settings.RKVConfig_MdbFullFileName = ConfigFile
             ' The setting is written first and then pushed to RKVConfigDb together with the stored
             ' schema, because getFullFilenameChecked works from these values.
             RKV.RKVConfigDb.RKVConfig_MdbFullFileName = My.Settings.RKVConfig_MdbFullFileName
@@ -328,7 +328,7 @@ Partial Public Class UC_RKVMainUI
 
             ' The checked path comes back empty or Nothing when it is not usable; then the setting
             ' is cleared and no configurations are loaded below.
-            s = RKV.RKVConfigDb.getFullFilenameChecked(False)
+            ConfigFile = RKV.RKVConfigDb.getFullFilenameChecked(False)
             'retrieve possibly new schema ("schema" is part of MdbName)
             'retrieve possibly new ExportDir
             RKV.RKVCurrentSettings.getSharedInstance().RKVConfig_Schema = RKV.RKVConfigDb.pRKVConfig_SchemaName
@@ -338,7 +338,7 @@ Partial Public Class UC_RKVMainUI
                 IO.Directory.Exists(RKV.RKVConfigDb.pRKVConfig_ExportDir) Then
                 RKV.RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory = RKV.RKVConfigDb.pRKVConfig_ExportDir
             End If
-            If Not (s Is Nothing) AndAlso (s.Length > 0) Then
+            If Not (ConfigFile Is Nothing) AndAlso (ConfigFile.Length > 0) Then
                 'OK, alles in Butter
             Else
                 My.Settings.RKVConfig_MdbFullFileName = ""
@@ -357,7 +357,7 @@ Partial Public Class UC_RKVMainUI
         'erneuten Laden einer DB übernommen werden (s.u.)
         Dim ConfigItems As List(Of RKV.RKVBase.RKVConfigItem)
         Dim cmbIndex As Integer
-        Dim r As Integer
+        Dim i As Integer
         ' The configuration to reselect is the one shown before clearing, or the saved last
         ' selection if the combo was empty.
         Dim lastSelectedName As String = ""
@@ -371,24 +371,24 @@ Partial Public Class UC_RKVMainUI
 
         COMB_RKVConfig_Selected.Items.Clear()
         Try
-            If Not (s Is Nothing) AndAlso (s.Length > 0) Then
+            If Not (ConfigFile Is Nothing) AndAlso (ConfigFile.Length > 0) Then
 
                 ConfigItems = RKV.RKVConfigDb.getConfigNames()
                 If Not (ConfigItems Is Nothing) AndAlso ConfigItems.Count > 0 Then
                     'erstmal nur ohne id eintragen
                     cmbIndex = -1
-                    r = 0
+                    i = 0
                     Dim cfgIt As RKV.RKVBase.RKVConfigItem
                     For Each cfgIt In ConfigItems
                         ' Items are added in the order getConfigNames returns them.
-                        r = COMB_RKVConfig_Selected.Items.Add(cfgIt)
+                        i = COMB_RKVConfig_Selected.Items.Add(cfgIt)
                     Next
 
                     'die letzte Config aktiv setzen
-                    For r = 0 To COMB_RKVConfig_Selected.Items.Count - 1
+                    For i = 0 To COMB_RKVConfig_Selected.Items.Count - 1
                         ' Names match case-insensitively, so a saved "Standard" selects
                         ' "STANDARD". If several items match, the loop keeps the last one.
-                        If (CType(COMB_RKVConfig_Selected.Items(r), RKV.RKVBase.RKVConfigItem).ConfigName.ToLower = lastSelectedName.ToLower) Then cmbIndex = r
+                        If (CType(COMB_RKVConfig_Selected.Items(i), RKV.RKVBase.RKVConfigItem).ConfigName.ToLower = lastSelectedName.ToLower) Then cmbIndex = i
                     Next
 
                     If cmbIndex >= 0 Then
@@ -399,7 +399,7 @@ Partial Public Class UC_RKVMainUI
                             COMB_RKVConfig_Selected.SelectedIndex = 0
                         Else
                             TORTERIOTools.TORTERIOMessaging.MessageAdd("Keine Config-Beschreibungsdaten gefunden",
-                                                                       "TORTERIO." + nameof([UC_RKVMainUI]) + "." + nameof([TXT_RKVConfig_MdbFullFileName_TextChanged]),
+                                                                       "TORTERIO." + nameof([UC_RKVMainUI]) + "." + nameof([CMB_RKVConfig_MdbFullFileName_TextChanged]),
                                                               Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.ReadConfig, False, Nothing)
                         End If
                     End If
@@ -409,7 +409,7 @@ Partial Public Class UC_RKVMainUI
             ' Read errors are logged as ReadConfig messages; the combo keeps whatever items were
             ' added before the failure.
             TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Einlesen der Config-Beschreibungsdaten",
-                                                  "TORTERIO." + nameof([UC_RKVMainUI]) + "." + nameof([TXT_RKVConfig_MdbFullFileName_TextChanged]),
+                                                  "TORTERIO." + nameof([UC_RKVMainUI]) + "." + nameof([CMB_RKVConfig_MdbFullFileName_TextChanged]),
                                                             ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.ReadConfig, False, Nothing)
         Finally
             Me.ResumeLayout()
@@ -452,11 +452,11 @@ Partial Public Class UC_RKVMainUI
 
         ' Before loading finishes, filling the text box must not overwrite the saved path.
         If Me.pLoadIsFinished Then
-            Dim xpath As String = TXT_RKVImport_ImportMultiplePath.Text
+            Dim ImportPath As String = TXT_RKVImport_ImportMultiplePath.Text
             ' Only existing directories are saved, so a partly typed path never replaces the
             ' stored one.
-            If Not (xpath Is Nothing) AndAlso (xpath.Length > 0) AndAlso My.Computer.FileSystem.DirectoryExists(xpath) Then
-                My.Settings.RKVImportMultiplePath = xpath
+            If Not (ImportPath Is Nothing) AndAlso (ImportPath.Length > 0) AndAlso My.Computer.FileSystem.DirectoryExists(ImportPath) Then
+                My.Settings.RKVImportMultiplePath = ImportPath
             End If
         End If
 
@@ -468,20 +468,20 @@ Partial Public Class UC_RKVMainUI
         Dim strDir As String = ""
         Try
 
-            Dim pFBD As New FolderBrowserDialog()
+            Dim FolderDialog As New FolderBrowserDialog()
 
 
             ' The dialog opens at the path already in the text box, if any.
-            pFBD.ShowNewFolderButton = True
-            pFBD.Description = "RKV - Verzeichnis für MultiImport auswählen"
+            FolderDialog.ShowNewFolderButton = True
+            FolderDialog.Description = "RKV - Verzeichnis für MultiImport auswählen"
             If TXT_RKVImport_ImportMultiplePath.Text.Length > 0 Then
-                pFBD.SelectedPath = TXT_RKVImport_ImportMultiplePath.Text
+                FolderDialog.SelectedPath = TXT_RKVImport_ImportMultiplePath.Text
             End If
 
-            Dim damitErgebnis = pFBD.ShowDialog()
-            If damitErgebnis = DialogResult.OK Then
-                strDir = pFBD.SelectedPath
-            ElseIf damitErgebnis = DialogResult.Cancel Then
+            Dim FolderDialogResult = FolderDialog.ShowDialog()
+            If FolderDialogResult = DialogResult.OK Then
+                strDir = FolderDialog.SelectedPath
+            ElseIf FolderDialogResult = DialogResult.Cancel Then
                 ' Cancel, and an exception in the dialog, both leave strDir empty. The text box
                 ' then keeps its path.
                 strDir = ""
@@ -575,7 +575,7 @@ Partial Public Class UC_RKVMainUI
     ''' Accepts only digits, one decimal separator and backspace. The separator is always stored as
     ''' a comma, and the numeric readers turn it back into a point.
     ''' </summary>
-    Private Sub HoldNumber_TextChanged(sender As Object, e As KeyPressEventArgs) _
+    Private Sub NumberBox_KeyPress(sender As Object, e As KeyPressEventArgs) _
         Handles TXT_PlotFunctions_MarkerScale.KeyPress
         '----20140828----
         'neue Funktion zu Erkennung der eingegebenen Zahl 
@@ -616,7 +616,7 @@ Partial Public Class UC_RKVMainUI
     ''' <summary>
     ''' The extension box is enabled only when the destination text contains "DATEI" in any case.
     ''' </summary>
-    Private Sub COMB_PlotFunctions_DestType_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub COMB_PlotFunctions_DestType_SelectedValueChanged(sender As Object, e As EventArgs)
         '   Extension aktivieren, falls "Datei" vorhanden (auszuwählen)
         TXT_PlotFunctions_FileExtension.Enabled = Me.COMB_PlotFunctions_DestType.Text.ToUpper Like "*DATEI*"
 
@@ -695,7 +695,7 @@ Partial Public Class UC_RKVMainUI
     Handles CMD_PlotFunctions_Start.Click
 
         ' Baseline ID so that only Import messages written by this plot run are shown at the end.
-        Dim MsgBoxKey As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.Import)
+        Dim MsgLastID As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.Import)
 
         Try
             ' Room plotting needs the net-room-area trade item of the current configuration;
@@ -711,12 +711,12 @@ Partial Public Class UC_RKVMainUI
                 Dim ZoomXP As Double = Val(TXT_PlotFunctions_ZoomXP.Text.Replace(",", "."))
                 Dim MarkerScale As Double = Val(TXT_PlotFunctions_MarkerScale.Text.Replace(",", "."))
                 ' Like without wildcards matches only the whole text "DATEI", in any case; every
-                ' other destination text plots to PDF.
-                Dim IsToPDF As Boolean = Not (COMB_PlotFunctions_DestType.Text.ToUpper Like "DATEI")
+                ' other destination text plots to the device.
+                Dim PlotToDevice As Boolean = Not (COMB_PlotFunctions_DestType.Text.ToUpper Like "DATEI")
                 Dim FileExtension As String = TXT_PlotFunctions_FileExtension.Text
                 ' The zoom-to option is passed as its combo index, so the item order in that combo
                 ' is part of the contract with doRaumPlot.
-                Dim iRadiogroupZoomTo As Integer = COMB_PlotFunctions_ZoomTo.SelectedIndex
+                Dim ZoomToOption As Integer = COMB_PlotFunctions_ZoomTo.SelectedIndex
 
                 Dim doRaumFilter As Boolean = CHK_PlotFunctions_RaumFilter.Checked
                 Dim RaumFilterFirst As String = TXT_PlotFunctions_RaumFilterFirst.Text.Trim
@@ -732,13 +732,13 @@ Partial Public Class UC_RKVMainUI
 
                 If Not RaumFilterError Then
                     RKV.RKVImport.doRaumPlot(TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current, pRaumNettoGewerkItem, cfgItem,
-                                              COMB_PlotFunctions_Layout.Text, IsToPDF, FileExtension, ZoomXP,
+                                              COMB_PlotFunctions_Layout.Text, PlotToDevice, FileExtension, ZoomXP,
                                               COMB_PlotFunctions_ZoomScaleType.Text,
                                               CHK_PlotFunctions_MarkerCreate.Checked,
                                               TXT_PlotFunctions_MarkerBlockName.Text,
                                               TXT_PlotFunctions_MarkerLayerName.Text,
                                               MarkerScale,
-                                              iRadiogroupZoomTo,
+                                              ZoomToOption,
                                               RKV.RKVCurrentSettings.getSharedInstance,
                                               doRaumFilter, RaumFilterFirst, RaumFilterLast)
 
@@ -768,8 +768,8 @@ Partial Public Class UC_RKVMainUI
         End Try
 
         ' The message list opens only if the plot run added Import messages beyond the baseline.
-        If (TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.Import) > MsgBoxKey) Then
-            TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgBoxKey, TORTERIOTools.TORTERIOMessaging.MsgTypes.Import, Nothing, False, False, False)
+        If (TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.Import) > MsgLastID) Then
+            TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgLastID, TORTERIOTools.TORTERIOMessaging.MsgTypes.Import, Nothing, False, False, False)
         End If
 
         ' Returns the user to the AutoCAD command prompt with focus on the drawing after every

@@ -163,12 +163,12 @@ Partial Public Class UC_RKVMainUI
         pErrObjForm.Show()
     End Sub
 
-    Private Sub CMD_DWGProperties_TemplateReimport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CMD_DWGProperties_TemplateReimport.Click
+    Private Sub CMD_RKVConfig_MdbSelect_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CMD_RKVConfig_MdbSelect.Click
         CMB_RKVConfig_MdbFullFileName.Text = selectRkvMdbViaDialog()
         FillDBCombo()
     End Sub
 
-    Private Sub TXT_RKVConfig_MdbFullFileName_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMB_RKVConfig_MdbFullFileName.TextChanged
+    Private Sub CMB_RKVConfig_MdbFullFileName_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMB_RKVConfig_MdbFullFileName.TextChanged
         Dim tFullMdbFilename As String
         Dim tMdbFileOld As String
 
@@ -244,12 +244,12 @@ Partial Public Class UC_RKVMainUI
                         ' database.
                         COMB_RKVConfig_Selected.SelectedIndex = 0
                     Else
-                        TORTERIOMessaging.MessageAdd("Keine Config-Beschreibungsdaten gefunden", "TORTERIO.UC_RKVMainUI.TXT_RKVConfig_MdbFullFileName_TextChanged", Nothing, TORTERIOMessaging.MsgTypes.Warnings)
+                        TORTERIOMessaging.MessageAdd("Keine Config-Beschreibungsdaten gefunden", "TORTERIO.UC_RKVMainUI.CMB_RKVConfig_MdbFullFileName_TextChanged", Nothing, TORTERIOMessaging.MsgTypes.Warnings)
                     End If
                 End If
             End If
         Catch ex As Exception
-            TORTERIOMessaging.MessageAdd("Fehler beim Einlesen der Config-Beschreibungsdaten", "TORTERIO.UC_RKVMainUI.TXT_RKVConfig_MdbFullFileName_TextChanged", ex, TORTERIOMessaging.MsgTypes.Warnings)
+            TORTERIOMessaging.MessageAdd("Fehler beim Einlesen der Config-Beschreibungsdaten", "TORTERIO.UC_RKVMainUI.CMB_RKVConfig_MdbFullFileName_TextChanged", ex, TORTERIOMessaging.MsgTypes.Warnings)
         Finally
             ' In Finally, so the layout is resumed even when reading the configs fails.
             Me.ResumeLayout()
@@ -369,7 +369,7 @@ Partial Public Class UC_RKVMainUI
         End If
     End Sub
 
-    Private Sub HoldNumber_TextChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TXT_PlotFunctions_ZoomXP.KeyPress, TXT_PlotFunctions_MarkerScale.KeyPress
+    Private Sub NumberBox_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TXT_PlotFunctions_ZoomXP.KeyPress, TXT_PlotFunctions_MarkerScale.KeyPress
         ' Only digits, one decimal separator and Backspace are allowed. A second separator is
         ' blocked whether it is typed as "." or ",".
         If ("01234567890.," & vbBack).IndexOf(e.KeyChar) >= 0 Then
@@ -398,7 +398,7 @@ Partial Public Class UC_RKVMainUI
         My.Settings.RKVPlotFunctions_ZoomFactor = Val(TXT_PlotFunctions_ZoomXP.Text.Replace(",", "."))
     End Sub
 
-    Private Sub COMB_PlotFunctions_DestType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles COMB_PlotFunctions_DestType.SelectedValueChanged
+    Private Sub COMB_PlotFunctions_DestType_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles COMB_PlotFunctions_DestType.SelectedValueChanged
         ' The extension is only editable when the destination text contains "DATEI".
         TXT_PlotFunctions_FileExtension.Enabled = COMB_PlotFunctions_DestType.Text.ToUpper Like "*DATEI*"
     End Sub
@@ -407,7 +407,7 @@ Partial Public Class UC_RKVMainUI
     ''' Runs on LostFocus, not on every key stroke. "pdf" is stored as ".pdf", and blank input is
     ''' rejected without saving.
     ''' </summary>
-    Private Sub TXT_PlotFunctions_FileExtension_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_PlotFunctions_FileExtension.LostFocus
+    Private Sub TXT_PlotFunctions_FileExtension_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_PlotFunctions_FileExtension.LostFocus
         If TXT_PlotFunctions_FileExtension.Text.Trim.Length > 0 Then
             If Not TXT_PlotFunctions_FileExtension.Text.StartsWith(".") Then
                 TXT_PlotFunctions_FileExtension.Text = "." & TXT_PlotFunctions_FileExtension.Text
@@ -471,7 +471,7 @@ Partial Public Class UC_RKVMainUI
                 Dim tZoomScaleType As String
                 Dim tMarkerScale As Double
                 Dim tLayoutName As String
-                Dim tIsFile As Boolean
+                Dim tPlotToDevice As Boolean
                 Dim tFileExtension As String
                 Dim tZoomTo As Integer
                 Dim tFilterActive As Boolean
@@ -484,7 +484,7 @@ Partial Public Class UC_RKVMainUI
                 tZoomfaktor = Val(TXT_PlotFunctions_ZoomXP.Text.Replace(",", "."))
                 tMarkerScale = Val(TXT_PlotFunctions_MarkerScale.Text.Replace(",", "."))
 
-                tIsFile = Not (COMB_PlotFunctions_DestType.Text.ToUpper Like "DATEI")
+                tPlotToDevice = Not (COMB_PlotFunctions_DestType.Text.ToUpper Like "DATEI")
                 tFileExtension = TXT_PlotFunctions_FileExtension.Text
                 tZoomTo = COMB_PlotFunctions_ZoomTo.SelectedIndex
                 tZoomScaleType = COMB_PlotFunctions_ZoomScaleType.Text
@@ -498,7 +498,7 @@ Partial Public Class UC_RKVMainUI
                     tFilterFehler = (tFilterFirst.Length = 0 OrElse tFilterLast.Length = 0) OrElse ((Not tFilterFirst.Length = 0 AndAlso Not tFilterLast.Length = 0) AndAlso tFilterFirst > tFilterLast)
                 End If
                 If tFilterFehler = False Then
-                    doRaumPlot(TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current, pRaumNettoGewerkItem, tSelectedConfigItem, tLayoutName, tIsFile, tFileExtension, tZoomfaktor, tZoomScaleType,
+                    doRaumPlot(TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current, pRaumNettoGewerkItem, tSelectedConfigItem, tLayoutName, tPlotToDevice, tFileExtension, tZoomfaktor, tZoomScaleType,
                                 CHK_PlotFunctions_MarkerCreate.Checked, TXT_PlotFunctions_MarkerBlockName.Text, TXT_PlotFunctions_MarkerLayerName.Text, tMarkerScale, tZoomTo,
                                 RKVCurrentSettings.getSharedInstance, tFilterActive, tFilterFirst, tFilterLast)
                 Else

@@ -32,8 +32,8 @@ Partial Public Class UC_RKVMainUI
             If Settings.RKVImport_TreeMarks <> String.Empty AndAlso _
                 Settings.RKVImport_TreeMarks.Contains("$") Then
                 For Each sOneMark As String In Settings.RKVImport_TreeMarks.Split("$".ToCharArray())
-                    Dim sItemToMark As String = sOneMark.Split(";".ToCharArray)(0)
-                    If sItemToMark <> String.Empty AndAlso Not pTreeCfgMarkList.ContainsKey(sItemToMark) Then pTreeCfgMarkList.Add(sItemToMark, sOneMark.Substring(sOneMark.IndexOf(";") + 1))
+                    Dim sKey As String = sOneMark.Split(";".ToCharArray)(0)
+                    If sKey <> String.Empty AndAlso Not pTreeCfgMarkList.ContainsKey(sKey) Then pTreeCfgMarkList.Add(sKey, sOneMark.Substring(sOneMark.IndexOf(";") + 1))
                 Next
             End If
         Catch ex As Exception
@@ -416,7 +416,7 @@ Partial Public Class UC_RKVMainUI
     ''' selected, the cast gives Nothing and reading its properties throws, so the message box shows
     ''' that error.
     ''' </summary>
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub CMD_RKVImport_GotoLayout_Click(sender As Object, e As EventArgs) Handles CMD_RKVImport_GotoLayout.Click
         Dim acadDocLock As Autodesk.AutoCAD.ApplicationServices.DocumentLock = Nothing
         Try
             Dim rkvSettings As RKV.RKVBase.RKVSettings = RKV.RKVCurrentSettings.getSharedInstance()
@@ -461,15 +461,15 @@ Partial Public Class UC_RKVMainUI
         End Try
     End Sub
 
-    Private tPrevSize As Size = New Size(0, 0)
+    Private pPrevSize As Size = New Size(0, 0)
     ''' <summary>
-    ''' Forces an immediate repaint only when the size really changed. tPrevSize starts at 0×0, so
+    ''' Forces an immediate repaint only when the size really changed. pPrevSize starts at 0×0, so
     ''' the first real resize always repaints.
     ''' </summary>
     Private Sub UC_RKVMainUI_Resize(sender As Object, e As EventArgs) Handles Me.Resize
-        If Me.Size <> tPrevSize Then
+        If Me.Size <> pPrevSize Then
             Me.Update()
-            tPrevSize = Me.Size
+            pPrevSize = Me.Size
         End If
     End Sub
 

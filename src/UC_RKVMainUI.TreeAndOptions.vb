@@ -25,14 +25,14 @@ Partial Public Class UC_RKVMainUI
 
             ' A setting with no "$" at all is ignored and the list stays empty.
             If My.Settings.RKVImport_TreeMarks <> String.Empty AndAlso My.Settings.RKVImport_TreeMarks.Contains("$") Then
-                Dim tmp() As String = My.Settings.RKVImport_TreeMarks.Split("$".ToCharArray)
-                For Each t As String In tmp
-                    Dim tkey As String = t.Split(";".ToCharArray)(0)
+                Dim tEntries() As String = My.Settings.RKVImport_TreeMarks.Split("$".ToCharArray)
+                For Each tEntry As String In tEntries
+                    Dim tkey As String = tEntry.Split(";".ToCharArray)(0)
                     ' For a duplicate key, the first occurrence wins.
                     If tkey <> String.Empty AndAlso Not pTreeCfgMarkList.ContainsKey(tkey) Then
                         ' The value is everything after the first ";". A piece with no ";" makes
                         ' its whole text both the key and the value.
-                        pTreeCfgMarkList.Add(tkey, t.Substring(t.IndexOf(";") + 1))
+                        pTreeCfgMarkList.Add(tkey, tEntry.Substring(tEntry.IndexOf(";") + 1))
                     End If
                 Next
             End If
@@ -71,10 +71,10 @@ Partial Public Class UC_RKVMainUI
         Dim tCfgListString As String = ""
         If Not TREE_Gewerke.Nodes Is Nothing AndAlso TREE_Gewerke.Nodes.Count > 0 Then
 
-            For Each tAllGew As TreeNode In TREE_Gewerke.Nodes(0).Nodes
-                For Each tGew As TreeNode In tAllGew.Nodes
-                    If tGew.Checked Then
-                        tCfgListString = tCfgListString & CType(tGew.Tag, RKVGewerkItem).CfgID & ";"
+            For Each tGroupNode As TreeNode In TREE_Gewerke.Nodes(0).Nodes
+                For Each tGewerkNode As TreeNode In tGroupNode.Nodes
+                    If tGewerkNode.Checked Then
+                        tCfgListString = tCfgListString & CType(tGewerkNode.Tag, RKVGewerkItem).CfgID & ";"
 
                     End If
                 Next
@@ -101,19 +101,19 @@ Partial Public Class UC_RKVMainUI
         If Not pTreeCfgMarkList Is Nothing AndAlso pTreeCfgMarkList.ContainsKey("CKP" & cfgID) Then
             ' Wrapping in ";" makes the lookup match whole IDs. Stored "12;15;" becomes
             ' ";12;15;;", which contains ";15;" but not ";5;".
-            Dim tCfgCkps As String = ";" & pTreeCfgMarkList.Item("CKP" & cfgID) & ";"
+            Dim tCheckedIDs As String = ";" & pTreeCfgMarkList.Item("CKP" & cfgID) & ";"
 
             If Not TREE_Gewerke.Nodes Is Nothing AndAlso TREE_Gewerke.Nodes.Count > 0 Then
 
-                For Each tAllGew As TreeNode In TREE_Gewerke.Nodes(0).Nodes
-                    For Each tGew As TreeNode In tAllGew.Nodes
-                        If tCfgCkps.Contains(";" & CType(tGew.Tag, RKVGewerkItem).CfgID & ";") Then
+                For Each tGroupNode As TreeNode In TREE_Gewerke.Nodes(0).Nodes
+                    For Each tGewerkNode As TreeNode In tGroupNode.Nodes
+                        If tCheckedIDs.Contains(";" & CType(tGewerkNode.Tag, RKVGewerkItem).CfgID & ";") Then
                             ' Each assignment raises AfterCheck. Unchecking an item there also
                             ' unchecks its group and the root.
-                            tGew.Checked = True
-                            tAllGew.Expand()
+                            tGewerkNode.Checked = True
+                            tGroupNode.Expand()
                         Else
-                            tGew.Checked = False
+                            tGewerkNode.Checked = False
                         End If
                     Next
                 Next
@@ -196,9 +196,9 @@ Partial Public Class UC_RKVMainUI
 
                 Dim tCfg As TORTERIO.RKV.RKVBase.RKVConfigItem = CType(COMB_RKVConfig_Selected.SelectedItem, RKVBase.RKVConfigItem)
                 If Not tCfg Is Nothing Then
-                    Dim tltAddFunc As List(Of RKVBase.RKVAddFuncItem) = TORTERIO.RKV.RKVConfigDb.getAddFuncItems(tCfg.ConfigID)
-                    If Not tltAddFunc Is Nothing AndAlso tltAddFunc.Count > 0 Then
-                        For Each tFunc As RKVAddFuncItem In tltAddFunc
+                    Dim tAddFuncs As List(Of RKVBase.RKVAddFuncItem) = TORTERIO.RKV.RKVConfigDb.getAddFuncItems(tCfg.ConfigID)
+                    If Not tAddFuncs Is Nothing AndAlso tAddFuncs.Count > 0 Then
+                        For Each tFunc As RKVAddFuncItem In tAddFuncs
                             COMB_RKVMain_AddFunctions.Items.Add(tFunc)
                         Next
                         If COMB_RKVMain_AddFunctions.Items.Count > 0 Then COMB_RKVMain_AddFunctions.SelectedIndex = 0
@@ -268,9 +268,9 @@ Partial Public Class UC_RKVMainUI
         If Not pCheckSetActive_Internal Then
             If Not tNode.Nodes Is Nothing AndAlso tNode.Nodes.Count > 0 Then
                 'CHECK ALL BELOW
-                For Each stNode As TreeNode In tNode.Nodes
-                    stNode.Checked = tNode.Checked
-                    stNode.BackColor = TREE_Gewerke_EvalNodeColor(stNode)
+                For Each tChildNode As TreeNode In tNode.Nodes
+                    tChildNode.Checked = tNode.Checked
+                    tChildNode.BackColor = TREE_Gewerke_EvalNodeColor(tChildNode)
                 Next
             End If
         End If
@@ -359,20 +359,20 @@ Partial Public Class UC_RKVMainUI
     Private Sub CMD_RKVMain_AddFunctionsStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMD_RKVMain_AddFunctionsStart.Click
         ' The last message ID is recorded before the run. Only messages raised afterwards are
         ' checked and shown below.
-        Dim tmpLastIDStartProcess As Long = TORTERIOMessaging.MessagesLastID(255)
+        Dim tMsgLastID As Long = TORTERIOMessaging.MessagesLastID(255)
         If Not COMB_RKVMain_AddFunctions.SelectedItem Is Nothing Then
             RKV.RKVBase.RKVAddFuncItem.SelectedItem = Nothing
             RKV.RKVBase.RKVAddFuncItem.SelectedItem = (CType(COMB_RKVMain_AddFunctions.SelectedItem, RKVBase.RKVAddFuncItem))
 
             If Not RKV.RKVBase.RKVAddFuncItem.SelectedItem Is Nothing Then
                 Try
-                    Dim tltAttTranslate As Collection = TORTERIO.RKV.RKVConfigDb.getAttTranslateStrings
+                    Dim tAttTranslations As Collection = TORTERIO.RKV.RKVConfigDb.getAttTranslateStrings
                     ' The function gets all trade items of its own configuration, not just the
                     ' ones ticked in the tree.
-                    Dim tltGewerkItems As List(Of RKVGewerkItem) = TORTERIO.RKV.RKVConfigDb.getGewerkItems(RKVAddFuncItem.SelectedItem.ConfigID)
+                    Dim tGewerkItems As List(Of RKVGewerkItem) = TORTERIO.RKV.RKVConfigDb.getGewerkItems(RKVAddFuncItem.SelectedItem.ConfigID)
                     Dim flag_ok As Boolean = RKV.RKVAddFunc.execAddFunc(RKV.RKVBase.RKVAddFuncItem.SelectedItem,
-                                                                        tltGewerkItems,
-                                                                        tltAttTranslate,
+                                                                        tGewerkItems,
+                                                                        tAttTranslations,
                                                                         TORTERIO.RKV.RKVCurrentSettings.getSharedInstance())
                     If flag_ok = False Then
                         TORTERIOMessaging.MessageAdd("Zusatzfunktion (" & RKV.RKVBase.RKVAddFuncItem.SelectedItem.FuncBez & ") konnte nicht fehlerfrei durchgeführt werden",
@@ -389,8 +389,8 @@ Partial Public Class UC_RKVMainUI
             TORTERIOMessaging.MessageAdd("Keine Zusatzfunktion angewählt", "TORTERIO.UC_RKVMainUI.CMD_RKVMain_AddFunctionsStart", Nothing, MsgTypes.Exklamation)
         End If
 
-        If TORTERIOMessaging.MessagesErrOccured(tmpLastIDStartProcess) Then
-            TORTERIOMessaging.MessagesShow(tmpLastIDStartProcess)
+        If TORTERIOMessaging.MessagesErrOccured(tMsgLastID) Then
+            TORTERIOMessaging.MessagesShow(tMsgLastID)
         End If
     End Sub
 
@@ -429,11 +429,11 @@ Partial Public Class UC_RKVMainUI
     ''' name and layer. With no configuration selected, the cast fails. The error lands in the Catch
     ''' and is shown as a message box.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click
+    Private Sub CMD_RKVImport_GotoLayout_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CMD_RKVImport_GotoLayout.Click
         Dim tDwgLock As Bricscad.ApplicationServices.DocumentLock = Nothing
         Try
             Dim tRKVSettings As RKVSettings = RKVCurrentSettings.getSharedInstance
-            Dim tmpLastIDStartProcess As Long = TORTERIOMessaging.MessagesLastID(255)
+            Dim tMsgLastID As Long = TORTERIOMessaging.MessagesLastID(255)
 
             Dim tDwg As Bricscad.ApplicationServices.Document = Nothing
 
@@ -473,14 +473,14 @@ Partial Public Class UC_RKVMainUI
     End Sub
 
     Private Sub UC_RKVMainUI_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
-        ' Forces a synchronous repaint only when the size actually changed. tPrevSize starts at
+        ' Forces a synchronous repaint only when the size actually changed. pPrevSize starts at
         ' (0,0), so the first real resize always repaints.
-        If Me.Size <> tPrevSize Then
+        If Me.Size <> pPrevSize Then
             Me.Update()
-            tPrevSize = Me.Size
+            pPrevSize = Me.Size
         End If
     End Sub
-    Dim tPrevSize As New Size(0, 0)
+    Dim pPrevSize As New Size(0, 0)
 
     Private Sub sbStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles sbStart.Click
         ' Forwards to the menu item so both controls run the same start logic.

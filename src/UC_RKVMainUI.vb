@@ -182,7 +182,7 @@ Partial Public Class UC_RKVMainUI
     ''' This handler has no Handles clause. It repeats the last chosen start variant, and an unknown
     ''' or empty name falls back to the local start.
     ''' </summary>
-    Private Sub SplitButton1_Click(sender As Object, e As EventArgs)
+    Private Sub RepeatLastStart_Click(sender As Object, e As EventArgs)
         Dim lastStartClickName As String = m_LastStartClick
 
         Select Case lastStartClickName
@@ -195,13 +195,13 @@ Partial Public Class UC_RKVMainUI
         End Select
     End Sub
 
-    Private Sub StartToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles cmsiStart.Click
+    Private Sub cmsiStart_Click(sender As Object, e As EventArgs) Handles cmsiStart.Click
         m_LastStartClick = cmsiStart.Name
         sbStart.Text = "Start"
         DoImport(False, sbStart, False)
     End Sub
 
-    Private Sub StartCloudToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles cmsiCloudStart.Click
+    Private Sub cmsiCloudStart_Click(sender As Object, e As EventArgs) Handles cmsiCloudStart.Click
         m_LastStartClick = cmsiCloudStart.Name
         sbStart.Text = "Start (Cloud)"
         Try
@@ -209,14 +209,14 @@ Partial Public Class UC_RKVMainUI
             DoImport(False, sbStart, False)
 
             Dim tempFilePath As String = Path.Combine(RKV.RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory, "RKVExport" & Now.ToString("yyyyMMddHHmmss") & ".RKVExp")
-            Dim csvFilename As String = ""
-            Dim clientProjectFolder As String = ""
-            Dim tempDir2 As String = ""
-            Dim clientOnly As Boolean = False
-            Dim closeFile As Boolean = True
-            Dim RkvFileName As String = TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Name
+            Dim cusRKVViewPath As String = ""
+            Dim cusDWGPath As String = ""
+            Dim structPath As String = ""
+            Dim incDwg As Boolean = False
+            Dim incRKVFiles As Boolean = True
+            Dim dwgName As String = TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Name
             ' Any exception from the check or the export ends up in the message box below.
-            UC_ExportDB.CloudExport(tempFilePath, csvFilename, clientProjectFolder, tempDir2, clientOnly, closeFile, RkvFileName)
+            UC_ExportDB.CloudExport(tempFilePath, cusRKVViewPath, cusDWGPath, structPath, incDwg, incRKVFiles, dwgName)
 
             Try
                 ' The temporary export file is removed after the cloud export, and failing to

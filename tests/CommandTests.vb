@@ -549,7 +549,7 @@ Public Class CommandTests
         Assert.That(LayoutManager.Current.CurrentLayout, [Is].EqualTo("A1"))
         ' The main tab's "L" button goes there too.
         LayoutManager.Current.CurrentLayout = "Model"
-        Click("Button1")
+        Click("CMD_RKVImport_GotoLayout")
         Assert.That(LayoutManager.Current.CurrentLayout, [Is].EqualTo("A1"))
     End Sub
 

@@ -130,7 +130,7 @@ Public Class ConfigDbTests
         Dim second As String = Path.Combine(Path.GetDirectoryName(ShippedConfigFile), "RKV_zweit.sqldef")
         File.Copy(ShippedConfigFile, second, True)
         Try
-            Dim button As Control = Find("CMD_DWGProperties_TemplateReimport")
+            Dim button As Control = Find("CMD_RKVConfig_MdbSelect")
             StartTests.WithDialogsClosed(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(button, {EventArgs.Empty}))
             Dim files As ComboBox = Find("CMB_RKVConfig_MdbFullFileName")
             Assert.That(files.Text, [Is].EqualTo(ShippedConfigFile))
