@@ -6,7 +6,7 @@ Imports TORTERIO.TORTERIOTools
 
 Public Class UC_RKVDoxConn
     Private Sub btn_DB_export_test_Click(sender As Object, e As EventArgs) Handles btn_DB_export_test.Click
-        TORTERIO.RKV.RKVExport.WriteFleToDB(True)
+        TORTERIO.RKV.RKVExport.WriteFileToDB(True)
     End Sub
 
 

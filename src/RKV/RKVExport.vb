@@ -373,13 +373,13 @@ Namespace RKV
         ''' row (tag, text, number when the text is one). With ShowMessages the messages of the
         ''' run are shown. False when nothing could be written.
         ''' </summary>
-        Public Shared Function WriteFleToDB(ByVal ShowMessages As Boolean) As Boolean
+        Public Shared Function WriteFileToDB(ByVal ShowMessages As Boolean) As Boolean
             Dim lastID As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All)
             Dim ok As Boolean = False
             Try
                 Dim doc As Document = TORTERIOAcConn.AcadDocument_Current
                 If doc Is Nothing Then
-                    TORTERIOMessaging.MessageAdd("Keine Zeichnung geöffnet", "TORTERIO.RKV.RKVExport.WriteFleToDB", Nothing, TORTERIOMessaging.MsgTypes.Error)
+                    TORTERIOMessaging.MessageAdd("Keine Zeichnung geöffnet", "TORTERIO.RKV.RKVExport.WriteFileToDB", Nothing, TORTERIOMessaging.MsgTypes.Error)
                 Else
                     Dim fileName As String = Path.GetFileName(doc.Name)
                     Dim nowDate As DateTime = Now
@@ -412,10 +412,10 @@ Namespace RKV
                         Next
                         tr.Commit()
                     End Using
-                    If Not ok Then TORTERIOMessaging.MessageAdd("Fehler beim Schreiben der Planelemente in die Datenbank", "TORTERIO.RKV.RKVExport.WriteFleToDB", Nothing, TORTERIOMessaging.MsgTypes.Error)
+                    If Not ok Then TORTERIOMessaging.MessageAdd("Fehler beim Schreiben der Planelemente in die Datenbank", "TORTERIO.RKV.RKVExport.WriteFileToDB", Nothing, TORTERIOMessaging.MsgTypes.Error)
                 End If
             Catch ex As Exception
-                TORTERIOMessaging.MessageAdd("Fehler beim Schreiben der Planelemente in die Datenbank", "TORTERIO.RKV.RKVExport.WriteFleToDB", ex, TORTERIOMessaging.MsgTypes.Error)
+                TORTERIOMessaging.MessageAdd("Fehler beim Schreiben der Planelemente in die Datenbank", "TORTERIO.RKV.RKVExport.WriteFileToDB", ex, TORTERIOMessaging.MsgTypes.Error)
                 ok = False
             End Try
             If ShowMessages AndAlso TORTERIOMessaging.MessagesErrOccured(lastID) Then TORTERIOMessaging.MessagesShow(lastID)

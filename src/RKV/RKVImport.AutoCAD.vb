@@ -1,7 +1,7 @@
 ' Imports drawings and plots rooms on top of the shared RKVGeomLib, RKVConfigDb and RKVExport
 ' helpers. doImport moves each requested drawing through a fixed chain: prepare, clear old markers
 ' and results, run extra functions, collect results, check IDs against other drawings, write to
-' the database, export, log. Most steps run only while dwgOpenErr is still False. A configuration
+' the database, export, log. Most steps run only while stepFailed is still False. A configuration
 ' file name ending in ".webdef" switches to web mode: no translation or check lists, no end-date
 ' steps, and in-memory tables plus export files are zipped and posted. doRaumPlot collects one
 ' room trade's areas and gives each to doPlot, which marks, fills attributes, zooms and plots.
@@ -71,14 +71,14 @@ Public Class RKVImport
             ' ignoreGewerke is a semicolon-separated list of trade IDs; for example "3;7" keeps
             ' the results of trades 3 and 7 out of the lookup.
             Dim myIgnoreArr() As String = ignoreGewerke.Split(";".ToCharArray)
-            For Each myIg As String In myIgnoreArr
-                myIgnores(myIg) = myIg
+            For Each ignoredID As String In myIgnoreArr
+                myIgnores(ignoredID) = ignoredID
             Next
         End If
         ' Gets one text line per looked-up ID that has a recorded drawing, for the log file;
         ' unlike dwgsStr it keeps repeated drawing names, so several IDs in one other drawing each
         ' appear.
-        Dim myNoIDDrawingList As String = ""
+        Dim logText As String = ""
 
         ' With no result objects nothing is queried and the log file is left as it was; the
         ' function then returns Nothing.
@@ -94,17 +94,17 @@ Public Class RKVImport
                 ' operator and requires the result to equal 'X', so rows carrying a non-empty end
                 ' date do not match. Only the single value returned by RunSkalar is used for each
                 ' ID.
-                Dim oVal As Object = RKVConfigDb.RunSkalar("SELECT DWG_NAME FROM " & RKVDataTableNames(4) & " where RKV_ID='" & myResObj.pIDResultValue.Replace("'", "''") & "' AND 'X' " & RKVConfigDb.StringAndOperator & " END_DATE = 'X'")
-                If Not oVal Is Nothing Then
-                    Dim oS As String = oVal.ToString
-                    If oS <> String.Empty Then
+                Dim storedName As Object = RKVConfigDb.RunSkalar("SELECT DWG_NAME FROM " & RKVDataTableNames(4) & " where RKV_ID='" & myResObj.pIDResultValue.Replace("'", "''") & "' AND 'X' " & RKVConfigDb.StringAndOperator & " END_DATE = 'X'")
+                If Not storedName Is Nothing Then
+                    Dim dwgName As String = storedName.ToString
+                    If dwgName <> String.Empty Then
                         ' A name is appended only if it is not yet an entry of the accumulated
                         ' text, compared upper-cased, so each drawing is listed once in the
                         ' result.
-                        If Not (";" & dwgsStr).ToUpper.Contains(";" & oS.ToUpper & ";") Then
-                            dwgsStr &= oS & ";"
+                        If Not (";" & dwgsStr).ToUpper.Contains(";" & dwgName.ToUpper & ";") Then
+                            dwgsStr &= dwgName & ";"
                         End If
-                        myNoIDDrawingList &= "ID: '" & myResObj.pIDResultValue & "' Gewerk: " & CStr(myResObj.GewerkID) & " DWG: " & oS & vbCrLf
+                        logText &= "ID: '" & myResObj.pIDResultValue & "' Gewerk: " & CStr(myResObj.GewerkID) & " DWG: " & dwgName & vbCrLf
                     End If
                 End If
 
@@ -120,7 +120,7 @@ Public Class RKVImport
                 If File.Exists(LogFileName) Then
                     File.Delete(LogFileName)
                 End If
-                File.WriteAllText(LogFileName, myNoIDDrawingList)
+                File.WriteAllText(LogFileName, logText)
             Catch ex As Exception
 
             End Try
@@ -169,9 +169,9 @@ Public Class RKVImport
             ' The tolerance setting is read from the shared settings instance, not from the
             ' RKVSettings object that doImport receives.
             Dim mySettings As RKVSettings = RKVCurrentSettings.getSharedInstance
-            Dim myBoolCheckLastPathTolerance As Boolean = False
+            Dim mayContinue As Boolean = False
             If mySettings.RKVConfig_CheckLastPathTolerance = 1 Then
-                myBoolCheckLastPathTolerance = True
+                mayContinue = True
             End If
 
             If Olddwgnames.Length = 1 AndAlso Olddwgnames(0).ToUpper <> CurdwgName.ToUpper Then
@@ -179,14 +179,14 @@ Public Class RKVImport
 
                 Dim sMsg As String = "Eine oder mehrere IDs in dieser Zeichnung kommen schon in der Zeichnung '" & Olddwgnames(0) & "' vor. " & vbCrLf _
                 & "Bitte kontrollieren Sie ob dies beabsichtigt ist."
-                If myBoolCheckLastPathTolerance Then
+                If mayContinue Then
                     sMsg &= vbCrLf & "Wollen Sie trotzdem fortfahren?"
                 End If
 
                 ' The dialog style follows the setting, so with the question disabled the user can
                 ' only acknowledge and the drawing is rejected below.
-                Dim oRes As MsgBoxResult = MsgBox(sMsg, If(myBoolCheckLastPathTolerance = True, MsgBoxStyle.YesNo, MsgBoxStyle.OkOnly))
-                If myBoolCheckLastPathTolerance = True AndAlso oRes = MsgBoxResult.Yes Then
+                Dim oRes As MsgBoxResult = MsgBox(sMsg, If(mayContinue = True, MsgBoxStyle.YesNo, MsgBoxStyle.OkOnly))
+                If mayContinue = True AndAlso oRes = MsgBoxResult.Yes Then
                     Return True
 
                 Else
@@ -210,9 +210,9 @@ Public Class RKVImport
                     sMsg &= "' vor. " & vbCrLf _
                             & "Bitte kontrollieren Sie ob dies beabsichtigt ist."
 
-                    oRes = MsgBox(sMsg, If(myBoolCheckLastPathTolerance = True, MsgBoxStyle.OkCancel, MsgBoxStyle.OkOnly))
+                    oRes = MsgBox(sMsg, If(mayContinue = True, MsgBoxStyle.OkCancel, MsgBoxStyle.OkOnly))
 
-                    If myBoolCheckLastPathTolerance = True AndAlso oRes = MsgBoxResult.Ok Then
+                    If mayContinue = True AndAlso oRes = MsgBoxResult.Ok Then
                         Return True
 
                     Else
@@ -259,7 +259,7 @@ Public Class RKVImport
                                ByVal RKVViewExport As Boolean, _
                                ByRef RKVSettings As RKVSettings, _
                                ByVal PathFromMultiImp As String, _
-                               ByVal RebaulidStructure As Boolean, _
+                               ByVal RebuildStructure As Boolean, _
                                ByVal DrawSuccessHatch As Boolean, _
                                ByVal ignoreMoreViewports As Boolean, _
                                ByVal DoCheckOnly As Boolean)
@@ -275,7 +275,7 @@ Public Class RKVImport
 
             ' The name of the layout active before the run is kept upper-cased and restored at the
             ' end of each drawing's processing.
-            Dim aktiveLayer As String = LayoutManager.Current.CurrentLayout.ToUpper
+            Dim activeLayoutName As String = LayoutManager.Current.CurrentLayout.ToUpper
 
             ' Spacial Variante direkt holen
             Dim AttTransList As Collection = Nothing
@@ -316,7 +316,7 @@ Public Class RKVImport
                     ' This flag gates most later steps for the drawing: a step runs only while it
                     ' is False, and a failing step turns it True. The extra functions, the layout
                     ' lookup and saveLog run regardless of it.
-                    Dim dwgOpenErr As Boolean = False
+                    Dim stepFailed As Boolean = False
 
                     Dim SourceIsCurrentDoc As Boolean = False
                     ' Comparing after ToUpper against the upper-case synonym makes the check
@@ -358,42 +358,42 @@ Public Class RKVImport
                         If Not acDoc Is Nothing Then lock = acDoc.LockDocument()
                         ' A missing document lock is treated like an open error, so none of the
                         ' preparation and cleanup steps run.
-                        If Not dwgOpenErr Then dwgOpenErr = lock Is Nothing
+                        If Not stepFailed Then stepFailed = lock Is Nothing
 
                         '##########################################################################################################################################
                         '01. DWG vorbereiten (Geht nur im Modelspace?!?, Layout protokollieren; Model is current und nur eine Viewport aktiv??)
                         '##########################################################################################################################################
 
-                        If Not dwgOpenErr Then dwgOpenErr = Not RKVGeomLib.prepareDwgForHandling(acDoc, "Model")
+                        If Not stepFailed Then stepFailed = Not RKVGeomLib.prepareDwgForHandling(acDoc, "Model")
 
                         '##########################################################################################################################################
                         ' 02 Prüfen ob die registered Applications vorhanden sind
                         '##########################################################################################################################################
-                        If dwgOpenErr = False Then dwgOpenErr = Not RKVGeomLib.registerEedAppNames(acDoc)
+                        If stepFailed = False Then stepFailed = Not RKVGeomLib.registerEedAppNames(acDoc)
 
                         '##########################################################################################################################################
                         '04. Alte fehlerObjekte (roter Kreis löschen)
                         '##########################################################################################################################################
 
-                        If Not dwgOpenErr Then dwgOpenErr = Not RKVGeomLib.deleteErrorObjects(acDoc, RKVSettings)
+                        If Not stepFailed Then stepFailed = Not RKVGeomLib.deleteErrorObjects(acDoc, RKVSettings)
 
                         '##########################################################################################################################################
                         '05. vorherige ResultObjekte löschen
                         '##########################################################################################################################################
 
-                        If Not dwgOpenErr Then dwgOpenErr = Not RKVGeomLib.deletePreviousResultObjects(acDoc, GewerkItems)
+                        If Not stepFailed Then stepFailed = Not RKVGeomLib.deletePreviousResultObjects(acDoc, GewerkItems)
 
                         '##########################################################################################################################################
                         '06. vorherige Erfolgflächenhatches löschen
                         '##########################################################################################################################################
 
-                        If Not dwgOpenErr Then dwgOpenErr = Not RKVGeomLib.deleteSuccessHatch(acDoc, My.Settings.RKVSuccessHatchLayer)
+                        If Not stepFailed Then stepFailed = Not RKVGeomLib.deleteSuccessHatch(acDoc, My.Settings.RKVSuccessHatchLayer)
 
 
                         '##########################################################################################################################################
                         'Nachbildungsobjekte löschen
                         '##########################################################################################################################################
-                        If Not dwgOpenErr Then dwgOpenErr = Not RKVGeomLib.deleteAECTempObjs(acDoc)
+                        If Not stepFailed Then stepFailed = Not RKVGeomLib.deleteAECTempObjs(acDoc)
 
                         ' In dieser Zeichnung abarbeiten LOOP
 
@@ -419,11 +419,11 @@ Public Class RKVImport
                                     Try
                                         ' The trade list comes from the extra function's own
                                         ' configuration ID, not from this import's GewerkItems. A
-                                        ' failure is reported but does not set dwgOpenErr, so the
+                                        ' failure is reported but does not set stepFailed, so the
                                         ' import goes on.
-                                        Dim iGew As List(Of RKVGewerkItem) = RKVConfigDb.getGewerkItems(RKVAddFuncItem.SelectedItem.ConfigID)
+                                        Dim addFuncGewerkItems As List(Of RKVGewerkItem) = RKVConfigDb.getGewerkItems(RKVAddFuncItem.SelectedItem.ConfigID)
                                         ' Keine Fenster und kein RKVImport Connector mitgeben
-                                        If Not RKVAddFunc.execAddFunc(RKVAddFuncItem.SelectedItem, iGew, AttTransList, RKVCurrentSettings.getSharedInstance) Then
+                                        If Not RKVAddFunc.execAddFunc(RKVAddFuncItem.SelectedItem, addFuncGewerkItems, AttTransList, RKVCurrentSettings.getSharedInstance) Then
                                             MessageAdd("Zusatzfunktion (" & RKVAddFuncItem.SelectedItem.FuncBez & ") konnte nicht fehlerfrei durchgeführt werden", _
                                             "TORTERIO.UC_RKVMainUI.CMD_RKVMain_AddFunctionsStart", Nothing, MsgTypes.Error, False, Nothing)
                                         End If
@@ -449,14 +449,14 @@ Public Class RKVImport
                         ' Export layouts are found by the configured block name and layer before
                         ' the trade check, so they are available to the image step, the export and
                         ' saveLog even when GewerkItems is empty.
-                        Dim myIsoLayouts As List(Of TORTERIOLayout) = RKVExport.getDwfLayouts(acDoc, ConfigItem.ExportDwfBlockName, ConfigItem.ExportDwfBlockLayer)
+                        Dim exportLayouts As List(Of TORTERIOLayout) = RKVExport.getDwfLayouts(acDoc, ConfigItem.ExportDwfBlockName, ConfigItem.ExportDwfBlockLayer)
 
                         ' Without trades no result objects are collected, the ID check, database
                         ' and check steps are skipped, and ResultObjects stays Nothing for the
                         ' export and log calls.
                         If Not GewerkItems Is Nothing AndAlso GewerkItems.Count > 0 Then
 
-                            If Not dwgOpenErr Then dwgOpenErr = Not RKVGeomLib.getResultGeomObjects(acDoc, _
+                            If Not stepFailed Then stepFailed = Not RKVGeomLib.getResultGeomObjects(acDoc, _
                                                                                          GewerkItems, _
                                                                                          ConfigItem.ConfigID, _
                                                                                          DrawIdErrors, _
@@ -474,35 +474,35 @@ Public Class RKVImport
                             'Für die Importzeichnung immer überprüfen ob ein Eintrag in der DB schon vorhanden ist
                             '##########################################################################################################################################
 
-                            Dim myresultIDObject As String() = Nothing
+                            Dim storedDwgNames As String() = Nothing
                             ' Setting value 2 disables the duplicate-ID lookup; the array then
                             ' stays Nothing and DwgNameCheck passes. Other values look the IDs up,
                             ' and value 1 turns the warning into a question.
                             If Not (RKVCurrentSettings.getSharedInstance.RKVConfig_CheckLastPathTolerance = 2) Then
-                                myresultIDObject = GetDwgNames2ResObjs(ResultObjects, RKVCurrentSettings.getSharedInstance.RKVConfig_CheckLastPathToleranceIgnoreGewerke)
+                                storedDwgNames = GetDwgNames2ResObjs(ResultObjects, RKVCurrentSettings.getSharedInstance.RKVConfig_CheckLastPathToleranceIgnoreGewerke)
                             End If
 
 
                             ' An earlier error stays. DoCheckOnly short-circuits the OrElse, so in
                             ' check-only runs no dialog appears; otherwise the flag follows the
                             ' outcome of DwgNameCheck.
-                            dwgOpenErr = dwgOpenErr OrElse Not (DoCheckOnly OrElse DwgNameCheck(myresultIDObject, acDoc.Name))
+                            stepFailed = stepFailed OrElse Not (DoCheckOnly OrElse DwgNameCheck(storedDwgNames, acDoc.Name))
 
                             ' Ab hier OK
 
                             ' Bilder in MultipleExport signaliesieren 
-                            If Not dwgOpenErr Then
+                            If Not stepFailed Then
                                 ' Layout images are evaluated only when something will be written
                                 ' or exported. Each export layout gets the corner points of its
                                 ' viewport area, which BewerteElemLayout receives together with
                                 ' the result objects and the multi-import path.
                                 If SaveToDB OrElse RKVViewExport Then
-                                    If Not myIsoLayouts Is Nothing Then
-                                        For Each iso As TORTERIOLayout In myIsoLayouts
+                                    If Not exportLayouts Is Nothing Then
+                                        For Each exportLayout As TORTERIOLayout In exportLayouts
 
                                             ' Zeichenfläche für Viewport berechnen.
-                                            Dim myPoints As Point3dCollection = RKVExport.GetViewPEdges(acDoc, iso.objID, False)
-                                            MultiLayout.BewerteElemLayout(acDoc, iso, ResultObjects, myPoints, RKVSettings, PathFromMultiImp, RebaulidStructure)
+                                            Dim myPoints As Point3dCollection = RKVExport.GetViewPEdges(acDoc, exportLayout.objID, False)
+                                            MultiLayout.BewerteElemLayout(acDoc, exportLayout, ResultObjects, myPoints, RKVSettings, PathFromMultiImp, RebuildStructure)
 
                                         Next
                                     End If
@@ -517,7 +517,7 @@ Public Class RKVImport
                             ' => liegt irgendeine ID außerhalb => Error
                             ' => keine ID vorhanden => Error
                             ' Nach dem Einfügen auch die DB Enddatum löschungen und update eintrage
-                            If Not dwgOpenErr Then dwgOpenErr = Not RKVGeomLib.checkRKVResultObjects(acDoc, _
+                            If Not stepFailed Then stepFailed = Not RKVGeomLib.checkRKVResultObjects(acDoc, _
                                                                                            ResultObjects, _
                                                                                            GewerkItems, _
                                                                                            RKVCheckAttValueItems, _
@@ -529,7 +529,7 @@ Public Class RKVImport
 
                             ' The collected result objects are handed to the error output list; a
                             ' False return stops the database steps that follow.
-                            If Not dwgOpenErr Then dwgOpenErr = Not TORTERIO.F_ErrOutput.setErrObjList(ResultObjects)
+                            If Not stepFailed Then stepFailed = Not TORTERIO.F_ErrOutput.setErrObjList(ResultObjects)
 
 
                             ' RKV Viedefinition u Eintrag String etwas anders
@@ -556,11 +556,11 @@ Public Class RKVImport
                                 ' previous one succeeded: end dates are marked first, then
                                 ' geometry is saved, then the end dates are updated. Web mode
                                 ' skips both end-date steps and only saves geometry.
-                                If Not dwgOpenErr AndAlso SaveToDB Then dwgOpenErr = Not setDbEndDatesTemp(acDoc, GewerkItems, RKVSettings)
+                                If Not stepFailed AndAlso SaveToDB Then stepFailed = Not setDbEndDatesTemp(acDoc, GewerkItems, RKVSettings)
                             End If
-                            If Not dwgOpenErr AndAlso SaveToDB Then dwgOpenErr = Not saveGeomToDB(acDoc, AttTransList, ResultObjects, RKVSettings)
+                            If Not stepFailed AndAlso SaveToDB Then stepFailed = Not saveGeomToDB(acDoc, AttTransList, ResultObjects, RKVSettings)
                             If Not RKVConfigDb.RKVConfig_MdbFullFileName.ToLower Like "*.webdef" Then
-                                If Not dwgOpenErr AndAlso SaveToDB Then dwgOpenErr = Not setDbEndDatesUpdate(acDoc, GewerkItems, RKVSettings)
+                                If Not stepFailed AndAlso SaveToDB Then stepFailed = Not setDbEndDatesUpdate(acDoc, GewerkItems, RKVSettings)
                             End If
                         End If
 
@@ -568,7 +568,7 @@ Public Class RKVImport
                         '13. alle Zeichnungen ausgeben
                         ' IsoExportDWF Umstellung Raumplot
                         '##########################################################################################################################################
-                        If Not dwgOpenErr AndAlso RKVViewExport Then
+                        If Not stepFailed AndAlso RKVViewExport Then
 
                             ' Inside this branch RKVViewExport is True, so the DWF and XML flags
                             ' passed here are True whatever the export settings say; IFC follows
@@ -584,14 +584,14 @@ Public Class RKVImport
                                       RKVCurrentSettings.getSharedInstance, _
                                       lock, _
                                       My.Settings.RKVPlotFunctions_CopyLayout, _
-                                      myIsoLayouts, _
+                                      exportLayouts, _
                                       PathFromMultiImp, _
-                                      RebaulidStructure, _
+                                      RebuildStructure, _
                                       RKVSettings.RKVConfig_Xref2RkvView, _
                                       False, RkvExportSettings.RKVConfExport_AsIFC) Then
 
                                 MessageAdd("Fehler bei Export aufgetreten, Export wurde abgebrochen", "TORTERIO.RKV.RKVImport.doImport", Nothing, MsgTypes.Error, False, Nothing)
-                                dwgOpenErr = True
+                                stepFailed = True
 
                             End If
                         End If
@@ -601,10 +601,10 @@ Public Class RKVImport
                         ' and time are formatted here as an eight-digit date and a six-digit time,
                         ' and each export layout's entries get the same pair.
                         saveLog(acDoc, ResultObjects, RKVSettings, GewerkItems, SaveToDB, RKVViewExport, _
-                                myIsoLayouts, Now.ToString("yyyyMMdd"), Now.ToString("HHmmss"))
+                                exportLayouts, Now.ToString("yyyyMMdd"), Now.ToString("HHmmss"))
 
                         ' Bei Webdefinition die Exportdaten packen und übertragen
-                        If Not dwgOpenErr AndAlso RKVConfigDb.RKVConfig_MdbFullFileName.ToLower Like "*.webdef" AndAlso (SaveToDB OrElse RKVViewExport) Then
+                        If Not stepFailed AndAlso RKVConfigDb.RKVConfig_MdbFullFileName.ToLower Like "*.webdef" AndAlso (SaveToDB OrElse RKVViewExport) Then
 
                             ' Web packaging needs the writing or export flag. The temporary folder
                             ' under the add-in directory is passed to CleanTmpDir first, and its
@@ -712,10 +712,10 @@ Public Class RKVImport
                         Try
                             ' Restores the layout that was active when doImport started; failures
                             ' are ignored so they cannot turn a finished drawing into an error.
-                            If aktiveLayer <> String.Empty Then
+                            If activeLayoutName <> String.Empty Then
 
-                                If LayoutManager.Current.CurrentLayout.ToUpper <> aktiveLayer.ToUpper Then
-                                    LayoutManager.Current.CurrentLayout = aktiveLayer
+                                If LayoutManager.Current.CurrentLayout.ToUpper <> activeLayoutName.ToUpper Then
+                                    LayoutManager.Current.CurrentLayout = activeLayoutName
                                 End If
                             End If
                         Catch ex As Exception
@@ -805,14 +805,14 @@ Public Class RKVImport
 
                     If (AcSelSet IsNot Nothing) AndAlso (AcSelSet.Count > 0) Then
 
-                        Dim id As Integer
-                        ' GetObjectIds is called on each pass and indexed by id, so the id-th
+                        Dim i As Integer
+                        ' GetObjectIds is called on each pass and indexed by i, so the i-th
                         ' selected object is opened for reading and added to the list. It is
                         ' opened outside the transaction and stays open until the caller disposes it.
-                        For id = 0 To AcSelSet.Count - 1
-                            Dim blr As BlockReference = AcSelSet.GetObjectIds(id).Open(OpenMode.ForRead)
+                        For i = 0 To AcSelSet.Count - 1
+                            Dim blr As BlockReference = AcSelSet.GetObjectIds(i).Open(OpenMode.ForRead)
                             getKonfigBlocks.Add(blr)
-                        Next id
+                        Next i
 
                     End If
                 Catch ex As Exception
@@ -883,18 +883,18 @@ Public Class RKVImport
             ' Spacial Variante direkt holen
             Dim AttTransList As Collection = RKVConfigDb.getAttTranslateStrings()
 
-            Dim dwgOpenErr As Boolean = False
+            Dim stepFailed As Boolean = False
 
             If Not AcadDoc Is Nothing Then lock = AcadDoc.LockDocument()
             ' Same gating as in doImport: a missing lock or a failed preparation step prevents
             ' result collection and plotting.
-            If Not dwgOpenErr Then dwgOpenErr = lock Is Nothing
+            If Not stepFailed Then stepFailed = lock Is Nothing
 
             '01. DWG vorbereiten (Geht nur im Modelspace?!?, Layout protokollieren; Model is current und nur eine Viewport aktiv??)
-            If Not dwgOpenErr Then dwgOpenErr = Not RKVGeomLib.prepareDwgForHandling(AcadDoc, LayoutName)
+            If Not stepFailed Then stepFailed = Not RKVGeomLib.prepareDwgForHandling(AcadDoc, LayoutName)
 
             ' 02 Prüfen ob die registered Applications vorhanden sind
-            If dwgOpenErr = False Then dwgOpenErr = Not RKVGeomLib.registerEedAppNames(AcadDoc)
+            If stepFailed = False Then stepFailed = Not RKVGeomLib.registerEedAppNames(AcadDoc)
 
 
             ' 10 Bereich Rechteck mit
@@ -911,7 +911,7 @@ Public Class RKVImport
 
             If Not GewerkItems Is Nothing AndAlso GewerkItems.Count > 0 Then
 
-                If Not dwgOpenErr Then dwgOpenErr = Not RKVGeomLib.getResultGeomObjects(AcadDoc, _
+                If Not stepFailed Then stepFailed = Not RKVGeomLib.getResultGeomObjects(AcadDoc, _
                                                                              GewerkItems, _
                                                                              ConfigItem.ConfigID, _
                                                                              False, _
@@ -923,15 +923,15 @@ Public Class RKVImport
 
                 ' An empty result turns into the error flag, so no plot starts and BACKGROUNDPLOT
                 ' is left as it was.
-                If Not dwgOpenErr Then dwgOpenErr = ResultObjects Is Nothing OrElse ResultObjects.Count <= 0
+                If Not stepFailed Then stepFailed = ResultObjects Is Nothing OrElse ResultObjects.Count <= 0
 
             End If
 
-            If Not dwgOpenErr Then
+            If Not stepFailed Then
 
                 ' BACKGROUNDPLOT 0 makes each plot run in the foreground, so it completes within
                 ' its doPlot call; the previous value is read first so it can be restored.
-                Dim myFGBPlot As Integer = CInt(AcadVersionSpecific.getAcadDocCOM(AcadDoc, True).GetVariable("BACKGROUNDPLOT"))
+                Dim oldBackgroundPlot As Integer = CInt(AcadVersionSpecific.getAcadDocCOM(AcadDoc, True).GetVariable("BACKGROUNDPLOT"))
                 AcadVersionSpecific.getAcadDocCOM(AcadDoc, True).SetVariable("BACKGROUNDPLOT", 0)
 
                 For Each myResObj As RKVResultObj In ResultObjects
@@ -951,24 +951,24 @@ Public Class RKVImport
                             bplot = myResObj.pIDResultValue >= RaumFilterStart AndAlso myResObj.pIDResultValue <= RaumFilterEnd
                         End If
 
-                        If bplot Then dwgOpenErr = Not doPlot(AcadDoc, myResObj, RaumGewerkItem, ConfigItem, AttTransList, _
+                        If bplot Then stepFailed = Not doPlot(AcadDoc, myResObj, RaumGewerkItem, ConfigItem, AttTransList, _
                                   PlotToDevice, PlotFileExtension, ZoomFaktor, ZoomScaleType, _
                                   MarkerCreate, MarkerBlockName, MarkerLayerName, MarkerBlScale, ZoomToOption)
 
                         ' The loop stops at the first failed plot; results left out by the filter
                         ' do not count as failures.
-                        If dwgOpenErr Then Exit For
+                        If stepFailed Then Exit For
                     End If
                 Next
 
-                If dwgOpenErr Then
+                If stepFailed Then
                     MessageAdd("Fehler bei Plotausgabe aufgetreten, Funktion abgebrochen", "TORTERIO.RKV.RKVImport.doRaumPlot", Nothing, MsgTypes.Error, False, Nothing)
                 End If
 
                 ' Restoring only a non-zero value is enough, because zero is what the loop already
                 ' set; the Integer converts to True when non-zero.
-                If myFGBPlot Then
-                    AcadVersionSpecific.getAcadDocCOM(AcadDoc, True).SetVariable("BACKGROUNDPLOT", myFGBPlot)
+                If oldBackgroundPlot Then
+                    AcadVersionSpecific.getAcadDocCOM(AcadDoc, True).SetVariable("BACKGROUNDPLOT", oldBackgroundPlot)
                 End If
 
             End If
@@ -1103,7 +1103,7 @@ Public Class RKVImport
                         Dim aktLayout As Layout = TORTERIOAcTools.getObjectByObjectID(acTrans, Autodesk.AutoCAD.DatabaseServices.LayoutManager.Current.GetLayoutId(LayoutManager.Current.CurrentLayout), OpenMode.ForRead)
 
                         ' Aktuelle BlockTableRec für BLATT holen
-                        Dim aktLayBLT As BlockTableRecord = TORTERIOAcTools.getObjectByObjectID(acTrans, aktLayout.BlockTableRecordId, OpenMode.ForRead)
+                        Dim layoutSpace As BlockTableRecord = TORTERIOAcTools.getObjectByObjectID(acTrans, aktLayout.BlockTableRecordId, OpenMode.ForRead)
 
                         ' Each attribute of every non-erased block reference on the current
                         ' layout's sheet is opened for writing. Its tag, upper-cased, is compared
@@ -1111,22 +1111,22 @@ Public Class RKVImport
                         ' are fetched again for each attribute, and the first match sets the text.
                         ' Example: tag "Raumnr" gets the value of a label attribute translated as
                         ' "RAUMNR"; tags without a match keep their text.
-                        For Each targetItemId As ObjectId In aktLayBLT
+                        For Each targetItemId As ObjectId In layoutSpace
                             If targetItemId.IsValid AndAlso Not targetItemId.IsErased Then
                                 Dim myent As DBObject = TORTERIOAcTools.getObjectByObjectID(acTrans, targetItemId, OpenMode.ForRead)
 
                                 If TypeOf myent Is BlockReference Then
                                     Dim blrItem As BlockReference = CType(myent, BlockReference)
                                     If Not blrItem.AttributeCollection Is Nothing AndAlso blrItem.AttributeCollection.Count > 0 Then
-                                        For Each idValue As ObjectId In blrItem.AttributeCollection
+                                        For Each attId As ObjectId In blrItem.AttributeCollection
 
-                                            Dim attref As AttributeReference = TORTERIOAcTools.getObjectByObjectID(acTrans, idValue, OpenMode.ForWrite)
-                                            Dim bezName As String = attref.Tag.ToUpper
+                                            Dim attref As AttributeReference = TORTERIOAcTools.getObjectByObjectID(acTrans, attId, OpenMode.ForWrite)
+                                            Dim attTag As String = attref.Tag.ToUpper
 
                                             For Each myResAtt As RKVResultAttItem In myResArea.pLabelObjs(0).getAttributes(acTrans, AttTransList)
 
-                                                If myResAtt.pNameOrig.ToUpper = bezName _
-                                                OrElse myResAtt.pNameTranslated.ToUpper = bezName Then
+                                                If myResAtt.pNameOrig.ToUpper = attTag _
+                                                OrElse myResAtt.pNameTranslated.ToUpper = attTag Then
                                                     attref.TextString = myResAtt.pValue
                                                     Exit For
                                                 End If
@@ -1199,15 +1199,15 @@ Public Class RKVImport
             ' Bei fileausgabe: idobjekt in Dateiläufnamen, bei Plotterausgabe: Idobjekt in Layoutnamen
             If retVal Then
                 ' Plotausgabedevice holen
-                Dim myDefaultPlotDevice As String = acadDocCOM.Application.Preferences.Output.DefaultPlotToFilePath
+                Dim oldPlotToFilePath As String = acadDocCOM.Application.Preferences.Output.DefaultPlotToFilePath
                 '' Output Verzeichnis der Zeichnung auslesen
-                Dim myDefaultPlotDevice_Zwischen As String = My.Computer.FileSystem.GetParentPath((AcadDoc.Name))
+                Dim dwgFolder As String = My.Computer.FileSystem.GetParentPath((AcadDoc.Name))
                 ' The drawing's file name without extension names the output. The plot-to-file
                 ' default folder is switched to the drawing's folder and set back at the end of
                 ' this stage.
                 Dim myPlotFilename = IO.Path.GetFileNameWithoutExtension(AcadDoc.Name)
                 ' Plot to file Pfad auf den Ordner der Zeichnung setzen
-                acadDocCOM.Application.Preferences.Output.DefaultPlotToFilePath = myDefaultPlotDevice_Zwischen
+                acadDocCOM.Application.Preferences.Output.DefaultPlotToFilePath = dwgFolder
                 ' Wenn User als Plotdevice an Plotter wählt
                 If PlotToDevice = True Then
                     ' Device plots carry the ID in the layout name instead of a file name. Layout
@@ -1238,7 +1238,7 @@ Public Class RKVImport
                         ' drawing "EG01.dwg", ID "R101" and ".pdf" give EG01_R101.pdf in the
                         ' drawing's folder. QuietErrorMode keeps plot errors from raising dialogs
                         ' during the loop.
-                        myPlotFilename = My.Computer.FileSystem.CombinePath(myDefaultPlotDevice_Zwischen, myPlotFilename & "_" & ResObj.pIDResultValue.Trim & PlotFileExtension)
+                        myPlotFilename = My.Computer.FileSystem.CombinePath(dwgFolder, myPlotFilename & "_" & ResObj.pIDResultValue.Trim & PlotFileExtension)
                         acadDocCOM.Plot.QuietErrorMode = True
 
                         retVal = acadDocCOM.Plot.PlotToFile(myPlotFilename)
@@ -1251,7 +1251,7 @@ Public Class RKVImport
 
                 End If
                 ' The user's plot-to-file default path is put back after either kind of plot.
-                acadDocCOM.Application.Preferences.Output.DefaultPlotToFilePath = myDefaultPlotDevice
+                acadDocCOM.Application.Preferences.Output.DefaultPlotToFilePath = oldPlotToFilePath
             End If
 
 
@@ -1362,9 +1362,9 @@ Public Class RKVImport
         ' logged, even if results were saved.
         If Not Layouts2Export Is Nothing AndAlso Layouts2Export.Count > 0 Then
 
-            For Each iso As TORTERIOLayout In Layouts2Export
+            For Each exportLayout As TORTERIOLayout In Layouts2Export
                 RKVGeomLib.saveLog(AcadDoc, ResultObjects, RKVSettings, GewerkItems, doDBExport, doRKVViewExport, _
-                                   iso.Layoutname, iso.DWFName, LogDate, Logtime, iso.Drawingconfig, iso.DWFFullPath)
+                                   exportLayout.Layoutname, exportLayout.DWFName, LogDate, Logtime, exportLayout.Drawingconfig, exportLayout.DWFFullPath)
             Next
         End If
     End Sub
@@ -1390,14 +1390,14 @@ Public Class RKVImport
 
                 ' Machien data in form to send via web request
                 content.Add(New System.Net.Http.StringContent(IO.Path.GetFileName(Filename)), "name")
-                Dim mybytecont As New System.Net.Http.ByteArrayContent(File.ReadAllBytes(Filename))
-                mybytecont.Headers.ContentType = New System.Net.Http.Headers.MediaTypeHeaderValue("application/octet-stream")
-                content.Add(mybytecont, "file", IO.Path.GetFileName(Filename))
+                Dim fileContent As New System.Net.Http.ByteArrayContent(File.ReadAllBytes(Filename))
+                fileContent.Headers.ContentType = New System.Net.Http.Headers.MediaTypeHeaderValue("application/octet-stream")
+                content.Add(fileContent, "file", IO.Path.GetFileName(Filename))
 
                 ' Send to server
                 Dim resp As System.Net.Http.HttpResponseMessage = Await client.PostAsync(myapiEndpoint, content)
-                Dim sres As String = Await resp.Content.ReadAsStringAsync
-                If Not resp.IsSuccessStatusCode Then MessageAdd("Fehler beim Hochladen von '" & Filename & "' (" & CInt(resp.StatusCode) & "): " & sres, "TORTERIO.RKV.RKVImport.UploadRKVExport", Nothing, MsgTypes.Error, True)
+                Dim responseText As String = Await resp.Content.ReadAsStringAsync
+                If Not resp.IsSuccessStatusCode Then MessageAdd("Fehler beim Hochladen von '" & Filename & "' (" & CInt(resp.StatusCode) & "): " & responseText, "TORTERIO.RKV.RKVImport.UploadRKVExport", Nothing, MsgTypes.Error, True)
 
             End Using
         Catch ex As Exception

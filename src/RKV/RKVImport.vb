@@ -38,44 +38,44 @@ Public Class RKVImport
     ''' <remarks></remarks>
     Private Shared Function GetDwgNames2ResObjs(ByVal ResObjs As List(Of RKVResultObj), ByVal ignoreGewerke As String) As String()
 
-        Dim rstring As String = ""
-        Dim IgnDict As New Specialized.StringDictionary
+        Dim dwgNames As String = ""
+        Dim ignoredGewerke As New Specialized.StringDictionary
 
         If (ignoreGewerke <> String.Empty) Then
             Dim strColl As String = ignoreGewerke
             Dim parts As String() = strColl.Split(";".ToCharArray())
 
-            For Each igGw In parts
+            For Each ignoredID In parts
                 ' StringDictionary keys ignore case. A repeated key, such as "3;3", is kept once.
                 ' An empty entry from a trailing ";" is added as an empty key.
-                IgnDict(igGw) = igGw
+                ignoredGewerke(ignoredID) = ignoredID
             Next
         End If
 
 
-        Dim resIds As String = ""
+        Dim logText As String = ""
         If ResObjs IsNot Nothing AndAlso ResObjs.Count > 0 Then
             For Each ResObj As RKVResultObj In ResObjs
-                If Not IgnDict.ContainsKey(ResObj.GewerkID.ToString()) Then
+                If Not ignoredGewerke.ContainsKey(ResObj.GewerkID.ToString()) Then
 
                     If ResObj.pIDResultValue.Trim() <> String.Empty Then
                         ' Joining 'X' to END_DATE and comparing the result with 'X' keeps only
                         ' rows whose END_DATE is empty. How a NULL end date behaves depends on the
                         ' join operator the backend supplies. Single quotes in the ID are doubled
                         ' so the ID stays one SQL literal.
-                        Dim gewerkId As Object = RKVConfigDb.RunSkalar("SELECT DWG_NAME FROM " & RKVDataTableNames(4) & " where RKV_ID='" & ResObj.pIDResultValue.Replace("'", "''") & "' AND 'X' " & RKVConfigDb.StringAndOperator & " END_DATE = 'X'")
-                        If gewerkId IsNot Nothing Then
-                            Dim resultStr As String = gewerkId.ToString()
-                            If resultStr <> String.Empty Then
+                        Dim storedName As Object = RKVConfigDb.RunSkalar("SELECT DWG_NAME FROM " & RKVDataTableNames(4) & " where RKV_ID='" & ResObj.pIDResultValue.Replace("'", "''") & "' AND 'X' " & RKVConfigDb.StringAndOperator & " END_DATE = 'X'")
+                        If storedName IsNot Nothing Then
+                            Dim dwgName As String = storedName.ToString()
+                            If dwgName <> String.Empty Then
                                 ' A name that is already in the list, ignoring case, is not added
                                 ' again. Names keep their first-seen order.
-                                If Not ((";" & rstring).ToUpper.Contains(";" & resultStr.ToUpper & ";")) Then
-                                    rstring = rstring & resultStr & ";"
+                                If Not ((";" & dwgNames).ToUpper.Contains(";" & dwgName.ToUpper & ";")) Then
+                                    dwgNames = dwgNames & dwgName & ";"
                                 End If
 
                                 ' Every hit is logged, even when its drawing name was already
                                 ' collected.
-                                resIds = resIds & "ID: '" & ResObj.pIDResultValue & "' Gewerk: " & ResObj.GewerkID & " DWG: " & resultStr & vbNewLine
+                                logText = logText & "ID: '" & ResObj.pIDResultValue & "' Gewerk: " & ResObj.GewerkID & " DWG: " & dwgName & vbNewLine
 
                             End If
                         End If
@@ -87,23 +87,23 @@ Public Class RKVImport
                 ' DoubleIDs.log sits beside the config database file and is replaced on every
                 ' call. It is written whenever ResObjs has entries, so a run with no hits leaves
                 ' an empty file.
-                Dim resIdsfile = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(RKVConfigDb.pRKVConfig_MdbFullFileName), "DoubleIDs.log")
-                If System.IO.File.Exists(resIdsfile) Then
-                    System.IO.File.Delete(resIdsfile)
+                Dim logFile = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(RKVConfigDb.pRKVConfig_MdbFullFileName), "DoubleIDs.log")
+                If System.IO.File.Exists(logFile) Then
+                    System.IO.File.Delete(logFile)
                 End If
-                System.IO.File.WriteAllText(resIdsfile, resIds)
+                System.IO.File.WriteAllText(logFile, logText)
             Catch ex As Exception
                 'do nothing ... better TryCatch as file could be locked ...
             End Try
         End If
         ' The trailing separator is dropped so Split yields no empty last element: "A.dwg;B.dwg;"
         ' becomes {"A.dwg", "B.dwg"}.
-        rstring = rstring.Trim()
-        If rstring.EndsWith(";") Then
-            rstring = rstring.Substring(0, rstring.Length - 1)
+        dwgNames = dwgNames.Trim()
+        If dwgNames.EndsWith(";") Then
+            dwgNames = dwgNames.Substring(0, dwgNames.Length - 1)
         End If
-        If rstring <> String.Empty Then
-            Return rstring.Split(";".ToCharArray())
+        If dwgNames <> String.Empty Then
+            Return dwgNames.Split(";".ToCharArray())
         End If
         Return Nothing
     End Function
@@ -125,15 +125,15 @@ Public Class RKVImport
         ElseIf Olddwgnames.Length = 1 AndAlso Olddwgnames(0).ToUpper = CurdwgName.ToUpper Then
             Return True
         Else
-            Dim ExistMsg As Boolean = False
+            Dim MayContinue As Boolean = False
             ' Only tolerance 1 offers a way to continue. Otherwise the box is OK-only and the
             ' result is False.
-            If RKVCurrentSettings.getSharedInstance.RKVConfig_CheckLastPathTolerance = 1 Then ExistMsg = True
+            If RKVCurrentSettings.getSharedInstance.RKVConfig_CheckLastPathTolerance = 1 Then MayContinue = True
             If Olddwgnames.Length = 1 AndAlso Olddwgnames(0).ToUpper <> CurdwgName.ToUpper Then
                 Dim sMessage As String = "Eine oder mehrere IDs in dieser Zeichnung kommen schon in der Zeichnung '" & Olddwgnames(0) & "' vor. " & vbNewLine & "Bitte kontrollieren Sie ob dies beabsichtigt ist."
-                If ExistMsg Then sMessage = sMessage & vbNewLine & "Wollen Sie trotzdem fortfahren?"
-                Dim result = MsgBox(sMessage, If(ExistMsg, MsgBoxStyle.YesNo, MsgBoxStyle.OkOnly))
-                If ExistMsg AndAlso result = MsgBoxResult.Yes Then
+                If MayContinue Then sMessage = sMessage & vbNewLine & "Wollen Sie trotzdem fortfahren?"
+                Dim result = MsgBox(sMessage, If(MayContinue, MsgBoxStyle.YesNo, MsgBoxStyle.OkOnly))
+                If MayContinue AndAlso result = MsgBoxResult.Yes Then
                     Return True
                 Else
                     Return False
@@ -148,8 +148,8 @@ Public Class RKVImport
 
                     ' Only OK together with tolerance 1 returns True. Cancel, or any answer under
                     ' another tolerance, returns False.
-                    Dim result = MsgBox(sMessage, If(ExistMsg, MsgBoxStyle.OkCancel, MsgBoxStyle.OkOnly))
-                    If ExistMsg AndAlso result = MsgBoxResult.Ok Then
+                    Dim result = MsgBox(sMessage, If(MayContinue, MsgBoxStyle.OkCancel, MsgBoxStyle.OkOnly))
+                    If MayContinue AndAlso result = MsgBoxResult.Ok Then
                         Return True
                     Else
                         Return False
@@ -191,7 +191,7 @@ Public Class RKVImport
                                ByVal DrawIdErrors As Boolean, ByVal CheckErrorsExtended As Boolean,
                                ByVal SaveToDB As Boolean, ByVal RKVViewExport As Boolean,
                                ByRef RKVSettings As RKVSettings,
-                               ByVal PathFromMultiImp As String, ByVal RebaulidStructure As Boolean, ByVal DrawSuccessHatch As Boolean,
+                               ByVal PathFromMultiImp As String, ByVal RebuildStructure As Boolean, ByVal DrawSuccessHatch As Boolean,
                                ByVal ignoreMoreViewports As Boolean, ByVal DoCheckOnly As Boolean)
 
 
@@ -203,12 +203,12 @@ Public Class RKVImport
             ' Remembered so the active layout can be switched back after each drawing.
             Dim AcadCurrentLayout As String = LayoutManager.Current.CurrentLayout.ToUpper
 
-            Dim TranstableStrings As Collection = Nothing
+            Dim AttTranslations As Collection = Nothing
             ' A config file ending in .webdef marks a web setup. Like on the lowercased name makes
             ' this suffix test ignore case. No translation strings are loaded in that case, so
-            ' TranstableStrings stays Nothing.
+            ' AttTranslations stays Nothing.
             If Not (RKVConfigDb.RKVConfig_MdbFullFileName.ToLower Like "*.webdef") Then
-                TranstableStrings = RKVConfigDb.getAttTranslateStrings()
+                AttTranslations = RKVConfigDb.getAttTranslateStrings()
             End If
 
 
@@ -266,19 +266,19 @@ Public Class RKVImport
                         TORTERIOMessaging.MessageAdd("Der Dateiname enthält ungültige Zeichen(.)", "Import", Nothing, TORTERIOMessaging.MsgTypes.Error, Nothing)
                     End If
 
-                    Dim boolcheck As Boolean = (ACADDoc IsNot Nothing)
+                    Dim stepOk As Boolean = (ACADDoc IsNot Nothing)
 
                     ' Each step runs only if the previous one succeeded. The lock is taken before
                     ' the drawing is changed. Earlier error marks, result objects, success hatches
                     ' and AEC temporary objects are removed before new results are read.
-                    If boolcheck Then DwgLock = ACADDoc.LockDocument()
-                    If boolcheck Then boolcheck = (DwgLock IsNot Nothing)
-                    If boolcheck Then boolcheck = RKVGeomLib.prepareDwgForHandling(ACADDoc, "Model")
-                    If boolcheck Then boolcheck = RKVGeomLib.registerEedAppNames(ACADDoc)
-                    If boolcheck Then boolcheck = RKVGeomLib.deleteErrorObjects(ACADDoc, RKVSettings)
-                    If boolcheck Then boolcheck = RKVGeomLib.deletePreviousResultObjects(ACADDoc, GewerkItems)
-                    If boolcheck Then boolcheck = RKVGeomLib.deleteSuccessHatch(ACADDoc, My.Settings.RKVSuccessHatchLayer)
-                    If boolcheck Then boolcheck = RKVGeomLib.deleteAECTempObjs(ACADDoc)
+                    If stepOk Then DwgLock = ACADDoc.LockDocument()
+                    If stepOk Then stepOk = (DwgLock IsNot Nothing)
+                    If stepOk Then stepOk = RKVGeomLib.prepareDwgForHandling(ACADDoc, "Model")
+                    If stepOk Then stepOk = RKVGeomLib.registerEedAppNames(ACADDoc)
+                    If stepOk Then stepOk = RKVGeomLib.deleteErrorObjects(ACADDoc, RKVSettings)
+                    If stepOk Then stepOk = RKVGeomLib.deletePreviousResultObjects(ACADDoc, GewerkItems)
+                    If stepOk Then stepOk = RKVGeomLib.deleteSuccessHatch(ACADDoc, My.Settings.RKVSuccessHatchLayer)
+                    If stepOk Then stepOk = RKVGeomLib.deleteAECTempObjs(ACADDoc)
 
                     ' Additional functions run whatever boolcheck holds at this point.
                     If ConfigItem.Execute_AddFuncIDs <> String.Empty Then
@@ -294,9 +294,9 @@ Public Class RKVImport
                             RKVAddFuncItem.SelectedItem = RKVAddFuncItem.GetAddFuncItemByID(CInt(addfuncidstr))
                             If RKVAddFuncItem.SelectedItem IsNot Nothing Then
                                 Try
-                                    Dim GewerkItems1 As List(Of RKVGewerkItem) = RKVConfigDb.getGewerkItems(RKVAddFuncItem.SelectedItem.ConfigID)
+                                    Dim AddFuncGewerkItems As List(Of RKVGewerkItem) = RKVConfigDb.getGewerkItems(RKVAddFuncItem.SelectedItem.ConfigID)
 
-                                    If Not RKVAddFunc.execAddFunc(RKVAddFuncItem.SelectedItem, GewerkItems1, TranstableStrings, RKVCurrentSettings.getSharedInstance()) Then
+                                    If Not RKVAddFunc.execAddFunc(RKVAddFuncItem.SelectedItem, AddFuncGewerkItems, AttTranslations, RKVCurrentSettings.getSharedInstance()) Then
                                         TORTERIOMessaging.MessageAdd("Zusatzfunktion (" & CStr(RKVAddFuncItem.SelectedItem.FuncBez) & ") konnte nicht fehlerfrei durchgeführt werden", "TORTERIO.UC_RKVMainUI.CMD_RKVMain_AddFunctionsStart", Nothing, TORTERIOMessaging.MsgTypes.Everything)
 
                                     End If
@@ -318,7 +318,7 @@ Public Class RKVImport
 
                     If GewerkItems IsNot Nothing AndAlso GewerkItems.Count > 0 Then
                         '3.  Importieren der neuen Flächen/Objekte anhand der Formel, temporäre Geometrietabelle aufbauen
-                        If boolcheck Then boolcheck = RKVGeomLib.getResultGeomObjects(ACADDoc, GewerkItems, ConfigItem.ConfigID, DrawIdErrors, AttCheckItems, TranstableStrings, ResultObjects, RKVCurrentSettings.getSharedInstance())
+                        If stepOk Then stepOk = RKVGeomLib.getResultGeomObjects(ACADDoc, GewerkItems, ConfigItem.ConfigID, DrawIdErrors, AttCheckItems, AttTranslations, ResultObjects, RKVCurrentSettings.getSharedInstance())
                         '4. Prüfung auf Fehler
                         '-> doppelte Geometrie
                         '-> IDs über Mehrfachansichten in einer Zeichnung
@@ -335,10 +335,10 @@ Public Class RKVImport
                         ' An earlier failure stays. DoCheckOnly skips the drawing-name dialog.
                         ' The value set here decides whether the view, check, database and
                         ' export steps below run.
-                        boolcheck = boolcheck AndAlso (DoCheckOnly OrElse DwgNameCheck(checkDwgNames, ACADDoc.Name))
+                        stepOk = stepOk AndAlso (DoCheckOnly OrElse DwgNameCheck(checkDwgNames, ACADDoc.Name))
 
                         'look id combined export
-                        If boolcheck Then
+                        If stepOk Then
                             If SaveToDB OrElse RKVViewExport Then
                                 If Layouts2Export IsNot Nothing Then
 
@@ -346,7 +346,7 @@ Public Class RKVImport
 
                                         Dim ViewPEdges As Teigha.Geometry.Point3dCollection = RKVExport.GetViewPEdges(ACADDoc, dwfLayout.objID, False)
 
-                                        MultiLayout.BewerteElemLayout(ACADDoc, dwfLayout, ResultObjects, ViewPEdges, RKVSettings, PathFromMultiImp, RebaulidStructure)
+                                        MultiLayout.BewerteElemLayout(ACADDoc, dwfLayout, ResultObjects, ViewPEdges, RKVSettings, PathFromMultiImp, RebuildStructure)
 
                                     Next
 
@@ -355,10 +355,10 @@ Public Class RKVImport
                         End If
 
 
-                        If boolcheck Then boolcheck = RKVGeomLib.checkRKVResultObjects(ACADDoc, ResultObjects, GewerkItems, AttCheckItems, DrawIdErrors, RKVCurrentSettings.getSharedInstance(), DrawSuccessHatch, My.Settings.RKVSuccessHatchLayer)
+                        If stepOk Then stepOk = RKVGeomLib.checkRKVResultObjects(ACADDoc, ResultObjects, GewerkItems, AttCheckItems, DrawIdErrors, RKVCurrentSettings.getSharedInstance(), DrawSuccessHatch, My.Settings.RKVSuccessHatchLayer)
 
                         '5. Anzeige erzeugter Objekte in der Zeichnung
-                        If boolcheck Then boolcheck = TORTERIO.F_ErrOutput.setErrObjList(ResultObjects)
+                        If stepOk Then stepOk = TORTERIO.F_ErrOutput.setErrObjList(ResultObjects)
 
 
                         'test DB file 
@@ -395,45 +395,45 @@ Public Class RKVImport
                         '6. Abgleich mit der DB
                         If Not (RKVConfigDb.RKVConfig_MdbFullFileName.ToLower Like "*.webdef") Then
 
-                            If (boolcheck AndAlso SaveToDB) Then
+                            If (stepOk AndAlso SaveToDB) Then
                                 '6.1. Löschen überholter Geometrie
-                                boolcheck = setDbEndDatesTemp(ACADDoc, GewerkItems, RKVSettings)
+                                stepOk = setDbEndDatesTemp(ACADDoc, GewerkItems, RKVSettings)
                             End If
                         End If
 
-                        If (boolcheck AndAlso SaveToDB) Then
+                        If (stepOk AndAlso SaveToDB) Then
                             '6.2. Aktualisieren der Geometrie in der DB
-                            boolcheck = saveGeomToDB(ACADDoc, TranstableStrings, ResultObjects, RKVSettings)
+                            stepOk = saveGeomToDB(ACADDoc, AttTranslations, ResultObjects, RKVSettings)
                         End If
 
                         If Not (RKVConfigDb.RKVConfig_MdbFullFileName.ToLower Like "*.webdef") Then
 
-                            If (boolcheck AndAlso SaveToDB) Then
+                            If (stepOk AndAlso SaveToDB) Then
                                 '6.3. Aktualisieren Enddatum gelöschter Objekte
-                                boolcheck = setDbEndDatesUpdate(ACADDoc, GewerkItems, RKVSettings)
+                                stepOk = setDbEndDatesUpdate(ACADDoc, GewerkItems, RKVSettings)
                             End If
                         End If
                     End If
 
 
                     '7. Export der gefundenen und erzeugten Objekte
-                    If (boolcheck AndAlso RKVViewExport) Then
+                    If (stepOk AndAlso RKVViewExport) Then
                         '7.1. Erzeugen der XML-Objektliste
                         '7.2. RKV-Block und Daten in Zeichnung kopieren
-                        If Not RKVExport.exportGeom(ACADDoc, ConfigItem, GewerkItems, ResultObjects, RKVViewExport Or RkvExportSettings.RKVConfExport_AsDwf, RKVViewExport Or RkvExportSettings.RKVConfExport_AsXml, TranstableStrings, RKVCurrentSettings.getSharedInstance(), DwgLock, My.Settings.RKVPlotFunctions_CopyLayout, Layouts2Export, PathFromMultiImp, RebaulidStructure, RKVSettings.RKVConfig_Xref2RkvView, False, RkvExportSettings.RKVConfExport_AsIFC) Then
+                        If Not RKVExport.exportGeom(ACADDoc, ConfigItem, GewerkItems, ResultObjects, RKVViewExport Or RkvExportSettings.RKVConfExport_AsDwf, RKVViewExport Or RkvExportSettings.RKVConfExport_AsXml, AttTranslations, RKVCurrentSettings.getSharedInstance(), DwgLock, My.Settings.RKVPlotFunctions_CopyLayout, Layouts2Export, PathFromMultiImp, RebuildStructure, RKVSettings.RKVConfig_Xref2RkvView, False, RkvExportSettings.RKVConfExport_AsIFC) Then
                             TORTERIOMessaging.MessageAdd("Fehler bei Export aufgetreten, Export wurde abgebrochen", "TORTERIO.RKV.RKVImport.doImport", Nothing, TORTERIOMessaging.MsgTypes.Everything)
-                            boolcheck = False
+                            stepOk = False
                         End If
 
                     End If
 
                     'Erzeugen der Log-Informationen
-                    Dim dtToday As String = Now.ToString("yyyyMMdd")
-                    Dim dtTime As String = Now.ToString("HHmmss")
+                    Dim logDateText As String = Now.ToString("yyyyMMdd")
+                    Dim logTimeText As String = Now.ToString("HHmmss")
 
-                    saveLog(ACADDoc, ResultObjects, RKVSettings, GewerkItems, SaveToDB, RKVViewExport, Layouts2Export, dtToday, dtTime)
+                    saveLog(ACADDoc, ResultObjects, RKVSettings, GewerkItems, SaveToDB, RKVViewExport, Layouts2Export, logDateText, logTimeText)
                     If RKVConfigDb.RKVConfig_MdbFullFileName.ToLower Like "*.webdef" Then
-                        If boolcheck AndAlso (SaveToDB OrElse RKVViewExport) Then
+                        If stepOk AndAlso (SaveToDB OrElse RKVViewExport) Then
                             Dim folderTmp = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "tempExp")
                             RKVGeomLib.CleanTmpDir(folderTmp)
                             Dim folderDWFExp = System.IO.Path.Combine(folderTmp, "RKVView")
@@ -487,34 +487,34 @@ Public Class RKVImport
                                 strdwfname = System.IO.Path.GetFileName(ACADDoc.Name)
                             End If
                             Dim ExpDrawingName As String = System.IO.Path.GetFileNameWithoutExtension(strdwfname)
-                            For Each fileDWFEx In System.IO.Directory.GetFiles(RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory)
+                            For Each exportedFile In System.IO.Directory.GetFiles(RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory)
                                 Dim copyFile As Boolean = False
                                 'Namensübereinstimmung prüfen
 
-                                If System.IO.Path.GetFileNameWithoutExtension(fileDWFEx).ToUpper Like ExpDrawingName.ToUpper & "*" Then
+                                If System.IO.Path.GetFileNameWithoutExtension(exportedFile).ToUpper Like ExpDrawingName.ToUpper & "*" Then
                                     copyFile = True
                                 End If
 
                                 'WebHandle dwf und xml schon in der Exporttabelle, also alle dwfne und xmle rüberkopieren, die noch nicht exportiert waren.
                                 For Each row As System.Data.DataRow In RKVGeomLib.inMemoryTableUebernahme_LOG.Rows
                                     If row("DWF_Name").ToString <> String.Empty Then
-                                        If System.IO.Path.GetFileNameWithoutExtension(fileDWFEx).ToUpper Like row("DWF_NAME").ToString.ToUpper & "*" Then
+                                        If System.IO.Path.GetFileNameWithoutExtension(exportedFile).ToUpper Like row("DWF_NAME").ToString.ToUpper & "*" Then
                                             copyFile = True
                                         End If
                                     End If
                                 Next
 
-                                'jetzt noch fileDWFEx exportieren
+                                'jetzt noch exportedFile exportieren
                                 If copyFile = True Then
 
-                                    Dim DWFView = System.IO.Path.Combine(folderDWFExp, System.IO.Path.GetFileName(fileDWFEx))
+                                    Dim targetFile = System.IO.Path.Combine(folderDWFExp, System.IO.Path.GetFileName(exportedFile))
 
                                     ' An existing copy is never overwritten. A message is logged
                                     ' instead.
-                                    If Not (System.IO.File.Exists(DWFView)) Then
-                                        System.IO.File.Copy(fileDWFEx, DWFView)
+                                    If Not (System.IO.File.Exists(targetFile)) Then
+                                        System.IO.File.Copy(exportedFile, targetFile)
                                     Else
-                                        TORTERIOMessaging.MessageAdd("Datei schon vorhanden. (" & fileDWFEx & ")", "FImportExportDB-->Export")
+                                        TORTERIOMessaging.MessageAdd("Datei schon vorhanden. (" & exportedFile & ")", "FImportExportDB-->Export")
                                     End If
                                 End If
                             Next
@@ -667,17 +667,17 @@ Public Class RKVImport
             Dim DwgLock As DocumentLock = Nothing
 
 
-            Dim TranstableStrings As Collection = RKVConfigDb.getAttTranslateStrings()
+            Dim AttTranslations As Collection = RKVConfigDb.getAttTranslateStrings()
 
-            Dim boolcheck As Boolean = (AcadDoc IsNot Nothing)
+            Dim stepOk As Boolean = (AcadDoc IsNot Nothing)
 
-            If boolcheck Then DwgLock = AcadDoc.LockDocument
+            If stepOk Then DwgLock = AcadDoc.LockDocument
 
-            If boolcheck Then boolcheck = (DwgLock IsNot Nothing)
+            If stepOk Then stepOk = (DwgLock IsNot Nothing)
 
-            If boolcheck Then boolcheck = RKVGeomLib.prepareDwgForHandling(AcadDoc, LayoutName)
+            If stepOk Then stepOk = RKVGeomLib.prepareDwgForHandling(AcadDoc, LayoutName)
             'registriere App-Names für Mini-Layer-Manager
-            If boolcheck Then boolcheck = RKVGeomLib.registerEedAppNames(AcadDoc)
+            If stepOk Then stepOk = RKVGeomLib.registerEedAppNames(AcadDoc)
 
             '2.	Lesen der Geometrie aus der aktuellen DWG gefiltert nach Gewerk
             Dim ResultObjects As List(Of RKVResultObj) = Nothing
@@ -687,11 +687,11 @@ Public Class RKVImport
             GewerkItems.Add(RaumGewerkItem)
 
             If GewerkItems IsNot Nothing AndAlso GewerkItems.Count > 0 Then
-                If boolcheck Then boolcheck = RKVGeomLib.getResultGeomObjects(AcadDoc, GewerkItems, ConfigItem.ConfigID, False, Nothing, TranstableStrings, ResultObjects, RKVSettings)
-                If boolcheck Then boolcheck = (ResultObjects IsNot Nothing AndAlso ResultObjects.Count > 0)
+                If stepOk Then stepOk = RKVGeomLib.getResultGeomObjects(AcadDoc, GewerkItems, ConfigItem.ConfigID, False, Nothing, AttTranslations, ResultObjects, RKVSettings)
+                If stepOk Then stepOk = (ResultObjects IsNot Nothing AndAlso ResultObjects.Count > 0)
             End If
 
-            If boolcheck Then
+            If stepOk Then
 
                 ' BACKGROUNDPLOT 0 makes plotting run in the foreground. The old value is restored
                 ' only when it was nonzero, since 0 is what is set here.
@@ -718,15 +718,15 @@ Public Class RKVImport
                             End If
                             If plotIt = True Then
 
-                                boolcheck = doPlot(AcadDoc, ResObj, RaumGewerkItem, ConfigItem, TranstableStrings, PlotToDevice, PlotFileExtension, ZoomFaktor, ZoomScaleType, MarkerCreate, MarkerBlockName, MarkerLayerName, MarkerBlScale, ZoomToOption)
+                                stepOk = doPlot(AcadDoc, ResObj, RaumGewerkItem, ConfigItem, AttTranslations, PlotToDevice, PlotFileExtension, ZoomFaktor, ZoomScaleType, MarkerCreate, MarkerBlockName, MarkerLayerName, MarkerBlScale, ZoomToOption)
                             End If
                             ' The first failed plot stops the loop.
-                            If Not (boolcheck) Then Exit For
+                            If Not (stepOk) Then Exit For
                         End If
                     End If
                 Next
 
-                If Not (boolcheck) Then
+                If Not (stepOk) Then
                     TORTERIOMessaging.MessageAdd("Fehler bei Plotausgabe aufgetreten, Funktion abgebrochen", "TORTERIO.RKV.RKVImport.doRaumPlot", Nothing, TORTERIOMessaging.MsgTypes.Everything)
                 End If
 

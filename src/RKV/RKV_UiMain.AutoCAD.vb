@@ -74,8 +74,8 @@ Public Class RKV_UiMain
     ''' settings.
     ''' </summary>
     Public Shared Sub InitCloudUser()
-        Dim xx As DropDownButton
-        xx = New DropDownButton
+        Dim unusedButton As DropDownButton
+        unusedButton = New DropDownButton
 
         CloudServices.CloudServices.CurrentUser = New CloudUser(My.Settings.RKVExport_CloudUrl, My.Settings.RKVExport_CloudUser, My.Settings.RKVExport_CloudPassword)
 
@@ -283,10 +283,10 @@ Public Class RKV_UiMain
 
             ' The localization file sits two levels above the assembly. For C:\A\B\C\app.dll the
             ' path is C:\A\B\ConfigDb\Localization.json.
-            Dim pApp As String = Reflection.Assembly.GetExecutingAssembly.Location
-            Dim p2 As String = Left(pApp, pApp.LastIndexOf("\"))
-            Dim p3 As String = Left(p2, p2.LastIndexOf("\"))
-            Dim fnLangFile As String = Path.Combine(p3, "ConfigDb", "Localization.json")
+            Dim assemblyPath As String = Reflection.Assembly.GetExecutingAssembly.Location
+            Dim binFolder As String = Left(assemblyPath, assemblyPath.LastIndexOf("\"))
+            Dim versionFolder As String = Left(binFolder, binFolder.LastIndexOf("\"))
+            Dim fnLangFile As String = Path.Combine(versionFolder, "ConfigDb", "Localization.json")
 
             ' If the file is missing, the resource manager is not initialized here, yet
             ' LocalizeVars still runs against it.
@@ -499,12 +499,12 @@ Public Class RKV_UiMain
         ''' defaulted. A Nothing document: the visibility is saved and the palette is hidden.
         ''' </summary>
         Public Shared Sub DocumentActivated(ByVal sender As Object, ByVal e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
-            Dim p As String = Nothing
+            Dim docName As String = Nothing
             If e.Document IsNot Nothing Then
-                p = e.Document.Name
+                docName = e.Document.Name
             End If
 
-            If p <> CurDocName Then
+            If docName <> CurDocName Then
                 If e.Document IsNot Nothing Then
                     If Not e.Document.Name.ToLower = CurDocName Then
                         CheckDrawingCfg(e.Document)
@@ -642,20 +642,20 @@ Public Class RKV_UiMain
                 ' Selects the combo item whose ConfigID equals CFGID and rebuilds the tree for it.
                 ' If no item matches, the current tree stays and the checks below are applied to
                 ' it.
-                For Each typ As RKVBase.RKVConfigItem In pRKVMainUI.COMB_RKVConfig_Selected.Items
-                    If typ.ConfigID = CInt(cfg.CFGID) Then
-                        pRKVMainUI.COMB_RKVConfig_Selected.SelectedItem = typ
+                For Each configItem As RKVBase.RKVConfigItem In pRKVMainUI.COMB_RKVConfig_Selected.Items
+                    If configItem.ConfigID = CInt(cfg.CFGID) Then
+                        pRKVMainUI.COMB_RKVConfig_Selected.SelectedItem = configItem
                         pRKVMainUI.UpdateTree()
                         Exit For
                     End If
                 Next
-                Dim tmpStColl As System.Collections.Specialized.StringCollection
-                tmpStColl = New System.Collections.Specialized.StringCollection
+                Dim gewerkIDs As System.Collections.Specialized.StringCollection
+                gewerkIDs = New System.Collections.Specialized.StringCollection
                 ' Semicolons and commas both act as separators, so "3;5,7" becomes "3", "5" and
                 ' "7". Entries are not trimmed, so "3; 5" yields " 5", which matches nothing.
-                Dim xx As String() = cfg.CFGUebernahmeIDs.Replace(";", ",").Split(",".ToCharArray)
-                For Each cfid As String In xx
-                    tmpStColl.Add(cfid)
+                Dim idParts As String() = cfg.CFGUebernahmeIDs.Replace(";", ",").Split(",".ToCharArray)
+                For Each idPart As String In idParts
+                    gewerkIDs.Add(idPart)
                 Next
 
                 ' Walks only the grandchildren of the first root node. Each leaf is checked
@@ -663,11 +663,11 @@ Public Class RKV_UiMain
                 ' Every leaf's Tag must be an RKVGewerkItem, otherwise CType raises an error.
                 If Not pRKVMainUI.TREE_Gewerke.Nodes Is Nothing AndAlso pRKVMainUI.TREE_Gewerke.Nodes.Count > 0 Then
                     For Each node As TreeNode In pRKVMainUI.TREE_Gewerke.Nodes(0).Nodes
-                        For Each enode As TreeNode In node.Nodes
-                            If tmpStColl.Contains(CType(enode.Tag, RKVBase.RKVGewerkItem).CfgID.ToString) Then
-                                enode.Checked = True
+                        For Each gewerkNode As TreeNode In node.Nodes
+                            If gewerkIDs.Contains(CType(gewerkNode.Tag, RKVBase.RKVGewerkItem).CfgID.ToString) Then
+                                gewerkNode.Checked = True
                             Else
-                                enode.Checked = False
+                                gewerkNode.Checked = False
                             End If
                         Next
                     Next
@@ -810,11 +810,11 @@ Public Class RKV_UiMain
             Dim pacDoc As Document
             pacDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
-            Dim pout As PromptResult
-            pout = pacDoc.Editor.GetString("Ausgabepfad angeben")
+            Dim promptRes As PromptResult
+            promptRes = pacDoc.Editor.GetString("Ausgabepfad angeben")
 
-            If pout.Status = PromptStatus.OK Then
-                Dim pPfad As String = pout.StringResult.Replace("//", "\").Replace("#SPACE#", " ").Replace(vbCr, "").Trim
+            If promptRes.Status = PromptStatus.OK Then
+                Dim pPfad As String = promptRes.StringResult.Replace("//", "\").Replace("#SPACE#", " ").Replace(vbCr, "").Trim
                 pRKVMainUI.StartImport(pPfad, "")
             End If
         End Sub
@@ -832,15 +832,15 @@ Public Class RKV_UiMain
                 Dim pacDoc As Document
                 pacDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
-                Dim pout As PromptResult
-                pout = pacDoc.Editor.GetString("FunctionID angeben")
+                Dim promptRes As PromptResult
+                promptRes = pacDoc.Editor.GetString("FunctionID angeben")
 
-                If pout.Status = PromptStatus.OK Then
+                If promptRes.Status = PromptStatus.OK Then
                     ' Replacing #SPACE# allows input containing spaces, which CInt then has to
                     ' accept. Non-numeric input makes CInt raise an error, which ends in the
                     ' generic error box.
-                    Dim pFunc As Integer = CInt(pout.StringResult.Replace("#SPACE#", " "))
-                    RKVAddFunc.StartAddFunc(pFunc, RKVCurrentSettings.getSharedInstance)
+                    Dim addFuncID As Integer = CInt(promptRes.StringResult.Replace("#SPACE#", " "))
+                    RKVAddFunc.StartAddFunc(addFuncID, RKVCurrentSettings.getSharedInstance)
                 End If
             Catch ex As Exception
                 MsgBox("FEHLER!")

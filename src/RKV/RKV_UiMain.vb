@@ -277,7 +277,7 @@ Namespace RKV
 
 
         Public Shared Sub InitCloudUser()
-            Dim bla As New MahApps.Metro.Controls.DropDownButton
+            Dim unusedButton As New MahApps.Metro.Controls.DropDownButton
 
             ' Each call replaces CurrentUser with a new user built from the stored URL, user and
             ' password.
@@ -543,22 +543,22 @@ Namespace RKV
                             Exit For
                         End If
                     Next
-                    Dim fbsIDs As New Specialized.StringCollection
+                    Dim gewerkIDs As New Specialized.StringCollection
                     ' Both ";" and "," separate the IDs. For example, "12;15,7" gives "12", "15"
                     ' and "7". Entries are not trimmed, so "12, 15" yields " 15", which matches no
                     ' CfgID.
-                    Dim FBSNodes As String() = cfg.CFGUebernahmeIDs.Replace(";", ",").Split(",".ToCharArray)
-                    For Each fbsNode As String In FBSNodes
-                        fbsIDs.Add(fbsNode)
+                    Dim idParts As String() = cfg.CFGUebernahmeIDs.Replace(";", ",").Split(",".ToCharArray)
+                    For Each idPart As String In idParts
+                        gewerkIDs.Add(idPart)
                     Next
 
                     If RKV_UiMain.pRKVMainUI.TREE_Gewerke.Nodes IsNot Nothing AndAlso RKV_UiMain.pRKVMainUI.TREE_Gewerke.Nodes.Count > 0 Then
-                        ' Only the third level is visited: first root, then config nodes, then
+                        ' Only the third level is visited: first root, then group nodes, then
                         ' trade nodes. Each trade node's Tag must be an RKVGewerkItem. Any trade
                         ' not in the list is unchecked.
-                        For Each ConfNode As Windows.Forms.TreeNode In RKV_UiMain.pRKVMainUI.TREE_Gewerke.Nodes(0).Nodes
-                            For Each GewNode As Windows.Forms.TreeNode In ConfNode.Nodes
-                                If fbsIDs.Contains(CType(GewNode.Tag, RKVBase.RKVGewerkItem).CfgID.ToString) Then
+                        For Each GroupNode As Windows.Forms.TreeNode In RKV_UiMain.pRKVMainUI.TREE_Gewerke.Nodes(0).Nodes
+                            For Each GewNode As Windows.Forms.TreeNode In GroupNode.Nodes
+                                If gewerkIDs.Contains(CType(GewNode.Tag, RKVBase.RKVGewerkItem).CfgID.ToString) Then
                                     GewNode.Checked = True
                                 Else
                                     GewNode.Checked = False
