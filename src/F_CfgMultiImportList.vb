@@ -3,7 +3,7 @@ Public Class F_CfgMultiImportList
     Public selectedFiles As Specialized.StringCollection
     Public RebuildStructure As Boolean = False
     Private Sub txt_MultiImportPath_Select_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_MultiImportPath_Select.Click
-        Dim acp_path As String = ""
+        Dim chosenPath As String = ""
         Try
             '' Create a new FolderBrowserDialog
             Dim Dlg As New FolderBrowserDialog
@@ -19,26 +19,26 @@ Public Class F_CfgMultiImportList
             Dim result As System.Windows.Forms.DialogResult = Dlg.ShowDialog
 
             If result = DialogResult.OK Then
-                acp_path = Dlg.SelectedPath
+                chosenPath = Dlg.SelectedPath
             ElseIf result = DialogResult.Cancel Then
-                acp_path = ""
+                chosenPath = ""
             End If
 
         Catch ex As Exception
         End Try
         ' A cancelled or failed folder dialog keeps the path and the tree. The text box is bound
         ' to the RKVImport_MultiimpPath setting, so a new value is written into it too.
-        If acp_path = "" Then Exit Sub
-        txt_MultiImportPath.Text = acp_path
+        If chosenPath = "" Then Exit Sub
+        txt_MultiImportPath.Text = chosenPath
         RegenFileList()
     End Sub
 
     Private Class Searchdepth
         Public _Depth As Integer
         Public _descr As String
-        Public Sub New(ByVal des As String, ByVal tdepth As Integer)
-            _descr = des
-            _Depth = tdepth
+        Public Sub New(ByVal description As String, ByVal maxDepth As Integer)
+            _descr = description
+            _Depth = maxDepth
         End Sub
         Public ReadOnly Property descr() As String
             Get
@@ -174,19 +174,19 @@ Public Class F_CfgMultiImportList
         Next
         Return Mycoll
     End Function
-    Private Sub SetSelectedFilesFromNode(ByVal nd As TreeNode, ByVal SelectedNodes As Specialized.StringCollection)
-        If Not SelectedNodes Is Nothing Then
+    Private Sub SetSelectedFilesFromNode(ByVal nd As TreeNode, ByVal SelectedPaths As Specialized.StringCollection)
+        If Not SelectedPaths Is Nothing Then
             For Each actnode As TreeNode In nd.Nodes
                 ' StringCollection.Contains compares exact strings, so a path differing only in
                 ' letter case stays unchecked. Folder nodes are always unchecked here.
-                If (TypeOf actnode.Tag Is IO.FileInfo) AndAlso SelectedNodes.Contains(CType(actnode.Tag, IO.FileInfo).FullName) Then
+                If (TypeOf actnode.Tag Is IO.FileInfo) AndAlso SelectedPaths.Contains(CType(actnode.Tag, IO.FileInfo).FullName) Then
                     actnode.Checked = True
                 Else
                     actnode.Checked = False
                 End If
                 ' Recursing after the parent's own change lets the child states set here override
                 ' the cascade from AfterCheck.
-                SetSelectedFilesFromNode(actnode, SelectedNodes)
+                SetSelectedFilesFromNode(actnode, SelectedPaths)
             Next
         End If
     End Sub

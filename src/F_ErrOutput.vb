@@ -162,19 +162,19 @@ Public Class F_ErrOutput
                                 pExt = New Extents3d(New Point3d(pExt.MinPoint.X - 1, pExt.MinPoint.Y - 1, 0), New Point3d(pExt.MaxPoint.X + 1, pExt.MaxPoint.Y + 1, 0))
                             End If
 
-                            Dim curVT As New ViewTableRecord
-                            curVT.CenterPoint = New Point2d(((pExt.MinPoint.X + pExt.MaxPoint.X) / 2), (pExt.MinPoint.Y + pExt.MaxPoint.Y) / 2)
+                            Dim zoomView As New ViewTableRecord
+                            zoomView.CenterPoint = New Point2d(((pExt.MinPoint.X + pExt.MaxPoint.X) / 2), (pExt.MinPoint.Y + pExt.MaxPoint.Y) / 2)
                             ' Doubling leaves a margin. For example, extents 0..10 × 0..5 give a
                             ' 20×10 view centred at (5,2.5).
-                            curVT.Width = (pExt.MaxPoint.X - pExt.MinPoint.X) * 2
-                            curVT.Height = (pExt.MaxPoint.Y - pExt.MinPoint.Y) * 2
-                            curDoc.Editor.SetCurrentView(curVT)
+                            zoomView.Width = (pExt.MaxPoint.X - pExt.MinPoint.X) * 2
+                            zoomView.Height = (pExt.MaxPoint.Y - pExt.MinPoint.Y) * 2
+                            curDoc.Editor.SetCurrentView(zoomView)
 
                             If Me.CHK_ZoomIncludesSelect.Checked Then
-                                Dim pReshILs As ObjectId() = {curRKVResultObj.pOrigEntID}
+                                Dim selectionIds As ObjectId() = {curRKVResultObj.pOrigEntID}
                                 ' An erased entity is not passed to the implied selection.
-                                If pReshILs IsNot Nothing AndAlso pReshILs.Count > 0 AndAlso pReshILs(0).IsErased = False Then
-                                    Call curDoc.Editor.SetImpliedSelection(pReshILs)
+                                If selectionIds IsNot Nothing AndAlso selectionIds.Count > 0 AndAlso selectionIds(0).IsErased = False Then
+                                    Call curDoc.Editor.SetImpliedSelection(selectionIds)
                                 Else
                                     curDoc.Editor.WriteMessage("Element nicht mehr vorhanden")
                                 End If
@@ -207,7 +207,7 @@ Public Class F_ErrOutput
         End If
     End Sub
 
-    Private Sub CMD_MarkObject_Click(sender As Object, e As EventArgs) Handles CMD_MarkError.Click
+    Private Sub CMD_MarkError_Click(sender As Object, e As EventArgs) Handles CMD_MarkError.Click
         Dim tr As Transaction = Nothing
         Dim docLock As DocumentLock = Nothing
         Try

@@ -12,7 +12,7 @@ Public Class UC_ExportDB
 
     Private dt_dwgList As DataTable
 
-    Private Sub FImportExportDB_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub UC_ExportDB_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Call ImExportCfg.LoadCfgs()
         Me.cmbConfigs.DataSource = ImExportCfg.cfgs
         If My.Settings.RKVImExport_LastCfgName <> String.Empty Then
@@ -435,7 +435,7 @@ Public Class UC_ExportDB
                 End If
 
                 If cont Then
-                    doExport2(cusRKVViewPath, cusDWGPath, structPath, exportfile, incDwg, incRKVFiles, dwgnames)
+                    doExport(cusRKVViewPath, cusDWGPath, structPath, exportfile, incDwg, incRKVFiles, dwgnames)
                 End If
 
             End If
@@ -483,7 +483,7 @@ Public Class UC_ExportDB
         End If
         Return ""
     End Function
-    Private Shared Sub doExport2(cusRKVViewPath As String, cusDWGPath As String, structPath As String, exportfile As String, incDwg As Boolean, incRKVFiles As Boolean, dwgnames As String)
+    Private Shared Sub doExport(cusRKVViewPath As String, cusDWGPath As String, structPath As String, exportfile As String, incDwg As Boolean, incRKVFiles As Boolean, dwgnames As String)
         Dim tmpExp As String = Path.Combine(My.Application.Info.DirectoryPath, "tempExp")
         ' The temp folder is emptied first so that files from an earlier export do not end up in
         ' this archive. It is emptied even when the check below then stops the export.
@@ -500,28 +500,28 @@ Public Class UC_ExportDB
         End If
 
         Dim sql As String
-        Dim SelDwgtable, SelDwgtable_PointwithoutrEndDate As New DataTable
+        Dim SelDwgtable_Area, SelDwgtable_Point As New DataTable
         Dim SelDwgtable_Line As New DataTable
         Dim SelDwgtable_Drawing As New DataTable
 
 
         sql = GetSQLByTableAndDwgs("%SCHEMA%T_ITEMS_AREA", dwgnames)
-        SelDwgtable = RKVConfigDb.RunQuery(sql, True)
+        SelDwgtable_Area = RKVConfigDb.RunQuery(sql, True)
         ' DataColumn expressions count substring positions from 1, so starting at
         ' structPath.Length + 1 cuts the structure path off the full name. For example, structPath
         ' "C:\Proj\" (8 characters) and DWG_NAME_FULL "C:\Proj\A\x.dwg" give "A\x.dwg". The 1000
         ' only caps the length. The same expression is set on every exported table.
-        SelDwgtable.Columns("DWG_NAME_REL").Expression = "substring(DWG_NAME_FULL," & structPath.Length + 1 & ",1000)"
-        SelDwgtable.TableName = "T_ITEMS_AREA"
-        SelDwgtable.WriteXmlSchema(Path.Combine(tmpExp, "T_ITEMS_AREA_Schema.xml"))
-        SelDwgtable.WriteXml(Path.Combine(tmpExp, "T_ITEMS_AREA.xml"))
+        SelDwgtable_Area.Columns("DWG_NAME_REL").Expression = "substring(DWG_NAME_FULL," & structPath.Length + 1 & ",1000)"
+        SelDwgtable_Area.TableName = "T_ITEMS_AREA"
+        SelDwgtable_Area.WriteXmlSchema(Path.Combine(tmpExp, "T_ITEMS_AREA_Schema.xml"))
+        SelDwgtable_Area.WriteXml(Path.Combine(tmpExp, "T_ITEMS_AREA.xml"))
 
         sql = GetSQLByTableAndDwgs("%SCHEMA%T_ITEMS_POINT", dwgnames)
-        SelDwgtable_PointwithoutrEndDate = RKVConfigDb.RunQuery(sql, True)
-        SelDwgtable_PointwithoutrEndDate.TableName = "T_ITEMS_POINT"
-        SelDwgtable_PointwithoutrEndDate.Columns("DWG_NAME_REL").Expression = "substring(DWG_NAME_FULL," & structPath.Length + 1 & ",1000)"
-        SelDwgtable_PointwithoutrEndDate.WriteXmlSchema(Path.Combine(tmpExp, "T_ITEMS_POINT_Schema.xml"))
-        SelDwgtable_PointwithoutrEndDate.WriteXml(Path.Combine(tmpExp, "T_ITEMS_POINT.xml"))
+        SelDwgtable_Point = RKVConfigDb.RunQuery(sql, True)
+        SelDwgtable_Point.TableName = "T_ITEMS_POINT"
+        SelDwgtable_Point.Columns("DWG_NAME_REL").Expression = "substring(DWG_NAME_FULL," & structPath.Length + 1 & ",1000)"
+        SelDwgtable_Point.WriteXmlSchema(Path.Combine(tmpExp, "T_ITEMS_POINT_Schema.xml"))
+        SelDwgtable_Point.WriteXml(Path.Combine(tmpExp, "T_ITEMS_POINT.xml"))
 
         sql = GetSQLByTableAndDwgs("%SCHEMA%T_ITEMS_LINE", dwgnames)
         SelDwgtable_Line = RKVConfigDb.RunQuery(sql, True)
@@ -600,13 +600,13 @@ Public Class UC_ExportDB
                         ' as it is, and relPath is "A\x.dwg".
                         Dim srcdwg As String = Path.Combine(structPath, dwg)
                         If System.IO.File.Exists(srcdwg) Then
-                            Dim tgdwg As String = Path.Combine(tmpDwgFolder, relPath)
-                            Dim pa As String = Path.GetDirectoryName(tgdwg)
-                            If Not Directory.Exists(pa) Then
-                                Directory.CreateDirectory(pa)
+                            Dim targetDwg As String = Path.Combine(tmpDwgFolder, relPath)
+                            Dim targetDir As String = Path.GetDirectoryName(targetDwg)
+                            If Not Directory.Exists(targetDir) Then
+                                Directory.CreateDirectory(targetDir)
                             End If
-                            If Not System.IO.File.Exists(tgdwg) Then
-                                System.IO.File.Copy(srcdwg, tgdwg)
+                            If Not System.IO.File.Exists(targetDwg) Then
+                                System.IO.File.Copy(srcdwg, targetDwg)
                             Else
                                 TORTERIOMessaging.MessageAdd("Datei schon vorhanden. (" + dwg + ")", "FImportExportDB-->Export", Nothing, TORTERIOMessaging.MsgTypes.Warning, False, Nothing)
                             End If
@@ -638,7 +638,7 @@ Public Class UC_ExportDB
                        "T_UeberNAHME_Log.ueb_time=a.ueb_time"
 
 
-                    Dim dwfdtb As DataTable = RKVConfigDb.RunQuery(sqldwf, True)
+                    Dim dwfTable As DataTable = RKVConfigDb.RunQuery(sqldwf, True)
 
                     Dim dwfname As String = Path.GetFileNameWithoutExtension(dwg)
 
@@ -655,7 +655,7 @@ Public Class UC_ExportDB
                         End If
                         ' A file is also taken when its name starts with a DWF_NAME from the
                         ' newest log entry, so renamed viewer files are found too.
-                        For Each dwfrow As DataRow In dwfdtb.Rows
+                        For Each dwfrow As DataRow In dwfTable.Rows
                             If dwfrow.Item("DWF_Name").ToString <> String.Empty Then
                                 If Path.GetFileNameWithoutExtension(dwffile).ToUpper Like dwfrow.Item("DWF_NAME").ToString.ToUpper + "*" Then
                                     cont = True
@@ -667,9 +667,9 @@ Public Class UC_ExportDB
                             ' Files are copied flat by file name. When two source files share a
                             ' name, the first one copied is kept and the later one only logs a
                             ' warning.
-                            Dim tgdwf As String = Path.Combine(tmpDwfFolder, Path.GetFileName(dwffile))
-                            If Not System.IO.File.Exists(tgdwf) Then
-                                System.IO.File.Copy(dwffile, tgdwf)
+                            Dim targetDwf As String = Path.Combine(tmpDwfFolder, Path.GetFileName(dwffile))
+                            If Not System.IO.File.Exists(targetDwf) Then
+                                System.IO.File.Copy(dwffile, targetDwf)
                             Else
                                 TORTERIOMessaging.MessageAdd("Datei schon vorhanden. (" + dwffile + ")", "FImportExportDB-->Export", Nothing, TORTERIOMessaging.MsgTypes.Warning, False, Nothing)
                             End If
@@ -699,7 +699,7 @@ Public Class UC_ExportDB
         zips.Save(exportfile)
     End Sub
 
-    Private Sub doExport()
+    Private Sub doExportFromControls()
 
         Dim tmpExp As String = Path.Combine(My.Application.Info.DirectoryPath, "tempExp")
 
@@ -728,24 +728,24 @@ Public Class UC_ExportDB
         End If
 
         Dim sql As String
-        Dim SelDwgtable, SelDwgtable_PointwithoutrEndDate As New DataTable
+        Dim SelDwgtable_Area, SelDwgtable_Point As New DataTable
         Dim SelDwgtable_Line As New DataTable
         Dim SelDwgtable_Drawing As New DataTable
 
 
         sql = GetSQLByTableAndDwgs("%SCHEMA%T_ITEMS_AREA", dwgnames)
-        SelDwgtable = RKVConfigDb.RunQuery(sql, True)
-        SelDwgtable.Columns("DWG_NAME_REL").Expression = "substring(DWG_NAME_FULL," & txtStructPath.Text.Length + 1 & ",1000)"
-        SelDwgtable.TableName = "T_ITEMS_AREA"
-        SelDwgtable.WriteXmlSchema(Path.Combine(tmpExp, "T_ITEMS_AREA_Schema.xml"))
-        SelDwgtable.WriteXml(Path.Combine(tmpExp, "T_ITEMS_AREA.xml"))
+        SelDwgtable_Area = RKVConfigDb.RunQuery(sql, True)
+        SelDwgtable_Area.Columns("DWG_NAME_REL").Expression = "substring(DWG_NAME_FULL," & txtStructPath.Text.Length + 1 & ",1000)"
+        SelDwgtable_Area.TableName = "T_ITEMS_AREA"
+        SelDwgtable_Area.WriteXmlSchema(Path.Combine(tmpExp, "T_ITEMS_AREA_Schema.xml"))
+        SelDwgtable_Area.WriteXml(Path.Combine(tmpExp, "T_ITEMS_AREA.xml"))
 
         sql = GetSQLByTableAndDwgs("%SCHEMA%T_ITEMS_POINT", dwgnames)
-        SelDwgtable_PointwithoutrEndDate = RKVConfigDb.RunQuery(sql, True)
-        SelDwgtable_PointwithoutrEndDate.TableName = "T_ITEMS_POINT"
-        SelDwgtable_PointwithoutrEndDate.Columns("DWG_NAME_REL").Expression = "substring(DWG_NAME_FULL," & txtStructPath.Text.Length + 1 & ",1000)"
-        SelDwgtable_PointwithoutrEndDate.WriteXmlSchema(Path.Combine(tmpExp, "T_ITEMS_POINT_Schema.xml"))
-        SelDwgtable_PointwithoutrEndDate.WriteXml(Path.Combine(tmpExp, "T_ITEMS_POINT.xml"))
+        SelDwgtable_Point = RKVConfigDb.RunQuery(sql, True)
+        SelDwgtable_Point.TableName = "T_ITEMS_POINT"
+        SelDwgtable_Point.Columns("DWG_NAME_REL").Expression = "substring(DWG_NAME_FULL," & txtStructPath.Text.Length + 1 & ",1000)"
+        SelDwgtable_Point.WriteXmlSchema(Path.Combine(tmpExp, "T_ITEMS_POINT_Schema.xml"))
+        SelDwgtable_Point.WriteXml(Path.Combine(tmpExp, "T_ITEMS_POINT.xml"))
 
         sql = GetSQLByTableAndDwgs("%SCHEMA%T_ITEMS_LINE", dwgnames)
         SelDwgtable_Line = RKVConfigDb.RunQuery(sql, True)
@@ -791,13 +791,13 @@ Public Class UC_ExportDB
                         x += 1
                         Dim srcdwg As String = Path.Combine(txtStructPath.Text, dwg)
                         If System.IO.File.Exists(srcdwg) Then
-                            Dim tgdwg As String = Path.Combine(tmpDwgFolder, relPath)
-                            Dim pa As String = Path.GetDirectoryName(tgdwg)
-                            If Not Directory.Exists(pa) Then
-                                Directory.CreateDirectory(pa)
+                            Dim targetDwg As String = Path.Combine(tmpDwgFolder, relPath)
+                            Dim targetDir As String = Path.GetDirectoryName(targetDwg)
+                            If Not Directory.Exists(targetDir) Then
+                                Directory.CreateDirectory(targetDir)
                             End If
-                            If Not System.IO.File.Exists(tgdwg) Then
-                                System.IO.File.Copy(srcdwg, tgdwg)
+                            If Not System.IO.File.Exists(targetDwg) Then
+                                System.IO.File.Copy(srcdwg, targetDwg)
                             Else
                                 TORTERIOMessaging.MessageAdd("Datei schon vorhanden. (" + dwg + ")", "FImportExportDB-->Export", Nothing, TORTERIOMessaging.MsgTypes.Warning, False, Nothing)
                             End If
@@ -824,9 +824,9 @@ Public Class UC_ExportDB
 
                     For Each dwffile As String In Directory.GetFiles(RkvExportSettings.RKVConfExport_DwfXml_OutputDirectory)
                         If Path.GetFileNameWithoutExtension(dwffile).ToUpper Like dwfname.ToUpper + "*" Then
-                            Dim tgdwf As String = Path.Combine(tmpDwfFolder, Path.GetFileName(dwffile))
-                            If Not System.IO.File.Exists(tgdwf) Then
-                                System.IO.File.Copy(dwffile, tgdwf)
+                            Dim targetDwf As String = Path.Combine(tmpDwfFolder, Path.GetFileName(dwffile))
+                            If Not System.IO.File.Exists(targetDwf) Then
+                                System.IO.File.Copy(dwffile, targetDwf)
                             Else
                                 TORTERIOMessaging.MessageAdd("Datei schon vorhanden. (" + dwffile + ")", "FImportExportDB-->Export", Nothing, TORTERIOMessaging.MsgTypes.Warning, False, Nothing)
                             End If
@@ -1007,15 +1007,15 @@ Public Class UC_ExportDB
                         Exit Sub
                     End If
                     ' The dialog returns four strings: sub path, sub directory, client, and the
-                    ' advanced flag as text.
+                    ' confirmed flag as text.
                     Dim subpath As String = CloudData(0)
                     Dim subdir As String = CloudData(1)
                     Dim Client As String = CloudData(2)
-                    Dim isAdvanced As String = CloudData(3)
+                    Dim isConfirmed As String = CloudData(3)
 
                     ' The upload happens only when the flag text is exactly "True". Any other
                     ' value ends without an upload and without a message.
-                    If isAdvanced = "True" Then
+                    If isConfirmed = "True" Then
                         If Client Is Nothing OrElse String.IsNullOrWhiteSpace(Client) Then
                             MsgBox("Es wurde keine HID ausgewählt!", MsgBoxStyle.Exclamation)
                             Exit Sub

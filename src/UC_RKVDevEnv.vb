@@ -39,26 +39,26 @@ Public Class UC_RKVDevEnv
 
             cDoc = AcadDocument_Current
 
-            Dim lstOfTORTERIOLayoutList As List(Of TORTERIOLayout)
+            Dim exportLayouts As List(Of TORTERIOLayout)
 
-            lstOfTORTERIOLayoutList = New List(Of TORTERIOLayout)
-            Dim cComplItem As RKVBase.RKVConfigItem
+            exportLayouts = New List(Of TORTERIOLayout)
+            Dim cConfigItem As RKVBase.RKVConfigItem
             Dim pRes As List(Of RKVBase.RKVResultObj)
             pRes = Nothing
 
             ' The selected configuration on the main UI decides which layouts are listed.
-            cComplItem = RKV_UiMain.pRKVMainUI.COMB_RKVConfig_Selected.SelectedItem
+            cConfigItem = RKV_UiMain.pRKVMainUI.COMB_RKVConfig_Selected.SelectedItem
 
-            If cComplItem IsNot Nothing Then
-                lstOfTORTERIOLayoutList = RKVExport.getDwfLayouts(cDoc,
-                                            cComplItem.ExportDwfBlockName,
-                                            cComplItem.ExportDwfBlockLayer)
+            If cConfigItem IsNot Nothing Then
+                exportLayouts = RKVExport.getDwfLayouts(cDoc,
+                                            cConfigItem.ExportDwfBlockName,
+                                            cConfigItem.ExportDwfBlockLayer)
             End If
 
 
             ' When no configuration is selected, an empty list is bound and the combo box is
             ' cleared.
-            cmbLayouts.DataSource = lstOfTORTERIOLayoutList
+            cmbLayouts.DataSource = exportLayouts
 
 
         Catch ex As Exception
@@ -87,7 +87,7 @@ Public Class UC_RKVDevEnv
         End Try
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs)
+    Private Sub OpenTestDrawing_Click(sender As Object, e As EventArgs)
         Try
             Dim strFilepath = "D:\Temp\041_1000_ET-E0-HC-XXX.dwg"
             Dim cDoc As Bricscad.ApplicationServices.Document
@@ -99,24 +99,24 @@ Public Class UC_RKVDevEnv
 
 
     Private Sub cmd_Zu_Raum_ID_Basepoint_Click(sender As Object, e As EventArgs) Handles cmd_Zu_Raum_ID_Basepoint.Click
-        Dim cT As Transaction = Nothing
+        Dim tr As Transaction = Nothing
         Dim cDocLock As DocumentLock = Nothing
         Try
             Dim cDoc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
-            cT = cDoc.Database.TransactionManager.StartTransaction()
+            tr = cDoc.Database.TransactionManager.StartTransaction()
             ' The lock is taken after the transaction starts and released after it is disposed.
             cDocLock = cDoc.LockDocument()
             Dim curDb As Database = cDoc.Database
-            Dim cMSpace As BlockTableRecord = TORTERIOAcTools.getModelSpace(cT, curDb, OpenMode.ForWrite)
+            Dim cMSpace As BlockTableRecord = TORTERIOAcTools.getModelSpace(tr, curDb, OpenMode.ForWrite)
             For Each entID As ObjectId In cMSpace
-                Dim cEnt = cT.GetObject(entID, OpenMode.ForWrite, False, True)
+                Dim cEnt = tr.GetObject(entID, OpenMode.ForWrite, False, True)
                 If TypeOf cEnt Is BlockReference Then
                     Dim cBlk As BlockReference = cEnt
                     If cBlk.AttributeCollection IsNot Nothing AndAlso cBlk.AttributeCollection.Count > 0 Then
                         ' Only attributes tagged ZU_RAUM_ID are moved; all others keep their
                         ' position.
                         For Each entAttId As ObjectId In cBlk.AttributeCollection
-                            Dim cAttr As AttributeReference = cT.GetObject(entAttId, OpenMode.ForWrite, False, True)
+                            Dim cAttr As AttributeReference = tr.GetObject(entAttId, OpenMode.ForWrite, False, True)
                             ' The tag match ignores case.
                             If cAttr.Tag.ToUpper = "ZU_RAUM_ID" Then
                                 cAttr.Position = cBlk.Position
@@ -130,30 +130,30 @@ Public Class UC_RKVDevEnv
                     End If
                 End If
             Next
-            cT.Commit()
-            cT.Dispose()
-            cT = Nothing
+            tr.Commit()
+            tr.Dispose()
+            tr = Nothing
             cDocLock.Dispose()
             cDocLock = Nothing
         Catch ex As Exception
             MsgBox("Fehler beim setzen von Attributspositionen." & ex.Message)
             ' Disposing without Commit discards every position change made so far.
-            If cT IsNot Nothing Then cT.Dispose()
+            If tr IsNot Nothing Then tr.Dispose()
             If cDocLock IsNot Nothing Then cDocLock.Dispose()
         End Try
     End Sub
 
 
-    Private Sub cmd_InsertUebernahmeBlk_Click_1(sender As Object, e As EventArgs) Handles cmd_InsertUebernahmeBlk.Click
-        Dim cT As Transaction = Nothing
+    Private Sub cmd_InsertUebernahmeBlk_Click(sender As Object, e As EventArgs) Handles cmd_InsertUebernahmeBlk.Click
+        Dim tr As Transaction = Nothing
         Dim cDocLock As DocumentLock = Nothing
         Try
 
             Dim cDoc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
-            cT = cDoc.Database.TransactionManager.StartTransaction()
+            tr = cDoc.Database.TransactionManager.StartTransaction()
             cDocLock = cDoc.LockDocument()
             Dim curDb As Database = cDoc.Database
-            Dim cMSpace As BlockTableRecord = TORTERIOAcTools.getModelSpace(cT, curDb, OpenMode.ForWrite)
+            Dim cMSpace As BlockTableRecord = TORTERIOAcTools.getModelSpace(tr, curDb, OpenMode.ForWrite)
             Dim cConfigItemRef As RKVBase.RKVConfigItem
             cConfigItemRef = RKV_UiMain.pRKVMainUI.COMB_RKVConfig_Selected.SelectedItem
             If cConfigItemRef IsNot Nothing Then
@@ -167,20 +167,20 @@ Public Class UC_RKVDevEnv
                     If found IsNot Nothing AndAlso found.Count > 0 Then
                         Dim blkPath = found(0)
                         'Check if block excists in modelspace Then delete
-                        Dim ucsmgr As Teigha.DatabaseServices.LayoutManager = Teigha.DatabaseServices.LayoutManager.Current
-                        Dim activeLayout As Teigha.DatabaseServices.Layout = cT.GetObject(ucsmgr.GetLayoutId(ucsmgr.CurrentLayout), OpenMode.ForWrite)
-                        Dim activeSpace As BlockTableRecord = cT.GetObject(activeLayout.BlockTableRecordId, OpenMode.ForWrite)
+                        Dim layoutMgr As Teigha.DatabaseServices.LayoutManager = Teigha.DatabaseServices.LayoutManager.Current
+                        Dim activeLayout As Teigha.DatabaseServices.Layout = tr.GetObject(layoutMgr.GetLayoutId(layoutMgr.CurrentLayout), OpenMode.ForWrite)
+                        Dim activeSpace As BlockTableRecord = tr.GetObject(activeLayout.BlockTableRecordId, OpenMode.ForWrite)
 
                         ' The "?" in the configured layer name is turned into "-", because "?" is
                         ' not allowed in a layer name.
-                        Dim layerID As ObjectId = TORTERIOAcTools.createLayer(cT, cDoc.Database, cConfigItemRef.ExportDwfBlockLayer.Replace("?", "-"), 7, -1, 0, "", True, True, 0)
+                        Dim layerID As ObjectId = TORTERIOAcTools.createLayer(tr, cDoc.Database, cConfigItemRef.ExportDwfBlockLayer.Replace("?", "-"), 7, -1, 0, "", True, True, 0)
 
-                        Dim entIDblockDef As ObjectId
+                        Dim blkRefID As ObjectId
                         Dim blkDEF As BlockTableRecord
-                        Dim cBLKTable As BlockTable = cT.GetObject(cDoc.Database.BlockTableId, OpenMode.ForWrite)
+                        Dim cBLKTable As BlockTable = tr.GetObject(cDoc.Database.BlockTableId, OpenMode.ForWrite)
                         If cBLKTable.Has(cConfigItemRef.ExportDwfBlockName) Then
-                            blkDEF = cT.GetObject(cBLKTable(cConfigItemRef.ExportDwfBlockName), OpenMode.ForWrite)
-                            Dim colRefIDs = TORTERIOAcTools.getBlockRefsByName(cT, cDoc.Database, cConfigItemRef.ExportDwfBlockName)
+                            blkDEF = tr.GetObject(cBLKTable(cConfigItemRef.ExportDwfBlockName), OpenMode.ForWrite)
+                            Dim colRefIDs = TORTERIOAcTools.getBlockRefsByName(tr, cDoc.Database, cConfigItemRef.ExportDwfBlockName)
                             ' With more than one reference nothing is erased, and the message is
                             ' the only signal.
                             If colRefIDs.Count > 1 Then
@@ -189,7 +189,7 @@ Public Class UC_RKVDevEnv
                                 ' References are erased before their definition so the definition
                                 ' is no longer in use.
                                 For Each entRef As ObjectId In colRefIDs
-                                    Dim cBlkRef As BlockReference = cT.GetObject(entRef, OpenMode.ForWrite)
+                                    Dim cBlkRef As BlockReference = tr.GetObject(entRef, OpenMode.ForWrite)
                                     cBlkRef.Erase()
                                     cBlkRef.Dispose()
                                 Next
@@ -199,18 +199,18 @@ Public Class UC_RKVDevEnv
                         End If
 
 
-                        entIDblockDef = TORTERIOAcTools.BlockRefInsert(cT, activeSpace, blkPath, New Point3d(-10, -10, 0), layerID, New Scale3d(1, 1, 1), 0.0, True, TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
+                        blkRefID = TORTERIOAcTools.BlockRefInsert(tr, activeSpace, blkPath, New Point3d(-10, -10, 0), layerID, New Scale3d(1, 1, 1), 0.0, True, TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
 
                         Dim cBlkRefInserted As BlockReference
 
-                        cBlkRefInserted = cT.GetObject(entIDblockDef, OpenMode.ForWrite)
+                        cBlkRefInserted = tr.GetObject(blkRefID, OpenMode.ForWrite)
                         Dim dbcollAttributes = cBlkRefInserted.AttributeCollection
-                        TORTERIOAcTools.BlockRefSetAttValue(cT, dbcollAttributes, "CFGID", cConfigItemRef.ConfigID.ToString, False, False)
+                        TORTERIOAcTools.BlockRefSetAttValue(tr, dbcollAttributes, "CFGID", cConfigItemRef.ConfigID.ToString, False, False)
                         Dim strAktiveGewerkeIDs As String = ""
 
                         If RKV_UiMain.pRKVMainUI.TREE_Gewerke.Nodes IsNot Nothing AndAlso RKV_UiMain.pRKVMainUI.TREE_Gewerke.Nodes.Count > 0 Then
-                            For Each nodeGewerkeT As TreeNode In RKV_UiMain.pRKVMainUI.TREE_Gewerke.Nodes(0).Nodes
-                                For Each nodeGewerk As TreeNode In nodeGewerkeT.Nodes
+                            For Each nodeGroup As TreeNode In RKV_UiMain.pRKVMainUI.TREE_Gewerke.Nodes(0).Nodes
+                                For Each nodeGewerk As TreeNode In nodeGroup.Nodes
                                     If nodeGewerk.Checked Then
                                         ' Builds a semicolon-terminated list, e.g. "3;7;", from
                                         ' checked nodes on the second level under the first root
@@ -221,7 +221,7 @@ Public Class UC_RKVDevEnv
                             Next
                         End If
                         dbcollAttributes = cBlkRefInserted.AttributeCollection
-                        TORTERIOAcTools.BlockRefSetAttValue(cT, dbcollAttributes, "CFGUEBERNAHMEIDS", strAktiveGewerkeIDs, False, False)
+                        TORTERIOAcTools.BlockRefSetAttValue(tr, dbcollAttributes, "CFGUEBERNAHMEIDS", strAktiveGewerkeIDs, False, False)
 
 
                     Else
@@ -231,14 +231,14 @@ Public Class UC_RKVDevEnv
             End If
             ' This also commits when the folder or block is missing; in that case nothing was
             ' changed.
-            cT.Commit()
+            tr.Commit()
         Catch ex As Exception
             MsgBox("Fehler beim Einfügen des Blocks." & vbCrLf & ex.Message)
         Finally
             ' Runs after Commit or after an exception. An exception disposes the transaction
             ' without committing, so the insert is rolled back.
-            If cT IsNot Nothing Then cT.Dispose()
-            If cT IsNot Nothing Then cT = Nothing
+            If tr IsNot Nothing Then tr.Dispose()
+            If tr IsNot Nothing Then tr = Nothing
             If cDocLock IsNot Nothing Then cDocLock.Dispose()
             If cDocLock IsNot Nothing Then cDocLock = Nothing
         End Try
@@ -274,43 +274,43 @@ Public Class UC_RKVDevEnv
     Private Sub CMD_Clear_all_IDs_Click(sender As Object, e As EventArgs) Handles CMD_Clear_all_IDs.Click
         Dim AsmFi As New FileInfo(System.Reflection.Assembly.GetExecutingAssembly().Location)
         Dim cDoc As Document
-        Dim cT As Transaction = Nothing
+        Dim tr As Transaction = Nothing
         Dim cDocLock As DocumentLock = Nothing
 
         Try
             cDoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
-            cT = cDoc.Database.TransactionManager.StartTransaction()
+            tr = cDoc.Database.TransactionManager.StartTransaction()
             cDocLock = cDoc.LockDocument()
             Dim curDb As Database = cDoc.Database
-            Dim cMSpace As BlockTableRecord = TORTERIOAcTools.getModelSpace(cT, curDb, OpenMode.ForWrite)
+            Dim cMSpace As BlockTableRecord = TORTERIOAcTools.getModelSpace(tr, curDb, OpenMode.ForWrite)
 
             For Each entID As ObjectId In cMSpace
 
                 ' A failure on one entity is swallowed, so the remaining blocks are still cleared.
                 Try
-                    Dim cEnt As Entity = cT.GetObject(entID, OpenMode.ForWrite, False, True)
+                    Dim cEnt As Entity = tr.GetObject(entID, OpenMode.ForWrite, False, True)
                     If TypeOf cEnt Is BlockReference Then
                         Dim cBlk As BlockReference = cEnt
                         Dim dbcollAttributes = cBlk.AttributeCollection
                         ' ID and RAUM_ID are set to an empty string, not removed.
-                        TORTERIOAcTools.BlockRefSetAttValue(cT, dbcollAttributes, "ID", "", False, False)
+                        TORTERIOAcTools.BlockRefSetAttValue(tr, dbcollAttributes, "ID", "", False, False)
                         dbcollAttributes = cBlk.AttributeCollection
-                        TORTERIOAcTools.BlockRefSetAttValue(cT, dbcollAttributes, "RAUM_ID", "", False, False)
+                        TORTERIOAcTools.BlockRefSetAttValue(tr, dbcollAttributes, "RAUM_ID", "", False, False)
                     End If
                 Catch ex As Exception
 
                 End Try
 
             Next
-            cT.Commit()
+            tr.Commit()
         Catch ex As Exception
             ' This path disposes without Commit, so all clearing is rolled back.
-            If cT IsNot Nothing Then cT.Dispose()
+            If tr IsNot Nothing Then tr.Dispose()
             If cDocLock IsNot Nothing Then cDocLock.Dispose()
             MsgBox("Es ist ein Fehler aufgetreten." & vbCrLf & ex.ToString)
         Finally
-            If cT IsNot Nothing Then cT.Dispose()
-            cT = Nothing
+            If tr IsNot Nothing Then tr.Dispose()
+            tr = Nothing
             If cDocLock IsNot Nothing Then cDocLock.Dispose()
             cDocLock = Nothing
 
@@ -320,62 +320,62 @@ Public Class UC_RKVDevEnv
 
     Private Sub cmdRepPolysBrics_Click(sender As Object, e As EventArgs) Handles cmdRepPolysBrics.Click
         Dim cDoc As Document
-        Dim cT As Transaction = Nothing
+        Dim tr As Transaction = Nothing
         Dim cDocLock As DocumentLock = Nothing
         Try
             cDoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
-            cT = cDoc.Database.TransactionManager.StartTransaction()
+            tr = cDoc.Database.TransactionManager.StartTransaction()
             cDocLock = cDoc.LockDocument()
             Dim curDb As Database = cDoc.Database
-            Dim modSp As BlockTableRecord = TORTERIOAcTools.getModelSpace(cT, curDb, OpenMode.ForWrite)
+            Dim modSp As BlockTableRecord = TORTERIOAcTools.getModelSpace(tr, curDb, OpenMode.ForWrite)
             ' Model space is passed as both the source and the target. The block table loop below
             ' visits every record, model space included.
-            RepCircles(modSp, modSp, cT)
-            Dim cBlkT As BlockTable = cT.GetObject(cDoc.Database.BlockTableId, OpenMode.ForWrite)
-            For Each val As ObjectId In cBlkT
-                Dim cBlkTR As BlockTableRecord = cT.GetObject(val, OpenMode.ForWrite)
-                RepCircles(cBlkTR, modSp, cT)
+            RepCircles(modSp, modSp, tr)
+            Dim cBlkT As BlockTable = tr.GetObject(cDoc.Database.BlockTableId, OpenMode.ForWrite)
+            For Each blockID As ObjectId In cBlkT
+                Dim cBlkTR As BlockTableRecord = tr.GetObject(blockID, OpenMode.ForWrite)
+                RepCircles(cBlkTR, modSp, tr)
             Next
 
-            cT.Commit()
+            tr.Commit()
 
         Catch ex As Exception
             ' This path disposes without Commit, so no polyline is replaced.
-            If cT IsNot Nothing Then cT.Dispose()
+            If tr IsNot Nothing Then tr.Dispose()
             If cDocLock IsNot Nothing Then cDocLock.Dispose()
             MsgBox("Es ist ein Fehler aufgetreten." & vbCrLf & ex.ToString)
         Finally
-            If cT IsNot Nothing Then cT.Dispose()
-            cT = Nothing
+            If tr IsNot Nothing Then tr.Dispose()
+            tr = Nothing
             If cDocLock IsNot Nothing Then cDocLock.Dispose()
             cDocLock = Nothing
         End Try
     End Sub
 
     Private Sub RepCircles(btr As BlockTableRecord, modsp As BlockTableRecord, ta As Transaction)
-        Dim dbRef As Entity
+        Dim cEnt As Entity
         Dim brRef As BlockReference
         For Each id As ObjectId In btr
-            dbRef = ta.GetObject(id, OpenMode.ForWrite, False, True)
-            If TypeOf dbRef Is BlockReference Then
-                brRef = dbRef
-            ElseIf TypeOf dbRef Is Polyline Then
-                Dim cPoly As Polyline = dbRef
+            cEnt = ta.GetObject(id, OpenMode.ForWrite, False, True)
+            If TypeOf cEnt Is BlockReference Then
+                brRef = cEnt
+            ElseIf TypeOf cEnt Is Polyline Then
+                Dim cPoly As Polyline = cEnt
                 If cPoly.ConstantWidth > 0 AndAlso cPoly.Closed Then
-                    Dim b As Boolean = True
-                    ' A polyline with no vertices skips this loop and leaves b True.
+                    Dim allSemicircles As Boolean = True
+                    ' A polyline with no vertices skips this loop and leaves allSemicircles True.
                     For i = 0 To cPoly.NumberOfVertices - 1
                         ' A bulge of 1 is a 180° arc, since bulge = tan(angle/4). The band 0.998
                         ' to 1.0001 accepts arcs of about 179.77° to 180.01°, so only closed
                         ' polylines made entirely of near-semicircles qualify.
                         If Math.Abs(cPoly.GetBulgeAt(i)) < 0.998 OrElse Math.Abs(cPoly.GetBulgeAt(i)) > 1.0001 Then
-                            b = False
+                            allSemicircles = False
                             Exit For
                         End If
                     Next
 
-                    If b Then
-                        b = b
+                    If allSemicircles Then
+                        allSemicircles = allSemicircles
 
                         ' The replacement is built from straight segments with bulge 0. It
                         ' therefore fails the bulge test and is left alone when model space is

@@ -91,13 +91,13 @@ and attValImp.PLAN_ELEMENT_ATTRIBUTE_ID is not null AND PLAN_FILE_NAME='%FILENAM
 
 
     Private mnuDoxChange As ContextMenuStrip
-    Private Sub MarkElAsSolved(ByVal e As Object, ByVal sender As Object)
-        Dim drCol As DataGridViewSelectedRowCollection
+    Private Sub MarkElAsSolved(ByVal sender As Object, ByVal e As Object)
+        Dim selectedRows As DataGridViewSelectedRowCollection
         ' With FullRowSelect every selected row is applied, not just the clicked one.
-        drCol = dgChanges.SelectedRows
-        ElementChanged_Execute(drCol)
+        selectedRows = dgChanges.SelectedRows
+        ElementChanged_Execute(selectedRows)
     End Sub
-    Private Sub ElementChanged_Execute(drCol As DataGridViewSelectedRowCollection)
+    Private Sub ElementChanged_Execute(selectedRows As DataGridViewSelectedRowCollection)
         Dim docLock As Bricscad.ApplicationServices.DocumentLock = Nothing
         Dim ex As Exception = Nothing
         Dim docCurrent As Bricscad.ApplicationServices.Document
@@ -113,7 +113,7 @@ and attValImp.PLAN_ELEMENT_ATTRIBUTE_ID is not null AND PLAN_FILE_NAME='%FILENAM
             tr = docCurrent.Database.TransactionManager.StartTransaction()
             docLock = docCurrent.LockDocument
 
-            For Each dr As DataGridViewRow In drCol
+            For Each dr As DataGridViewRow In selectedRows
                 ' Indexes 12, 7 and 13 are positions in the select list of sqlShowChanges
                 ' (FOREIGN_KEY, NEW_VALUE_STRING, ROW_ID), so adding or reordering query columns
                 ' shifts them.

@@ -61,7 +61,7 @@ Public Class UC_RKVProperties
             Case 1
                 Me.PG_RKVProperties_Detail.SelectedObject = New RkvSettings_Export()
             Case 2
-                Me.PG_RKVProperties_Detail.SelectedObject = New RkvSettings_MArkup()
+                Me.PG_RKVProperties_Detail.SelectedObject = New RkvSettings_Markup()
             Case 3
                 Me.PG_RKVProperties_Detail.SelectedObject = New RkvSettings_Cloud()
         End Select
@@ -73,7 +73,7 @@ Public Class UC_RKVProperties
     ''' <param name="s"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub PG_HMapProperties_PropertyValueChanged(ByVal s As Object, ByVal e As System.Windows.Forms.PropertyValueChangedEventArgs) Handles PG_RKVProperties_Detail.PropertyValueChanged
+    Private Sub PG_RKVProperties_Detail_PropertyValueChanged(ByVal s As Object, ByVal e As System.Windows.Forms.PropertyValueChangedEventArgs) Handles PG_RKVProperties_Detail.PropertyValueChanged
         ' Every change saves the export and markup settings objects, whichever group is shown. The
         ' export and markup wrappers write into those objects and not into My.Settings, so without
         ' these calls their changes would not be stored.
@@ -802,7 +802,7 @@ Public Class UC_RKVProperties
     ''' objektklasse welche für das Funktionsmenü "Import von digitalen Korrekturen" gilt
     ''' </summary>
     ''' <remarks></remarks>
-    Friend Class RkvSettings_MArkup
+    Friend Class RkvSettings_Markup
 
         ''' <summary>
         ''' RKVConfMarkUp_TemplateFolder
@@ -940,7 +940,7 @@ Public Class UC_RKVProperties
         ''' stores 1.
         ''' </summary>
         Private pID() As Integer = {0, 1, 2}
-        Private pArr() As String = {"Radiant (0-2*PI)", "Grad (0-360)", "Neugrad (0-400)"}
+        Private pTexts() As String = {"Radiant (0-2*PI)", "Grad (0-360)", "Neugrad (0-400)"}
 
         ''' <summary>
         ''' Returning True makes the grid show a drop-down list of the texts from GetStandardValues.
@@ -956,17 +956,17 @@ Public Class UC_RKVProperties
         Public Overrides Function GetStandardValues(ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
             ' The list shows the display texts and not the IDs. ConvertFrom maps the chosen text
             ' back to the ID that is stored.
-            Return New TypeConverter.StandardValuesCollection(pArr)
+            Return New TypeConverter.StandardValuesCollection(pTexts)
         End Function
 
         Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
             Dim ret_value As Integer = -1,
                 found As Boolean = False
-            ' The loop runs over the bounds of pID but also indexes pArr, so the two arrays must
+            ' The loop runs over the bounds of pID but also indexes pTexts, so the two arrays must
             ' stay the same length and in the same order. Each ID belongs to the text at the same
             ' position, for example pID(1) = 1 pairs with "Grad (0-360)".
             For iIdx As Integer = pID.GetLowerBound(0) To pID.GetUpperBound(0)
-                If pArr(iIdx) = CStr(value) Then
+                If pTexts(iIdx) = CStr(value) Then
                     ret_value = pID(iIdx)
                     found = True
                     Exit For
@@ -986,7 +986,7 @@ Public Class UC_RKVProperties
                 ' pID(1). A stored value outside 0 to 2, for example 5, is not found and falls
                 ' through to the base conversion.
                 If pID(iIdx).ToString = CStr(value) Then
-                    ret_value = pArr(iIdx)
+                    ret_value = pTexts(iIdx)
                     found = True
                     Exit For
                 End If
@@ -1011,7 +1011,7 @@ Public Class UC_RKVProperties
         ''' stores 1.
         ''' </summary>
         Private pID() As Integer = {0, 1, 2}
-        Private pArr() As String = {"Abbruch", "Warnung", "Ignorieren(nicht prüfen)"}
+        Private pTexts() As String = {"Abbruch", "Warnung", "Ignorieren(nicht prüfen)"}
 
         Public Overloads Overrides Function GetStandardValuesSupported(ByVal context As System.ComponentModel.ITypeDescriptorContext) As Boolean
             Return True
@@ -1022,14 +1022,14 @@ Public Class UC_RKVProperties
         End Function
 
         Public Overrides Function GetStandardValues(ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
-            Return New TypeConverter.StandardValuesCollection(pArr)
+            Return New TypeConverter.StandardValuesCollection(pTexts)
         End Function
 
         Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
             Dim ret_value As Integer = -1,
                 found As Boolean = False
             For iIdx As Integer = pID.GetLowerBound(0) To pID.GetUpperBound(0)
-                If pArr(iIdx) = CStr(value) Then
+                If pTexts(iIdx) = CStr(value) Then
                     ret_value = pID(iIdx)
                     found = True
                     Exit For
@@ -1045,7 +1045,7 @@ Public Class UC_RKVProperties
                 found As Boolean = False
             For iIdx As Integer = pID.GetLowerBound(0) To pID.GetUpperBound(0)
                 If pID(iIdx).ToString = CStr(value) Then
-                    ret_value = pArr(iIdx)
+                    ret_value = pTexts(iIdx)
                     found = True
                     Exit For
                 End If
@@ -1069,7 +1069,7 @@ Public Class UC_RKVProperties
         ''' Swapping either array inverts the direction written to RKVConfig_AngleDirAsAcad.
         ''' </summary>
         Private pID() As Boolean = {True, False}
-        Private pArr() As String = {"gegen Uhrzeigersinn", "im Uhrzeigersinn"}
+        Private pTexts() As String = {"gegen Uhrzeigersinn", "im Uhrzeigersinn"}
 
         Public Overloads Overrides Function GetStandardValuesSupported(ByVal context As System.ComponentModel.ITypeDescriptorContext) As Boolean
             Return True
@@ -1080,7 +1080,7 @@ Public Class UC_RKVProperties
         End Function
 
         Public Overrides Function GetStandardValues(ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
-            Return New TypeConverter.StandardValuesCollection(pArr)
+            Return New TypeConverter.StandardValuesCollection(pTexts)
         End Function
 
         Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
@@ -1090,7 +1090,7 @@ Public Class UC_RKVProperties
                 found As Boolean = False
 
             For iIdx As Integer = pID.GetLowerBound(0) To pID.GetUpperBound(0)
-                If pArr(iIdx) = CStr(value) Then
+                If pTexts(iIdx) = CStr(value) Then
                     ret_value = pID(iIdx)
                     found = True
                     Exit For
@@ -1107,7 +1107,7 @@ Public Class UC_RKVProperties
                 ' CStr of a Boolean gives "True" or "False", the same as Boolean.ToString, so the
                 ' stored setting matches its pID entry here.
                 If pID(iIdx).ToString = CStr(value) Then
-                    ret_value = pArr(iIdx)
+                    ret_value = pTexts(iIdx)
                     found = True
                     Exit For
                 End If
