@@ -631,7 +631,7 @@ Public Class UC_ExportDB
 
                     ' The inner query takes the newest log row for this drawing, by date then
                     ' time. The join brings back every row sharing that name, date and time, so
-                    ' dwfdtb can have several rows. The name compare ignores case through Upper.
+                    ' dwfTable can have several rows. The name compare ignores case through Upper.
                     Dim sqldwf As String = "Select RKV.T_UEBERNAHME_LOG.DWF_NAME from (select top 1 [DWG_NAME],DWF_NAME, UEB_Date,UEB_TIME From RKV.T_UEBERNAHME_LOG where Upper(DWG_NAME) ='" + dwg.ToUpper.Replace("'", "''") + "' order by UEB_Date DESC, UEB_TIME DESC) as a " +
                     "Join RKV.T_UEBERNAHME_LOG on T_UeberNAHME_Log.DWG_NAME=a.dwg_name And  " +
                         "T_UeberNAHME_Log.ueb_date=a.ueb_date And  " +
@@ -1007,15 +1007,15 @@ Public Class UC_ExportDB
                         Exit Sub
                     End If
                     ' The dialog returns four strings: sub path, sub directory, client, and the
-                    ' confirmed flag as text.
+                    ' advanced flag as text.
                     Dim subpath As String = CloudData(0)
                     Dim subdir As String = CloudData(1)
                     Dim Client As String = CloudData(2)
-                    Dim isConfirmed As String = CloudData(3)
+                    Dim isAdvanced As String = CloudData(3)
 
                     ' The upload happens only when the flag text is exactly "True". Any other
                     ' value ends without an upload and without a message.
-                    If isConfirmed = "True" Then
+                    If isAdvanced = "True" Then
                         If Client Is Nothing OrElse String.IsNullOrWhiteSpace(Client) Then
                             MsgBox("Es wurde keine HID ausgewählt!", MsgBoxStyle.Exclamation)
                             Exit Sub

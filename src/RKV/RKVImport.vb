@@ -280,7 +280,7 @@ Public Class RKVImport
                     If stepOk Then stepOk = RKVGeomLib.deleteSuccessHatch(ACADDoc, My.Settings.RKVSuccessHatchLayer)
                     If stepOk Then stepOk = RKVGeomLib.deleteAECTempObjs(ACADDoc)
 
-                    ' Additional functions run whatever boolcheck holds at this point.
+                    ' Additional functions run whatever stepOk holds at this point.
                     If ConfigItem.Execute_AddFuncIDs <> String.Empty Then
 
                         ' Commas and semicolons both separate IDs. A blank entry, such as the one
