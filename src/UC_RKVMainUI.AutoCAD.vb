@@ -138,10 +138,7 @@ Partial Public Class UC_RKVMainUI
         ' during this run.
         Dim LastMsgId = MessagesLastID()
 
-        Dim IdSuccessCount As Integer = 0
-        Dim IdErrCount As Integer = 0
         Dim LockedDoc As DocumentLock = Nothing
-        Dim MdbErrLog As New List(Of String)
 
         Try
             '---------------------------------------------------------------------------------

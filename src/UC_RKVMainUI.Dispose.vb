@@ -2,9 +2,6 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports Bricscad.ApplicationServices
 Imports Bricscad.Windows
-Imports RKV_GeomLib
-
-Imports RKV_Base
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class UC_RKVMainUI

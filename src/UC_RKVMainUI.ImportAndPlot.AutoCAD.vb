@@ -149,7 +149,7 @@ Partial Public Class UC_RKVMainUI
             Next
         Else
             'den Pfad der aktuellen Config freischalten
-            DwgList.Add("<CURRENT_DWG>")
+            DwgList.Add(RKV.RKVImport.ImportSynonym_CurrentDwg)
         End If
 
         If DwgList.Count > 0 Then
@@ -163,7 +163,7 @@ Partial Public Class UC_RKVMainUI
                     Dim CurDwgPath As String
                     Dim DBDwgName As String
                     'aktuellen Pfad ermitteln 
-                    CurDwgPath = entry.Replace("<CURRENT_DWG>", TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Name)
+                    CurDwgPath = entry.Replace(RKV.RKVImport.ImportSynonym_CurrentDwg, TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Name)
                     DBDwgName = System.IO.Path.GetFileNameWithoutExtension(CurDwgPath)
                     ' A hyphen in the bare file name flags it, e.g. "C:\Plans\Haus-A.dwg" gives
                     ' "Haus-A" and is listed, while "HausA.dwg" is not.
@@ -318,8 +318,6 @@ Partial Public Class UC_RKVMainUI
                 ' displayed text.
                 ConfigFile = CType(CMB_RKVConfig_MdbFullFileName.SelectedItem, ISHDBCfgFile).FullFilename
             End If
-            Dim oldValue As String
-            oldValue = My.Settings.RKVConfig_MdbFullFileName
             My.Settings.RKVConfig_MdbFullFileName = ConfigFile
             ' The setting is written first and then pushed to RKVConfigDb together with the stored
             ' schema, because getFullFilenameChecked works from these values.
@@ -377,11 +375,10 @@ Partial Public Class UC_RKVMainUI
                 If Not (ConfigItems Is Nothing) AndAlso ConfigItems.Count > 0 Then
                     'erstmal nur ohne id eintragen
                     cmbIndex = -1
-                    i = 0
                     Dim cfgIt As RKV.RKVBase.RKVConfigItem
                     For Each cfgIt In ConfigItems
                         ' Items are added in the order getConfigNames returns them.
-                        i = COMB_RKVConfig_Selected.Items.Add(cfgIt)
+                        COMB_RKVConfig_Selected.Items.Add(cfgIt)
                     Next
 
                     'die letzte Config aktiv setzen

@@ -9,14 +9,9 @@ Imports BricscadDb
 Imports System.Collections.ObjectModel
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.RKV
-Imports TORTERIO.RKV.RKVBasics
-Imports TORTERIO.RKV.RKVBasics_DB
 Imports TORTERIO.RKV.RKVImport
-Imports TORTERIO.RKV.RKVPlotFunctions
 Imports TORTERIO.RKV.RKVBase
-Imports TORTERIO.RKV.RKVReportGeneration
 Imports TORTERIO.RKV.RKVConfigDb
-Imports TORTERIO.RKV.RKVView
 Imports TORTERIO.RKV.RkvExport
 
 
@@ -95,7 +90,7 @@ Partial Public Class UC_RKVMainUI
                 tDwgList.Add(tFile)
             Next
         Else
-            tDwgList.Add("<CURRENT_DWG>")
+            tDwgList.Add(RKVImport.ImportSynonym_CurrentDwg)
         End If
 
         Dim tDoImport As Boolean
@@ -105,7 +100,7 @@ Partial Public Class UC_RKVMainUI
             If My.Settings.RKVConfig_CheckDWGNames Then
                 tWrongNames = ""
                 For Each tDwgName As String In tDwgList
-                    Dim tDwgFullName As String = tDwgName.Replace("<CURRENT_DWG>", TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Name)
+                    Dim tDwgFullName As String = tDwgName.Replace(RKVImport.ImportSynonym_CurrentDwg, TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current.Name)
                     Dim tDwgBaseName As String = IO.Path.GetFileNameWithoutExtension(tDwgFullName)
                     ' A hyphen in the base name is only reported. The import still goes ahead
                     ' after the message box.
@@ -170,7 +165,6 @@ Partial Public Class UC_RKVMainUI
 
     Private Sub CMB_RKVConfig_MdbFullFileName_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMB_RKVConfig_MdbFullFileName.TextChanged
         Dim tFullMdbFilename As String
-        Dim tMdbFileOld As String
 
         tFullMdbFilename = CMB_RKVConfig_MdbFullFileName.Text
         If Not tFullMdbFilename Is Nothing AndAlso tFullMdbFilename.Length > 0 Then
@@ -181,7 +175,6 @@ Partial Public Class UC_RKVMainUI
                 tFullMdbFilename = CType(CMB_RKVConfig_MdbFullFileName.SelectedItem, ISHDBCfgFile).FullFilename
             End If
 
-            tMdbFileOld = My.Settings.RKVConfig_MdbFullFileName
             My.Settings.RKVConfig_MdbFullFileName = tFullMdbFilename        'setzt den BasisFullFilename
             RKVConfig_MdbFullFileName = My.Settings.RKVConfig_MdbFullFileName
             RKVConfig_Schema = My.Settings.RKVConfig_Schema
@@ -225,10 +218,9 @@ Partial Public Class UC_RKVMainUI
                 CfgItms = getConfigNames()
                 If Not CfgItms Is Nothing AndAlso CfgItms.Count > 0 Then
                     Dim tSelectedIndex As Integer = -1
-                    Dim tAddRes As Integer = 0
 
                     For Each tCfg As RKVConfigItem In CfgItms
-                        tAddRes = COMB_RKVConfig_Selected.Items.Add(tCfg)
+                        COMB_RKVConfig_Selected.Items.Add(tCfg)
                     Next
                     For i As Integer = 0 To COMB_RKVConfig_Selected.Items.Count - 1
                         ' Compared without regard to case. If names repeat, the last match wins.

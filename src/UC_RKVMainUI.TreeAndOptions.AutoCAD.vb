@@ -141,12 +141,12 @@ Partial Public Class UC_RKVMainUI
                             ' previous item's, ignoring case. So the list must arrive ordered by
                             ' group: groups A, B, A would produce two A nodes.
                             If gewItem.GewerkObergruppe.ToLower <> sOldOberGruppe.ToLower Then
-                                oTNOberGruppe = oTreeNodeAll.Nodes.Add(CType(gewItem.GewerkObergruppe, String))
+                                oTNOberGruppe = oTreeNodeAll.Nodes.Add(gewItem.GewerkObergruppe)
                                 oTNOberGruppe.EnsureVisible()
                                 oTNOberGruppe.Checked = True
                                 sOldOberGruppe = gewItem.GewerkObergruppe
                             End If
-                            Dim oNode As TreeNode = oTNOberGruppe.Nodes.Add(CType(gewItem.GewerkUntergruppe, String))
+                            Dim oNode As TreeNode = oTNOberGruppe.Nodes.Add(gewItem.GewerkUntergruppe)
                             If gewItem.GewerkUntergruppe.ToUpper = "RAUM_NTTO_FLAECHE" Then pRaumNettoGewerkItem = gewItem
                             oNode.Checked = True
                             oNode.Tag = gewItem
@@ -209,7 +209,7 @@ Partial Public Class UC_RKVMainUI
     Private Sub CHKMinMax_RKVMain_Config_CheckedChanged(sender As Object, e As EventArgs)
         If CHKMinMax_RKVMain_Config.Checked Then
             'Moved oben
-            PAN_RKVMain_Config.Height = L_RKVMain_Config.Height + 0 'nur Header
+            PAN_RKVMain_Config.Height = L_RKVMain_Config.Height 'nur Header
             Settings.RKVMain_PanMinimized_Config = True
         Else
             'Moved original
@@ -224,7 +224,7 @@ Partial Public Class UC_RKVMainUI
     Private Sub CHKMinMax_RKVMain_Plot_CheckedChanged(sender As Object, e As EventArgs)
         If CHKMinMax_RKVMain_Plot.Checked Then
             'Moved oben
-            PAN_RKVMain_Plot.Height = L_RKVMain_Plot.Height + 0 'nur Header
+            PAN_RKVMain_Plot.Height = L_RKVMain_Plot.Height 'nur Header
             Settings.RKVMain_PanMinimized_Plot = True
         Else
             'Moved original
@@ -239,7 +239,7 @@ Partial Public Class UC_RKVMainUI
     Private Sub CHKMinMax_RKVMain_AddFunctions_CheckedChanged(sender As Object, e As EventArgs)
         If CHKMinMax_RKVMain_AddFunctions.Checked Then
             'Moved oben
-            PAN_RKVMain_AddFunctions.Height = L_RKVMain_AddFunctions.Height + 0 'nur Header
+            PAN_RKVMain_AddFunctions.Height = L_RKVMain_AddFunctions.Height 'nur Header
             Settings.RKVMain_PanMinimized_AddFunc = True
         Else
             'Moved original
@@ -419,7 +419,6 @@ Partial Public Class UC_RKVMainUI
     Private Sub CMD_RKVImport_GotoLayout_Click(sender As Object, e As EventArgs) Handles CMD_RKVImport_GotoLayout.Click
         Dim acadDocLock As Autodesk.AutoCAD.ApplicationServices.DocumentLock = Nothing
         Try
-            Dim rkvSettings As RKV.RKVBase.RKVSettings = RKV.RKVCurrentSettings.getSharedInstance()
             Dim acCurDwg As Autodesk.AutoCAD.ApplicationServices.Document = Nothing
             acCurDwg = TORTERIOAcadConn.TORTERIOAcConn.AcadDocument_Current
             Dim liLayouts As List(Of RKV.TORTERIOLayout) = RKV.RKVExport.getDwfLayouts(acCurDwg, CType(COMB_RKVConfig_Selected.SelectedItem, RKV.RKVBase.RKVConfigItem).ExportDwfBlockName, CType(COMB_RKVConfig_Selected.SelectedItem, RKV.RKVBase.RKVConfigItem).ExportDwfBlockLayer)

@@ -220,7 +220,7 @@ Partial Public Class UC_RKVMainUI
         If CHKMinMax_RKVMain_Config.Checked Then
             ' Collapses the panel to the height of its header label, so only the title stays
             ' visible.
-            PAN_RKVMain_Config.Height = L_RKVMain_Config.Height + 0
+            PAN_RKVMain_Config.Height = L_RKVMain_Config.Height
             My.Settings.RKVMain_PanMinimized_Config = True
         Else
             PAN_RKVMain_Config.Height = pRKVMainConf_PanOrigHeight
@@ -230,7 +230,7 @@ Partial Public Class UC_RKVMainUI
 
     Private Sub CHKMinMax_RKVMain_Plot_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CHKMinMax_RKVMain_Plot.CheckedChanged
         If CHKMinMax_RKVMain_Plot.Checked Then
-            PAN_RKVMain_Plot.Height = L_RKVMain_Plot.Height + 0
+            PAN_RKVMain_Plot.Height = L_RKVMain_Plot.Height
             My.Settings.RKVMain_PanMinimized_Plot = True
         Else
             PAN_RKVMain_Plot.Height = pRKVMainPlot_PanOrigHeight
@@ -240,7 +240,7 @@ Partial Public Class UC_RKVMainUI
 
     Private Sub CHKMinMax_RKVMain_AddFunctions_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CHKMinMax_RKVMain_AddFunctions.CheckedChanged
         If CHKMinMax_RKVMain_AddFunctions.Checked Then
-            PAN_RKVMain_AddFunctions.Height = L_RKVMain_AddFunctions.Height + 0
+            PAN_RKVMain_AddFunctions.Height = L_RKVMain_AddFunctions.Height
             My.Settings.RKVMain_PanMinimized_AddFunc = True
         Else
             PAN_RKVMain_AddFunctions.Height = pRKVMainAddFunc_PanOrigHeight
@@ -359,7 +359,7 @@ Partial Public Class UC_RKVMainUI
     Private Sub CMD_RKVMain_AddFunctionsStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMD_RKVMain_AddFunctionsStart.Click
         ' The last message ID is recorded before the run. Only messages raised afterwards are
         ' checked and shown below.
-        Dim tMsgLastID As Long = TORTERIOMessaging.MessagesLastID(255)
+        Dim tMsgLastID As Long = TORTERIOMessaging.MessagesLastID(MsgTypes.All)
         If Not COMB_RKVMain_AddFunctions.SelectedItem Is Nothing Then
             RKV.RKVBase.RKVAddFuncItem.SelectedItem = Nothing
             RKV.RKVBase.RKVAddFuncItem.SelectedItem = (CType(COMB_RKVMain_AddFunctions.SelectedItem, RKVBase.RKVAddFuncItem))
@@ -432,9 +432,6 @@ Partial Public Class UC_RKVMainUI
     Private Sub CMD_RKVImport_GotoLayout_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CMD_RKVImport_GotoLayout.Click
         Dim tDwgLock As Bricscad.ApplicationServices.DocumentLock = Nothing
         Try
-            Dim tRKVSettings As RKVSettings = RKVCurrentSettings.getSharedInstance
-            Dim tMsgLastID As Long = TORTERIOMessaging.MessagesLastID(255)
-
             Dim tDwg As Bricscad.ApplicationServices.Document = Nothing
 
             Dim tLayouts As List(Of RKV.TORTERIOLayout) = Nothing

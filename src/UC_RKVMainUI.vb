@@ -2,7 +2,6 @@ Imports System.Data.Odbc
 Imports System.IO
 Imports System.Data.OleDb
 Imports System.Security.Cryptography
-Imports Bricscad.Runtime
 Imports Bricscad.ApplicationServices
 Imports Teigha.Runtime
 Imports Teigha.Colors
@@ -13,13 +12,6 @@ Imports BricscadDb
 Imports Microsoft.Win32
 
 Imports System.Runtime.InteropServices
-Imports Bricscad.Runtime.CommandFlags
-
-Imports TORTERIOBricsCADConn
-Imports TORTERIORegUpdate
-
-Imports RKV_Base
-Imports RKVBase = RKV_Base
 
 Partial Public Class UC_RKVMainUI
     Inherits System.Windows.Forms.UserControl
@@ -183,9 +175,7 @@ Partial Public Class UC_RKVMainUI
     ''' or empty name falls back to the local start.
     ''' </summary>
     Private Sub RepeatLastStart_Click(sender As Object, e As EventArgs)
-        Dim lastStartClickName As String = m_LastStartClick
-
-        Select Case lastStartClickName
+        Select Case m_LastStartClick
             Case cmsiStart.Name
                 cmsiStart.PerformClick()
             Case cmsiCloudStart.Name
