@@ -1,4 +1,4 @@
-' RKVConfigDb: a statement with parameters for new SQL of the program (values never spliced into
+' RKVConfigDb: a statement with parameters (values never spliced into
 ' the text). Name/value pairs as in the class's own NonQuery: "@Name", value, ...
 Namespace RKV
 

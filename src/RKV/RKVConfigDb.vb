@@ -2,7 +2,7 @@
 ' text SQL definition, .sqldef, or for web mode a .webdef), keeps one connection to the database it
 ' names and runs the program's SQL there. The database is MariaDB reached through MySqlConnector; every
 ' connection runs with sql_mode MSSQL and NO_BACKSLASH_ESCAPES, so [brackets] quote names and || joins strings, and the
-' database RKV stands for the schema RKV of the given SQL.
+' database RKV stands for the schema RKV of the program's SQL.
 '
 ' Config file: line 1 server (host or host:port), line 2 database, line 3 user;password, line 4 the
 ' language (read by RKV_UiMain.GetLanguageFromSQLDef); the lines after it are key=value:

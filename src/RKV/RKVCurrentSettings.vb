@@ -1,6 +1,3 @@
-Imports RKVBase
-
-
 Namespace RKV
     ''' <summary>
     ''' Adapter that maps the base settings type onto the application's user settings. Every

@@ -11,7 +11,7 @@ Imports TORTERIO.RKV.RKVBase
 Namespace RKV
 
     ''' <summary>
-    ''' Export of an import's results (doImport step 7): the layouts marked for export by the
+    ''' Export of an import's results: the layouts marked for export by the
     ''' configuration's export block, their viewport areas, the XML object list and DWF per layout,
     ''' and the export data kept in the drawing. All members are Shared.
     ''' </summary>
@@ -172,9 +172,9 @@ Namespace RKV
         End Function
 
         ''' <summary>
-        ''' 7. Export: 7.1 the XML object list per export layout (or one for the drawing when it has
+        ''' Exports the XML object list per export layout (or one for the drawing when it has
         ''' none), with the layout's objects as MultiLayout.BewerteElemLayout found them, and the DWF
-        ''' of the layouts through the host's publisher; 7.2 the export data into the drawing. Only
+        ''' of the layouts through the host's publisher; then writes the export data into the drawing. Only
         ''' objects with a valid ID are listed, labels never, objects from xrefs only with
         ''' Xref2RkvView. IFC is not offered by this host. False when a part failed.
         ''' </summary>
@@ -224,7 +224,7 @@ Namespace RKV
 
                 MultiLayout.releaseLayouts(sheets)
 
-                '7.2 RKV-Daten in Zeichnung
+                'RKV-Daten in Zeichnung
                 writeExportData(AcadDoc, sheets, written, exportObjs.Count)
             Catch ex As Exception
                 TORTERIOMessaging.MessageAdd("Fehler beim Export", "TORTERIO.RKV.RKVExport.exportGeom", ex, TORTERIOMessaging.MsgTypes.Everything)
@@ -337,21 +337,21 @@ Namespace RKV
         End Function
 
         ''' <summary>
-        ''' 7.2: keeps the last export in the drawing, an Xrecord RKV_EXPORT in the named objects
+        ''' Keeps the last export in the drawing, an Xrecord RKV_EXPORT in the named objects
         ''' dictionary: date, time, number of objects, then layout name, DWF name and each file written.
         ''' </summary>
         Private Shared Sub writeExportData(ByVal AcadDoc As Document, ByVal Sheets As List(Of TORTERIOLayout), ByVal Files As List(Of String), ByVal ObjCount As Integer)
             Using tr As Transaction = AcadDoc.Database.TransactionManager.StartTransaction()
                 Dim nod As DBDictionary = tr.GetObject(AcadDoc.Database.NamedObjectsDictionaryId, OpenMode.ForWrite)
-                Dim rb As New ResultBuffer(New TypedValue(CInt(DxfCode.Text), Now.ToString("yyyyMMdd")),
-                                           New TypedValue(CInt(DxfCode.Text), Now.ToString("HHmmss")),
-                                           New TypedValue(CInt(DxfCode.Int32), ObjCount))
+                Dim rb As New ResultBuffer(New TypedValue(DxfCode.Text, Now.ToString("yyyyMMdd")),
+                                           New TypedValue(DxfCode.Text, Now.ToString("HHmmss")),
+                                           New TypedValue(DxfCode.Int32, ObjCount))
                 For Each sheet As TORTERIOLayout In Sheets
-                    rb.Add(New TypedValue(CInt(DxfCode.Text), sheet.Layoutname))
-                    rb.Add(New TypedValue(CInt(DxfCode.Text), sheet.DWFName))
+                    rb.Add(New TypedValue(DxfCode.Text, sheet.Layoutname))
+                    rb.Add(New TypedValue(DxfCode.Text, sheet.DWFName))
                 Next
                 For Each f As String In Files
-                    rb.Add(New TypedValue(CInt(DxfCode.Text), f))
+                    rb.Add(New TypedValue(DxfCode.Text, f))
                 Next
                 If nod.Contains(ExportDataKey) Then
                     Dim xr As Xrecord = tr.GetObject(nod.GetAt(ExportDataKey), OpenMode.ForWrite)

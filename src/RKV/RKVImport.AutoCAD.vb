@@ -43,7 +43,7 @@ Public Class RKVImport
     ''' <summary>
     ''' Passed in the drawing collection instead of a path to mean the active document. doImport
     ''' compares it after ToUpper, so any casing of this text selects the current drawing. The
-    ''' Finally block in doImport compares against the same literal to tell drawings it opened from
+    ''' Finally block in doImport compares against it too, to tell drawings it opened from
     ''' the current one.
     ''' </summary>
     Public Const ImportSynonym_CurrentDwg As String = "<CURRENT_DWG>"
@@ -104,7 +104,7 @@ Public Class RKVImport
                         If Not (";" & dwgsStr).ToUpper.Contains(";" & dwgName.ToUpper & ";") Then
                             dwgsStr &= dwgName & ";"
                         End If
-                        logText &= "ID: '" & myResObj.pIDResultValue & "' Gewerk: " & CStr(myResObj.GewerkID) & " DWG: " & dwgName & vbCrLf
+                        logText &= "ID: '" & myResObj.pIDResultValue & "' Gewerk: " & myResObj.GewerkID & " DWG: " & dwgName & vbCrLf
                     End If
                 End If
 
@@ -318,12 +318,10 @@ Public Class RKVImport
                     ' lookup and saveLog run regardless of it.
                     Dim stepFailed As Boolean = False
 
-                    Dim SourceIsCurrentDoc As Boolean = False
                     ' Comparing after ToUpper against the upper-case synonym makes the check
                     ' case-insensitive; any other entry is opened as a file through the COM
                     ' document collection.
                     If sDwgName.ToUpper = ImportSynonym_CurrentDwg Then
-                        SourceIsCurrentDoc = True
                         acDoc = TORTERIOAcConn.AcadDocument_Current
 
                     Else
@@ -733,9 +731,8 @@ Public Class RKVImport
                 Finally
 
 
-                    ' The lock is released before finalizeDwgAfterHandling runs. The literal
-                    ' compared in that call matches ImportSynonym_CurrentDwg, so the flag it
-                    ' passes is True only for drawings the loop opened from a path.
+                    ' The lock is released before finalizeDwgAfterHandling runs. The flag
+                    ' passed in that call is True only for drawings the loop opened from a path.
                     If Not lock Is Nothing Then
 
                         lock.Dispose()
@@ -748,7 +745,7 @@ Public Class RKVImport
                     '15. Export DWG schließen
                     ' Zeichnung schliessen (Oder andere Operationen mit Zeichnungsobjekt
                     '##########################################################################################################################################
-                    RKVGeomLib.finalizeDwgAfterHandling(acDoc, sDwgName.ToUpper <> "<CURRENT_DWG>", RKVSettings)
+                    RKVGeomLib.finalizeDwgAfterHandling(acDoc, sDwgName.ToUpper <> ImportSynonym_CurrentDwg, RKVSettings)
                 End Try
 
             Next
@@ -781,8 +778,6 @@ Public Class RKVImport
         ' wildcards. Nothing comes back when the document is missing, the block name is empty, or
         ' the outer setup fails; an empty list when nothing is selected. Errors inside the search
         ' are reported and the list gathered so far is returned.
-        Dim objID As String = ""
-
         If Not AcadDoc Is Nothing AndAlso Not DwfMarkBlockName Is Nothing AndAlso DwfMarkBlockName.Length > 0 Then
             Dim acTrans As Transaction = Nothing
             Try

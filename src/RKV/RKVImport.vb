@@ -8,7 +8,6 @@ Imports Teigha
 Imports TORTERIO.TORTERIOAcadConn
 Imports TORTERIO.TORTERIOAcadConn.AcadVersionSpecific
 Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
-Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTypes
 Imports System.Drawing.Printing
 Imports System.Net.Http
 Imports System.Net.Http.Headers
@@ -42,8 +41,7 @@ Public Class RKVImport
         Dim ignoredGewerke As New Specialized.StringDictionary
 
         If (ignoreGewerke <> String.Empty) Then
-            Dim strColl As String = ignoreGewerke
-            Dim parts As String() = strColl.Split(";".ToCharArray())
+            Dim parts As String() = ignoreGewerke.Split(";".ToCharArray())
 
             For Each ignoredID In parts
                 ' StringDictionary keys ignore case. A repeated key, such as "3;3", is kept once.
@@ -221,9 +219,7 @@ Public Class RKVImport
             RKVGeomLib.lastTableName = ""
             RKVGeomLib.DTDrawingRef = Nothing
 
-            For Each kvp As Object In DwgFilesColl
-
-                Dim dwgFileName As String = CStr(kvp)
+            For Each dwgFileName As String In DwgFilesColl
 
                 Dim ACADDoc As Document = Nothing
 
@@ -297,7 +293,7 @@ Public Class RKVImport
                                     Dim AddFuncGewerkItems As List(Of RKVGewerkItem) = RKVConfigDb.getGewerkItems(RKVAddFuncItem.SelectedItem.ConfigID)
 
                                     If Not RKVAddFunc.execAddFunc(RKVAddFuncItem.SelectedItem, AddFuncGewerkItems, AttTranslations, RKVCurrentSettings.getSharedInstance()) Then
-                                        TORTERIOMessaging.MessageAdd("Zusatzfunktion (" & CStr(RKVAddFuncItem.SelectedItem.FuncBez) & ") konnte nicht fehlerfrei durchgeführt werden", "TORTERIO.UC_RKVMainUI.CMD_RKVMain_AddFunctionsStart", Nothing, TORTERIOMessaging.MsgTypes.Everything)
+                                        TORTERIOMessaging.MessageAdd("Zusatzfunktion (" & RKVAddFuncItem.SelectedItem.FuncBez & ") konnte nicht fehlerfrei durchgeführt werden", "TORTERIO.UC_RKVMainUI.CMD_RKVMain_AddFunctionsStart", Nothing, TORTERIOMessaging.MsgTypes.Everything)
 
                                     End If
                                 Catch ex As Exception
@@ -606,7 +602,6 @@ Public Class RKVImport
 
         Dim result As List(Of BlockReference)
 
-        Dim msg As String = ""
         If AcadDoc IsNot Nothing AndAlso DwfMarkBlockName IsNot Nothing AndAlso DwfMarkBlockName.Length > 0 Then
             Dim ACADTrans As Transaction = Nothing
             Try
@@ -768,9 +763,7 @@ Public Class RKVImport
 
 
     Public Shared Function saveGeomToDB(ByRef AcadDoc As Document, ByRef AttTransColl As Collection, ByRef ResultObjects As List(Of RKVResultObj), ByRef RKVSettings As RKVSettings) As Boolean
-        Dim result As Boolean = False
-        result = RKVGeomLib.saveGeomToDB(AcadDoc, AttTransColl, ResultObjects, RKVSettings)
-        Return result
+        Return RKVGeomLib.saveGeomToDB(AcadDoc, AttTransColl, ResultObjects, RKVSettings)
     End Function
     ''' <summary>
     ''' 7.	Erzeugen einer Instanz in der Log-Datei mit dem Status OK nach den Anforderungen an das Log.

@@ -243,12 +243,9 @@ Public Class RKV_UiMain
         ''' </summary>
         Public Shared Sub InitializeValues_UserInterface()
             On Error Resume Next
-            Dim LastErr As Long
 
             ' Brings stored user settings forward before any of them are read below.
             My.Settings.Upgrade()
-
-            LastErr = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
 
             ' Controls are created only when their field is Nothing. myFinalize clears the main
             ' UI, properties and dev-env fields, so a rebuild recreates those three and reuses the
@@ -373,7 +370,7 @@ Public Class RKV_UiMain
             End If
 
             ' Sets the plot panel's height to the height of its label.
-            pRKVMainUI.PAN_RKVMain_Plot.Height = pRKVMainUI.L_RKVMain_Plot.Height + 0
+            pRKVMainUI.PAN_RKVMain_Plot.Height = pRKVMainUI.L_RKVMain_Plot.Height
             LocalizeForms()
             ' Restores normal error handling so errors in later code propagate again.
             On Error GoTo 0
@@ -690,10 +687,8 @@ Public Class RKV_UiMain
             Dim tmpCfg As TORTERIODrawingKonfig = New TORTERIODrawingKonfig
             Try
 
-                Dim cs As Document = doc
-
-                acTrans = cs.Database.TransactionManager.StartTransaction
-                acLckDoc = cs.LockDocument
+                acTrans = doc.Database.TransactionManager.StartTransaction
+                acLckDoc = doc.LockDocument
 
                 Dim RKVConfExportSelected As RKVBase.RKVConfigItem
 
@@ -704,7 +699,7 @@ Public Class RKV_UiMain
                     Dim selectset As Autodesk.AutoCAD.EditorInput.SelectionSet
                     ' Selects references to either of the two comma-separated block names in doc's
                     ' editor.
-                    selectset = TORTERIOAcadConn.TORTERIOAcTools.getSelectionSet_ByBlockNames(cs.Editor, "HB_AL_UEBERNAHME,--_AL_UEBERNAHME", "*", False, False, "")
+                    selectset = TORTERIOAcadConn.TORTERIOAcTools.getSelectionSet_ByBlockNames(doc.Editor, "HB_AL_UEBERNAHME,--_AL_UEBERNAHME", "*", False, False, "")
                     If Not selectset Is Nothing AndAlso selectset.Count > 0 Then
                         Dim col As DBObjectCollection
                         col = TORTERIOAcadConn.TORTERIOAcTools.SelectionSet_to_DBObjectCollection(selectset, acTrans, OpenMode.ForNotify)
@@ -777,24 +772,11 @@ Public Class RKV_UiMain
         ''' </summary>
         <CommandMethod("RKVUeberID", CommandFlags.Redraw Or CommandFlags.UsePickSet)>
         Public Shared Sub RKVUeberID()
-
-            Dim LastID As Long
-            LastID = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
-
-            Dim pacDoc As Document
-            pacDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-
             pRKVMainUI.StartImport("", "")
         End Sub
 
         <CommandMethod("RKVUeberS", CommandFlags.Redraw Or CommandFlags.UsePickSet)>
         Public Shared Sub RKVUeberS()
-            Dim LastID As Long
-            LastID = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
-
-            Dim pacDoc As Document
-            pacDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-
             pRKVMainUI.StartImport("", "")
         End Sub
 
@@ -804,9 +786,6 @@ Public Class RKV_UiMain
         ''' </summary>
         <CommandMethod("RKVUeber", CommandFlags.Redraw Or CommandFlags.UsePickSet)>
         Public Shared Sub RKVUeber()
-            Dim LastID As Long
-            LastID = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
-
             Dim pacDoc As Document
             pacDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 
@@ -825,10 +804,6 @@ Public Class RKV_UiMain
         <CommandMethod("RKVAddF", CommandFlags.Redraw Or CommandFlags.UsePickSet)>
         Public Shared Sub RKVAddF()
             Try
-                Dim LastID As Long
-
-                LastID = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
-
                 Dim pacDoc As Document
                 pacDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
 

@@ -148,7 +148,6 @@ Namespace RKV
                 ' in this method, so after the first error every later Err check here is non-zero.
                 On Error Resume Next
                 My.Settings.Upgrade()
-                Dim LastErrID As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
 
                 'Usercontrols
                 If pRKVMainUI Is Nothing Then pRKVMainUI = New UC_RKVMainUI
@@ -246,7 +245,7 @@ Namespace RKV
                     End If
                 End If
 
-                pRKVMainUI.PAN_RKVMain_Plot.Height = pRKVMainUI.L_RKVMain_Plot.Height + 0
+                pRKVMainUI.PAN_RKVMain_Plot.Height = pRKVMainUI.L_RKVMain_Plot.Height
                 ' This needs pRKVMainUI, and runs after the tabs exist so their labels get the
                 ' localized text.
                 LocalizeForms()
@@ -582,15 +581,14 @@ Namespace RKV
                 Dim doclock As DocumentLock = Nothing
                 Dim ret As New TORTERIODrawingKonfig()
                 Try
-                    Dim pcDoc As Document = doc
-                    trans = pcDoc.Database.TransactionManager.StartTransaction()
-                    doclock = pcDoc.LockDocument()
+                    trans = doc.Database.TransactionManager.StartTransaction()
+                    doclock = doc.LockDocument()
                     'Blockreference holen
                     Dim cfg As RKVBase.RKVConfigItem = CType(RKV_UiMain.pRKVMainUI.COMB_RKVConfig_Selected.SelectedItem, RKVBase.RKVConfigItem)
 
                     If cfg Is Nothing = False Then
                         If cfg.ExportDwfBlockName <> String.Empty Then
-                            Dim ss As SelectionSet = TORTERIOAcadConn.TORTERIOAcTools.getSelectionSet_ByBlockNames(pcDoc.Editor, "HB_AL_UEBERNAHME,--_AL_UEBERNAHME", "*", False, False, "")
+                            Dim ss As SelectionSet = TORTERIOAcadConn.TORTERIOAcTools.getSelectionSet_ByBlockNames(doc.Editor, "HB_AL_UEBERNAHME,--_AL_UEBERNAHME", "*", False, False, "")
                             If ss IsNot Nothing AndAlso ss.Count > 0 Then
                                 Dim objList As DBObjectCollection = TORTERIOAcadConn.TORTERIOAcTools.SelectionSet_to_DBObjectCollection(ss, trans, OpenMode.ForNotify)
                                 ' Every selected object is cast to BlockReference. A failed cast
@@ -658,21 +656,16 @@ Namespace RKV
 
             <CommandMethod("RKVUeberID", CommandFlags.UsePickSet Or CommandFlags.Redraw)>
             Public Shared Sub RKVUeberID()
-                Dim LastErrID As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
-                Dim ThisDrawing As Document = Application.DocumentManager.MdiActiveDocument
                 pRKVMainUI.StartImport("", "")
             End Sub
 
             <CommandMethod("RKVUeberS", CommandFlags.UsePickSet Or CommandFlags.Redraw)>
             Public Shared Sub RKVUeberS()
-                Dim LastErrID As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
-                Dim ThisDrawing As Document = Application.DocumentManager.MdiActiveDocument
                 pRKVMainUI.StartImport("", "")
             End Sub
 
             <CommandMethod("RKVUeber", CommandFlags.UsePickSet Or CommandFlags.Redraw)>
             Public Shared Sub RKVUeber()
-                Dim LastErrID As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
                 Dim ThisDrawing As Document = Application.DocumentManager.MdiActiveDocument
                 Dim pr As PromptResult = ThisDrawing.Editor.GetString("Ausgabepfad angeben")
                 If pr.Status = PromptStatus.OK Then
@@ -684,7 +677,6 @@ Namespace RKV
             <CommandMethod("RKVAddF", CommandFlags.UsePickSet Or CommandFlags.Redraw)>
             Public Shared Sub RKVAddF()
                 Try
-                    Dim LastErrID As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
                     Dim ThisDrawing As Document = Application.DocumentManager.MdiActiveDocument
                     Dim pr As PromptResult = ThisDrawing.Editor.GetString("FunctionID angeben")
                     If pr.Status = PromptStatus.OK Then
