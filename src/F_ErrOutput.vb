@@ -21,10 +21,8 @@ Public Class F_ErrOutput
         ' two handlers must stay paired.
         RKV.RKV_UiMain.MainUI.Enabled = False
         Me.TREE_ErrObjs.Nodes.Clear()
-        Dim setEnsureVisible As Boolean
 
         If Not pErrObjList Is Nothing AndAlso pErrObjList.Count > 0 Then
-            setEnsureVisible = True
             For Each tErrObj As RKVResultObj In pErrObjList
                 Dim pMainNode As System.Windows.Forms.TreeNode = getMainNode(tErrObj)
                 If Not pMainNode Is Nothing Then
@@ -32,7 +30,7 @@ Public Class F_ErrOutput
                     pMainNode.Nodes.Add(CurNode)
                     ' EnsureVisible expands the file node and scrolls to the entry, so every group
                     ' is shown expanded after loading.
-                    If setEnsureVisible Then CurNode.EnsureVisible()
+                    CurNode.EnsureVisible()
                 Else
                     TORTERIOMessaging.MessageAdd("Fehler bei Erstellung des Trees mit Fehlerliste, Funktion abgebrochen", "TORTERIO.F_ErrOutput.F_ErrOutput_Load", Nothing, TORTERIOMessaging.MsgTypes.Error, False, Nothing)
                     Exit For
@@ -43,7 +41,7 @@ Public Class F_ErrOutput
 
         Else
             'Hinweis auf keine Einträge
-            Dim pMainNode As System.Windows.Forms.TreeNode = Me.TREE_ErrObjs.Nodes.Add("<keine Fehler aktuell>")
+            Me.TREE_ErrObjs.Nodes.Add("<keine Fehler aktuell>")
             Me.TREE_ErrObjs.Enabled = False
         End If
     End Sub
@@ -118,7 +116,7 @@ Public Class F_ErrOutput
         Dim curNode As TreeNode = e.Node
         Dim curRKVResultObj As RKVResultObj = TryCast(curNode.Tag, RKVResultObj)
         If Not curNode Is Nothing AndAlso Not curNode.Tag Is Nothing AndAlso Not curRKVResultObj Is Nothing Then
-            Me.TXT_ErrDetailString.Text = CType(curNode.Tag, RKVResultObj).pErrString
+            Me.TXT_ErrDetailString.Text = curRKVResultObj.pErrString
             Me.PG_ErrDetailProperties.SelectedObject = curNode.Tag
             If curRKVResultObj.pOrigEntInModelSpace Then
                 Me.CHK_ZoomIncludesSelect.Enabled = True
@@ -232,8 +230,6 @@ Public Class F_ErrOutput
                         ' XRef errors are skipped because markers are inserted into the current
                         ' document.
                         If curErrorObj.pIsFromXRef = False Then
-                            Dim tExt As Extents3d = curErrorObj.getExtents(tr, False)
-
                             curErrorObj.MarkErrWithBlock(tr, acDoc, pBlkName, My.Settings.RKVErrMarkBlkLayer)
 
                         End If

@@ -48,7 +48,7 @@ Public Class UC_ExportDB
             txtFilter.SelectionLength = 0
             txtFilter.Text = ""
         Else
-            txtFilter.ForeColor = CType(IIf(txtFilter.Text.Length > 0, Color.Black, Color.Gray), Color)
+            txtFilter.ForeColor = If(txtFilter.Text.Length > 0, Color.Black, Color.Gray)
         End If
     End Sub
 
@@ -495,7 +495,7 @@ Public Class UC_ExportDB
         Exinfo.CustomerDWFPath = cusRKVViewPath
         Exinfo.CustomerDWGPath = cusDWGPath
         If dwgnames.Trim = String.Empty Then
-            Dim res As MsgBoxResult = MsgBox("Keine Dateien zum Export gewählt", MsgBoxStyle.OkOnly)
+            MsgBox("Keine Dateien zum Export gewählt", MsgBoxStyle.OkOnly)
             Exit Sub
         End If
 
@@ -580,7 +580,6 @@ Public Class UC_ExportDB
             End If
 
 
-            Dim x As Integer = 0
             For Each dwg As String In dwgs
 
                 If dwg <> String.Empty Then
@@ -594,7 +593,6 @@ Public Class UC_ExportDB
                         ' With no structure path, or one without its closing separator, the rest is still rooted; its root goes.
                         relPath = relPath.Substring(Path.GetPathRoot(relPath).Length)
                         dwgnameRel += relPath + ";"
-                        x += 1
                         ' dwg is a full path here. Path.Combine returns a rooted second argument
                         ' unchanged, so srcdwg is dwg itself. For example, "C:\Proj\A\x.dwg" stays
                         ' as it is, and relPath is "A\x.dwg".
@@ -723,7 +721,7 @@ Public Class UC_ExportDB
             End If
         Next
         If dwgnames.Trim = String.Empty Then
-            Dim res As MsgBoxResult = MsgBox("Keine Dateien zum Export gewählt", MsgBoxStyle.OkOnly)
+            MsgBox("Keine Dateien zum Export gewählt", MsgBoxStyle.OkOnly)
             Exit Sub
         End If
 
@@ -777,7 +775,6 @@ Public Class UC_ExportDB
             End If
 
 
-            Dim x As Integer = 0
             For Each dwg As String In dwgs
 
                 If dwg <> String.Empty Then
@@ -788,7 +785,6 @@ Public Class UC_ExportDB
                         ' With no structure path, or one without its closing separator, the rest is still rooted; its root goes.
                         relPath = relPath.Substring(Path.GetPathRoot(relPath).Length)
                         dwgnameRel += relPath + ";"
-                        x += 1
                         Dim srcdwg As String = Path.Combine(txtStructPath.Text, dwg)
                         If System.IO.File.Exists(srcdwg) Then
                             Dim targetDwg As String = Path.Combine(tmpDwgFolder, relPath)

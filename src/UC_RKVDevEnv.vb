@@ -43,8 +43,6 @@ Public Class UC_RKVDevEnv
 
             exportLayouts = New List(Of TORTERIOLayout)
             Dim cConfigItem As RKVBase.RKVConfigItem
-            Dim pRes As List(Of RKVBase.RKVResultObj)
-            pRes = Nothing
 
             ' The selected configuration on the main UI decides which layouts are listed.
             cConfigItem = RKV_UiMain.pRKVMainUI.COMB_RKVConfig_Selected.SelectedItem
@@ -272,7 +270,6 @@ Public Class UC_RKVDevEnv
     End Sub
 
     Private Sub CMD_Clear_all_IDs_Click(sender As Object, e As EventArgs) Handles CMD_Clear_all_IDs.Click
-        Dim AsmFi As New FileInfo(System.Reflection.Assembly.GetExecutingAssembly().Location)
         Dim cDoc As Document
         Dim tr As Transaction = Nothing
         Dim cDocLock As DocumentLock = Nothing
@@ -375,8 +372,6 @@ Public Class UC_RKVDevEnv
                     Next
 
                     If allSemicircles Then
-                        allSemicircles = allSemicircles
-
                         ' The replacement is built from straight segments with bulge 0. It
                         ' therefore fails the bulge test and is left alone when model space is
                         ' visited again.

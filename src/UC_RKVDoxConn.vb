@@ -53,14 +53,7 @@ and attValImp.PLAN_ELEMENT_ATTRIBUTE_ID is not null AND PLAN_FILE_NAME='%FILENAM
 "
 
     Private Sub cmd_LoadChanges_Click(sender As Object, e As EventArgs) Handles cmd_LoadChanges.Click
-        Dim ex As Exception
         Dim dgdata As DataTable
-
-        Try
-
-
-        Catch ex
-        End Try
 
         ' Only the file name without path is matched against PLAN_FILE_NAME, and single quotes are
         ' doubled because the name is placed inside a SQL literal, e.g. O'Neil.dwg becomes
@@ -99,14 +92,12 @@ and attValImp.PLAN_ELEMENT_ATTRIBUTE_ID is not null AND PLAN_FILE_NAME='%FILENAM
     End Sub
     Private Sub ElementChanged_Execute(selectedRows As DataGridViewSelectedRowCollection)
         Dim docLock As Bricscad.ApplicationServices.DocumentLock = Nothing
-        Dim ex As Exception = Nothing
         Dim docCurrent As Bricscad.ApplicationServices.Document
         Dim tr As Teigha.DatabaseServices.Transaction = Nothing
         ' Only messages added after this ID are checked and shown in the Finally block.
         Dim lastMessageID As Long = TORTERIOMessaging.MessagesLastID()
         Dim processedRows As New List(Of Guid)
         Try
-            Dim cCurrent As Boolean = True
             docCurrent = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
 
 
@@ -145,7 +136,7 @@ and attValImp.PLAN_ELEMENT_ATTRIBUTE_ID is not null AND PLAN_FILE_NAME='%FILENAM
             Next
             docLock.Dispose()
             docLock = Nothing
-        Catch ex
+        Catch ex As Exception
             TORTERIOMessaging.MessageAdd("Es ist ein Fehler beim ausführen der Änderungen aufgetreten", , ex)
             If (tr IsNot Nothing) Then tr.Dispose()
             tr = Nothing
@@ -164,8 +155,6 @@ and attValImp.PLAN_ELEMENT_ATTRIBUTE_ID is not null AND PLAN_FILE_NAME='%FILENAM
     ''' leaves False.
     ''' </summary>
     Private Function GetDrawing(dwgname As String) As Boolean
-        Dim ex As Exception
-
         Try
             GetDrawing = False
             If dwgname = String.Empty Then
@@ -209,7 +198,7 @@ and attValImp.PLAN_ELEMENT_ATTRIBUTE_ID is not null AND PLAN_FILE_NAME='%FILENAM
                 Exit Function
             End If
 
-        Catch ex
+        Catch ex As Exception
         End Try
     End Function
 

@@ -3,7 +3,6 @@ Option Explicit On
 Option Infer On
 
 Imports System.ComponentModel
-Imports RKV_Redlining
 Imports TORTERIO.RKV.RKV_UiMain
 Imports TORTERIO.RKV
 
@@ -960,15 +959,13 @@ Public Class UC_RKVProperties
         End Function
 
         Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
-            Dim ret_value As Integer = -1,
-                found As Boolean = False
+            Dim ret_value As Integer = -1
             ' The loop runs over the bounds of pID but also indexes pTexts, so the two arrays must
             ' stay the same length and in the same order. Each ID belongs to the text at the same
             ' position, for example pID(1) = 1 pairs with "Grad (0-360)".
             For iIdx As Integer = pID.GetLowerBound(0) To pID.GetUpperBound(0)
                 If pTexts(iIdx) = CStr(value) Then
                     ret_value = pID(iIdx)
-                    found = True
                     Exit For
                 End If
             Next
@@ -1026,12 +1023,10 @@ Public Class UC_RKVProperties
         End Function
 
         Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
-            Dim ret_value As Integer = -1,
-                found As Boolean = False
+            Dim ret_value As Integer = -1
             For iIdx As Integer = pID.GetLowerBound(0) To pID.GetUpperBound(0)
                 If pTexts(iIdx) = CStr(value) Then
                     ret_value = pID(iIdx)
-                    found = True
                     Exit For
                 End If
             Next
@@ -1086,13 +1081,11 @@ Public Class UC_RKVProperties
         Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
             ' If the text matches no entry, the result stays True, which the list pairs with
             ' "gegen Uhrzeigersinn".
-            Dim ret_value As Boolean = True,
-                found As Boolean = False
+            Dim ret_value As Boolean = True
 
             For iIdx As Integer = pID.GetLowerBound(0) To pID.GetUpperBound(0)
                 If pTexts(iIdx) = CStr(value) Then
                     ret_value = pID(iIdx)
-                    found = True
                     Exit For
                 End If
             Next
