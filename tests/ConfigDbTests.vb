@@ -122,7 +122,7 @@ Public Class ConfigDbTests
     End Sub
 
     <Test>
-    Public Sub TemplateReimportCancelledKeepsTheConfigFileAndListsTheConfigFilesOfItsFolder()
+    Public Sub MdbSelectCancelledKeepsTheConfigFileAndListsTheConfigFilesOfItsFolder()
         StartTests.WithDialogsClosed(Sub()
                                          RKV_UiMain.RKVInitialize.InitializeValues_UserInterface()
                                          ChooseShippedConfigFile()
